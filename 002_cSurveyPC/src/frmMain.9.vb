@@ -1,0 +1,344 @@
+Imports System.IO
+Imports cSurveyPC.cSurvey
+Imports cSurveyPC.cSurvey.Design
+Imports cSurveyPC.cSurvey.Helper
+Imports DevExpress.XtraTreeList
+Imports Microsoft.Win32
+
+Namespace cSurveyPC
+Partial Public Class frmMain
+   Inherits cForm
+
+#Region "Main -----------------------------------------------------------------------------------"
+#End Region
+
+#Region "Multi selection -----------------------------------------------------------------------"
+   Private oMultiSelBrush1 As System.Drawing.SolidBrush
+   Private oMultiSelPen1 As System.Drawing.Pen
+   Private oMultiSelBrush2 As System.Drawing.SolidBrush
+   Private oMultiSelPen2 As System.Drawing.Pen
+   Private oMultiSelBrush3 As System.Drawing.SolidBrush
+   Private oMultiSelPen3 As System.Drawing.Pen
+#End Region
+
+#Region "Device forms --------------------------------------------------------------------------"
+   Private bDisableFilterItemEvent As Boolean
+   Private bDisabledObjectPropertyEvent As Boolean
+   Private bShowPenBar As Boolean
+#End Region
+
+#Region "Cursors -------------------------------------------------------------------------------"
+   Private oOpenHandCursor As System.Windows.Forms.Cursor
+   Private oClosedHandCursor As System.Windows.Forms.Cursor
+#End Region
+
+#Region "Filename ------------------------------------------------------------------------------"
+#End Region
+
+#Region "Workspace -----------------------------------------------------------------------------"
+   Private Sub pWorkspaceApply(ByVal Document As System.Xml.XmlDocument)
+
+      ' Workspace values go to the registry first, because pDockStateLoad and pToolbarStateLoad
+      ' below read their state from there and not from the document.
+      Using oKey As Microsoft.Win32.RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Tordebex\cSurvey", RegistryKeyPermissionCheck.ReadWriteSubTree)
+         ' Attributes missing from the document fall back to defaults: the main, view, layer and
+         ' tools bars are shown (1), and the pens, workspaces and pen bars are hidden (0).
+         oKey.SetValue("user.viewmainbar", modXML.GetAttributeValue(Document.DocumentElement, "viewmainbar", 1))
+         oKey.SetValue("user.viewviewbar", modXML.GetAttributeValue(Document.DocumentElement, "viewviewbar", 1))
+         oKey.SetValue("user.viewlayerbar", modXML.GetAttributeValue(Document.DocumentElement, "viewlayerbar", 1))
+         oKey.SetValue("user.viewtoolsbar", modXML.GetAttributeValue(Document.DocumentElement, "viewtoolsbar", 1))
+         oKey.SetValue("user.viewpensbar", modXML.GetAttributeValue(Document.DocumentElement, "viewpensbar", 0))
+         oKey.SetValue("user.viewworkspacesbar", modXML.GetAttributeValue(Document.DocumentElement, "viewworkspacesbar", 0))
+         oKey.SetValue("user.viewpenbar", modXML.GetAttributeValue(Document.DocumentElement, "viewpenbar", 0))
+
+         ' An absent position attribute is stored as an empty string.
+         oKey.SetValue("user.viewmainbar.position", modXML.GetAttributeValue(Document.DocumentElement, "viewmainbar_position", ""))
+         oKey.SetValue("user.viewviewbar.position", modXML.GetAttributeValue(Document.DocumentElement, "viewviewbar_position", ""))
+         oKey.SetValue("user.viewlayerbar.position", modXML.GetAttributeValue(Document.DocumentElement, "viewlayerbar_position", ""))
+         oKey.SetValue("user.viewtoolsbar.position", modXML.GetAttributeValue(Document.DocumentElement, "viewtoolsbar_position", ""))
+         oKey.SetValue("user.viewpensbar.position", modXML.GetAttributeValue(Document.DocumentElement, "viewpensbar_position", ""))
+         oKey.SetValue("user.viewworkspacesbar.position", modXML.GetAttributeValue(Document.DocumentElement, "viewworkspacesbar_position", ""))
+
+         Using oMemoryStream As New MemoryStream
+            ' The dock layout travels as Base64 text inside an XML attribute. It is decoded back
+            ' to the raw bytes that were saved by oDockPanel.SaveAsXml and stored as a binary
+            ' value.
+            oKey.SetValue("user.dockstate", System.Convert.FromBase64String(Document.DocumentElement.GetAttribute("dockstate")), RegistryValueKind.Binary)
+         End Using
+         oKey.Close()
+      End Using
+
+      ' This runs only after the key is disposed, so both loads see the values just written.
+      pDockStateLoad(False)
+      pToolbarStateLoad(False)
+
+   End Sub
+   Private Sub frmManagekWorkspaces_OnSetWorkspaceState(Sender As Object, e As frmManageWorkspaces.cManageWorkspacesStateEventArgs)
+
+      'workspace apply!
+      pWorkspaceApply(e.Document)
+
+   End Sub
+   ''' <summary>
+   ''' This is the inverse of pWorkspaceApply. The attribute names and the 1/0 visibility encoding
+   ''' written here must match the names read there.
+   ''' </summary>
+   Private Sub frmManagekWorkspaces_OnGetWorkspaceState(Sender As Object, e As frmManageWorkspaces.cManageWorkspacesStateEventArgs)
+
+      'workspace load
+      Dim root As System.Xml.XmlElement = e.Document.DocumentElement
+
+      root.SetAttribute("viewmainbar", If(tbMain.Visible, 1, 0))
+      root.SetAttribute("viewviewbar", IIf(tbView.Visible, 1, 0))
+      root.SetAttribute("viewlayerbar", IIf(tbLayers.Visible, 1, 0))
+      root.SetAttribute("viewtoolsbar", IIf(tbDesign.Visible, 1, 0))
+      root.SetAttribute("viewpensbar", IIf(tbPens.Visible, 1, 0))
+      root.SetAttribute("viewlogbar", IIf(oDockConsole.Visible, 1, 0))
+      root.SetAttribute("viewworkspacesbar", IIf(tbWorkspaces.Visible, 1, 0))
+      root.SetAttribute("viewpenbar", If(bShowPenBar, 1, 0))
+
+      root.SetAttribute("viewmainbar_position", modToolbars.SaveToolbarPosition(tbMain))
+      root.SetAttribute("viewviewbar_position", modToolbars.SaveToolbarPosition(tbView))
+      root.SetAttribute("viewlayerbar_position", modToolbars.SaveToolbarPosition(tbLayers))
+      root.SetAttribute("viewtoolsbar_position", modToolbars.SaveToolbarPosition(tbDesign))
+      root.SetAttribute("viewpensbar_position", modToolbars.SaveToolbarPosition(tbPens))
+      root.SetAttribute("viewworkspacesbar_position", modToolbars.SaveToolbarPosition(tbWorkspaces))
+
+      ' SaveAsXml writes UTF-8 XML into the stream. It is Base64-encoded so the bytes can be held
+      ' in a single attribute of the workspace document.
+      Using oMemoryStream As New MemoryStream
+         oDockPanel.SaveAsXml(oMemoryStream, System.Text.Encoding.UTF8)
+         root.SetAttribute("dockstate", System.Convert.ToBase64String(oMemoryStream.ToArray))
+      End Using
+
+   End Sub
+   Private Sub btnWorkspacesManage_Click(sender As Object, e As EventArgs) Handles btnWorkspacesManage.Click
+
+      pWorkspacesManage()
+
+   End Sub
+#End Region
+
+#Region "Export ---------------------------------------------------------------------------------"
+   Private Sub mnuFileExport_DropDownOpening(sender As Object, e As EventArgs) Handles mnuFileExport.DropDownOpening
+
+      ' 3D export stays disabled until the 3D viewer has drawn at least once.
+      mnuFileExport3D.Enabled = oHolos.RedrawCount > 0
+
+      Dim oGPSBaseEntity As cTrigPoint = oSurvey.TrigPoints.GetGPSBaseReferencePoint()
+      ' Track export needs GPS enabled, a GPS base reference point, and Not Coordinate(False) on
+      ' that point. AndAlso skips the Coordinate call when there is no base point.
+      mnuFileExportTrack.Enabled = oSurvey.Properties.GPS.Enabled AndAlso oGPSBaseEntity IsNot Nothing AndAlso Not oGPSBaseEntity.Coordinate(False)
+
+   End Sub
+   Private Sub btnExport_DropDownOpening(sender As Object, e As EventArgs)
+
+      btnExport3D.Enabled = oHolos.RedrawCount > 0
+
+      Dim oGPSBaseEntity As cTrigPoint = oSurvey.TrigPoints.GetGPSBaseReferencePoint()
+      btnExportTrack.Enabled = oSurvey.Properties.GPS.Enabled AndAlso oGPSBaseEntity IsNot Nothing AndAlso Not oGPSBaseEntity.Coordinate(False)
+
+   End Sub
+#End Region
+
+#Region "Filters --------------------------------------------------------------------------------"
+   Private Sub chkLayerWhiteboard_CheckedChanged(sender As Object, e As EventArgs) Handles chkLayerWhiteboard.CheckedChanged
+
+      ' While this flag is set, changes to the filter controls leave the design tools untouched.
+      If Not Me.bDisableFilterItemEvent Then
+
+         pGetCurrentDesignTools.FilterWhiteBoard = chkLayerWhiteboard.Checked
+         pMapInvalidate()
+
+      End If
+
+   End Sub
+   Private Sub chkLayerInvertFilter_Click(sender As Object, e As EventArgs) Handles chkLayerInvertFilter.Click
+
+      If Not Me.bDisableFilterItemEvent Then
+
+         ' The toggle reads the current state from the design tools, not from the control.
+         ' FilterApply must run after the flip and before the redraw so the map shows the inverted
+         ' filter.
+         pGetCurrentDesignTools.Filter.Reversed = Not pGetCurrentDesignTools.Filter.Reversed
+         pGetCurrentDesignTools.FilterApply(True)
+         pMapInvalidate()
+
+      End If
+
+   End Sub
+   Private Sub btnFilterWhiteboard_Click(sender As Object, e As EventArgs) Handles btnFilterWhiteboard.Click
+
+      If Not Me.bDisableFilterItemEvent Then
+
+         ' Toggles from the design tools' current value, so the button and chkLayerWhiteboard stay
+         ' consistent whichever one was used.
+         pGetCurrentDesignTools.FilterWhiteBoard = Not pGetCurrentDesignTools.FilterWhiteBoard
+         pMapInvalidate()
+
+      End If
+
+   End Sub
+   Private Sub btnFilterInvertFilter_Click(sender As Object, e As EventArgs) Handles btnFilterInvertFilter.Click
+
+      If Not Me.bDisableFilterItemEvent Then
+
+         pGetCurrentDesignTools.Filter.Reversed = Not pGetCurrentDesignTools.Filter.Reversed
+         pGetCurrentDesignTools.FilterApply(True)
+         pMapInvalidate()
+
+      End If
+
+   End Sub
+#End Region
+
+#Region "Import helper -------------------------------------------------------------------------"
+   Private oGalleryIndex As Dictionary(Of cSurvey.Design.Items.cIItemSign.SignEnum, String)
+   Private Sub oSurvey_OnGetDefaultSignFromGallery(ByVal Sender As cSurvey.cSurvey, ByVal Args As cSurvey.cSurvey.OnGetDefaultSignFromGalleryEventArgs) Handles oSurvey.OnGetDefaultSignFromGallery
+
+      ' The sign index is built once, on the first request, from the Sign category of the clipart
+      ' galleries. Later requests reuse it.
+      If oGalleryIndex Is Nothing Then
+         oDockClipart.LoadGalleries()
+         Dim oGalleryItems As List(Of Object) = oDockClipart.GetGalleryItems(oDockClipart.GalleryIndexByCategory(Design.Items.cIItem.cItemCategoryEnum.Sign))
+         oGalleryIndex = cSurveyPC.cSurvey.cSingsImportHelper.CreateIndex(oGalleryItems)
+      End If
+
+      ' Signs with no gallery entry leave Args unchanged.
+      If oGalleryIndex.ContainsKey(Args.Sign) Then
+         Me.sFilename = oGalleryIndex.Item(Args.Sign)
+
+         If Me.sFilename.StartsWith("file://") Then
+            Args.Filename = Me.sFilename.Substring(7)
+            Args.DataFormat = Design.Items.cIItemClipartBase.cClipartDataFormatEnum.SVGFile
+         ElseIf Me.sFilename.StartsWith("id://") Then
+            Args.Filename = Me.sFilename.Substring(5)
+            Args.DataFormat = Design.Items.cIItemClipartBase.cClipartDataFormatEnum.SVGResource
+         End If
+
+      End If
+
+   End Sub
+#End Region
+
+#Region "Table sign update ---------------------------------------------------------------------"
+   Private Sub cboPropSignFlip_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropSignFlip.SelectedIndexChanged
+
+      If Not bDisabledObjectPropertyEvent Then
+
+         Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+         ' Precondition: the current item is a sign. The cast fails otherwise.
+         Dim oItem As cSurvey.Design.Items.cIItemSign = oDesignTools.CurrentItem
+         ' The combo's item order must match the SignFlip values, because the index is assigned
+         ' directly.
+         oItem.SignFlip = cboPropSignFlip.SelectedIndex
+         ' The snapshot is taken after the change, so undo records the new flip.
+         oDesignTools.TakeUndoSnapshot()
+
+         pMapInvalidate()
+
+      End If
+
+   End Sub
+#End Region
+
+#Region "Templates -----------------------------------------------------------------------------"
+   Private sTemplatesPath As String
+   Private oTemplates As List(Of cTemplateEntry)
+   Private Sub mnuFileSaveAsTemplate_Click(sender As Object, e As EventArgs) Handles mnuFileSaveAsTemplate.Click
+
+      Using oForm As New frmTemplates(sTemplatesPath, oTemplates, True)
+
+         If oForm.ShowDialog = Windows.Forms.DialogResult.OK Then
+
+            'Save template...
+            Dim sFilename As String = Path.Combine(sTemplatesPath, oForm.txtName.Text) & ".csz"
+            ' KeepCurrentFilename means saving a template does not change the file the open survey
+            ' is associated with.
+            pSurveySave(sFilename, True, cSurvey.cSurvey.SaveOptionsEnum.SaveForTemplate Or cSurvey.cSurvey.SaveOptionsEnum.KeepCurrentFilename Or cSurvey.cSurvey.SaveOptionsEnum.ShowResultPanel)
+
+         End If
+         ' The template list is re-read whatever the dialog result was.
+         pTemplatesEnumerate()
+
+      End Using
+
+   End Sub
+   Private Sub mnuFileManageTemplates_Click(sender As Object, e As EventArgs) Handles mnuFileManageTemplates.Click
+
+      Using oForm As New frmTemplates(sTemplatesPath, oTemplates, False)
+         oForm.ShowDialog()
+         pTemplatesEnumerate()
+      End Using
+
+   End Sub
+#End Region
+
+#Region "Table image update --------------------------------------------------------------------"
+   Private Sub txtPropImageRotateAngle_ValueChanged(sender As Object, e As EventArgs) Handles txtPropImageRotateAngle.ValueChanged
+
+      If Not bDisabledObjectPropertyEvent Then
+
+         Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+         ' Precondition: the current item is an image. The cast fails otherwise.
+         Dim oItem As cSurvey.Design.Items.cIItemImage = oDesignTools.CurrentItem
+         oItem.RotateBy = txtPropImageRotateAngle.Value
+         oDesignTools.TakeUndoSnapshot()
+         ' The property panel is reloaded from the item after the rotation and the undo snapshot,
+         ' and before the redraw.
+         pObjectPropertyLoad()
+         pMapInvalidate()
+
+      End If
+
+   End Sub
+   Private Sub oDockLS_OnFilenameRequest(sender As Object, e As frmLinkedSurveys.cFilenameRequestEventArgs) Handles oDockLS.OnFilenameRequest
+
+      e.Filename = sFilename
+
+   End Sub
+#End Region
+
+   Private Sub frmMain_ImeModeChanged(sender As Object, e As EventArgs)
+
+   End Sub
+
+#Region " Windows Form Designer generated code "
+
+   <System.Diagnostics.DebuggerNonUserCode()>
+   Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+      Try
+         If disposing Then
+            If Not (components Is Nothing) Then
+               components.Dispose()
+            End If
+
+            ' These brushes, pens and cursors are owned by the form and released only on an
+            ' explicit dispose. Each may still be Nothing if it was never created.
+            If Not oMultiSelBrush1 Is Nothing Then oMultiSelBrush1.Dispose()
+            If Not oMultiSelBrush2 Is Nothing Then oMultiSelBrush2.Dispose()
+            If Not oMultiSelBrush3 Is Nothing Then oMultiSelBrush3.Dispose()
+            If Not oMultiSelPen1 Is Nothing Then oMultiSelPen1.Dispose()
+            If Not oMultiSelPen2 Is Nothing Then oMultiSelPen2.Dispose()
+            If Not oMultiSelPen3 Is Nothing Then oMultiSelPen3.Dispose()
+
+            If Not oOpenHandCursor Is Nothing Then oOpenHandCursor.Dispose()
+            If Not oClosedHandCursor Is Nothing Then oClosedHandCursor.Dispose()
+         End If
+      Finally
+         ' The Finally block makes sure the base form is disposed even if releasing one of the
+         ' resources above throws.
+         MyBase.Dispose(disposing)
+      End Try
+   End Sub
+
+   'Required by the Windows Form Designer
+   Private components As System.ComponentModel.IContainer
+   Friend WithEvents mnuFileExportTrack As ToolStripMenuItem
+   Friend WithEvents btnExportTrack As ToolStripMenuItem
+   Friend WithEvents mnuFileExport3D As ToolStripMenuItem
+   Friend WithEvents btnExport3D As ToolStripMenuItem
+#End Region
+
+End Class
+End Namespace
