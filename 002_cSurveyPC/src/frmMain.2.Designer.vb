@@ -54,5 +54,17 @@ Partial Class frmMain
     Friend WithEvents cboPropSignSize As ComboBox
     Friend WithEvents lblPropSignSize As Label
     Friend WithEvents pnlPropTextFont As Panel
+    Friend WithEvents tsMain As ToolStripContainer
+    Friend WithEvents tbMain As ToolStrip
+    Friend WithEvents tbLayers As ToolStrip
+    Friend WithEvents tbDesign As ToolStrip
+    Friend WithEvents picMap As System.Windows.Forms.PictureBox
+    Friend WithEvents tbPens As ToolStrip
+    Friend WithEvents tbView As ToolStrip
+    Friend WithEvents btnScrollMode As ToolStripButton
+    Friend WithEvents btnMultiSelMode1 As ToolStripButton
+    Friend WithEvents btnMultiSelMode2 As ToolStripButton
+    Friend WithEvents btnAltMode As ToolStripButton
+    Friend WithEvents tbWorkspaces As ToolStrip
 End Class
 End Namespace

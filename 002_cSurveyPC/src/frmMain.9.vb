@@ -334,10 +334,6 @@ Partial Public Class frmMain
 
    'Required by the Windows Form Designer
    Private components As System.ComponentModel.IContainer
-   Friend WithEvents mnuFileExportTrack As ToolStripMenuItem
-   Friend WithEvents btnExportTrack As ToolStripMenuItem
-   Friend WithEvents mnuFileExport3D As ToolStripMenuItem
-   Friend WithEvents btnExport3D As ToolStripMenuItem
 #End Region
 
 End Class

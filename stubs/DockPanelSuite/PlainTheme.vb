@@ -1,0 +1,35 @@
+' Stands in for DockPanelSuite's theme packages (VS2005/VS2012/VS2015 themes), which NuGet does not serve here.
+' DockPanelSuite 3.1.1 will not show content while DockPanel.Theme is the library's own placeholder theme
+' ("DockPanel.Theme must be set"), so this theme takes that placeholder's factories (read from a new DockPanel's
+' Theme) under a theme of its own. Those library parts draw no pane tabs and no pane captions.
+' Use: oDockPanel.Theme = New WeifenLuo.WinFormsUI.Docking.PlainTheme (before any content is shown).
+Namespace WeifenLuo.WinFormsUI.Docking
+
+  Public Class PlainTheme
+    Inherits ThemeBase
+
+    Public Sub New()
+      MyBase.New()
+      Using oPanel As New DockPanel
+        Dim oDefault As DockPanelExtender = oPanel.Theme.Extender
+        With Extender
+          .DockPaneFactory = oDefault.DockPaneFactory
+          .DockPaneSplitterControlFactory = oDefault.DockPaneSplitterControlFactory
+          .WindowSplitterControlFactory = oDefault.WindowSplitterControlFactory
+          .FloatWindowFactory = oDefault.FloatWindowFactory
+          .DockWindowFactory = oDefault.DockWindowFactory
+          .DockPaneCaptionFactory = oDefault.DockPaneCaptionFactory
+          .DockPaneStripFactory = oDefault.DockPaneStripFactory
+          .AutoHideStripFactory = oDefault.AutoHideStripFactory
+          .AutoHideWindowFactory = oDefault.AutoHideWindowFactory
+          .PaneIndicatorFactory = oDefault.PaneIndicatorFactory
+          .PanelIndicatorFactory = oDefault.PanelIndicatorFactory
+          .DockOutlineFactory = oDefault.DockOutlineFactory
+          .DockIndicatorFactory = oDefault.DockIndicatorFactory
+        End With
+      End Using
+    End Sub
+
+  End Class
+
+End Namespace
