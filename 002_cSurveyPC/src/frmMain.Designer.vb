@@ -868,6 +868,7 @@ Partial Class frmMain
         tbWorkspaces.Items.AddRange({btnWorkspaceSep1, btnWorkspacesManage, btnWorkspaceSep2})
         For Each oToolbar As ToolStrip In {tbMain, tbView, tbLayers, tbDesign, tbPens, tbWorkspaces}
             oToolbar.Dock = DockStyle.None
+            oToolbar.Width = oToolbar.PreferredSize.Width
             tsMain.TopToolStripPanel.Controls.Add(oToolbar)
         Next
         For Each oItem As ToolStripItem In tbMain.Items
