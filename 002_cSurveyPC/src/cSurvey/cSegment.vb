@@ -1,0 +1,4 @@
+Namespace cSurveyPC.cSurvey
+    Public Class cSegment
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace cSurveyPC.cSurvey
+    Public Class cSurvey
+    End Class
+End Namespace
