@@ -1,10 +1,83 @@
 Namespace cSurveyPC.cSurvey
+    ''' <summary>
+    ''' A station, with the position the calculation gave it.
+    ''' </summary>
     Public Class cTrigPoint
-        Public Property Name As String
+        Private sName As String
+        Private bCalculated As Boolean
+        Private dEast As Double
+        Private dNorth As Double
+        Private dElevation As Double
+        Private dExtended As Double
+
+        Friend Sub New(Name As String)
+            sName = Name
+        End Sub
+
+        Public ReadOnly Property Name As String
+            Get
+                Return sName
+            End Get
+        End Property
+
+        ' An internal station, which gets no design item (the calculation makes none).
+        Public ReadOnly Property IsSystem As Boolean
+
+        ' True when the station has no coordinate: with Calculated, no calculated position; without,
+        ' no GPS coordinate of its own (none can be given to a station yet).
+        Public Function Coordinate(Calculated As Boolean) As Boolean
+            Return Not (Calculated AndAlso bCalculated)
+        End Function
+
+        Friend ReadOnly Property IsCalculated As Boolean
+            Get
+                Return bCalculated
+            End Get
+        End Property
+
+        Friend ReadOnly Property East As Double
+            Get
+                Return dEast
+            End Get
+        End Property
+
+        Friend ReadOnly Property North As Double
+            Get
+                Return dNorth
+            End Get
+        End Property
+
+        Friend ReadOnly Property Elevation As Double
+            Get
+                Return dElevation
+            End Get
+        End Property
+
+        ' The horizontal distance along the extended profile.
+        Friend ReadOnly Property Extended As Double
+            Get
+                Return dExtended
+            End Get
+        End Property
+
+        Friend Sub SetPosition(East As Double, North As Double, Elevation As Double, Extended As Double)
+            dEast = East
+            dNorth = North
+            dElevation = Elevation
+            dExtended = Extended
+            bCalculated = True
+        End Sub
 
         ' Design coordinates (X right, Y down, metres) of the station in a plan or profile.
         Public Function GetPoint(Type As Design.cIDesign.cDesignTypeEnum) As PointF
-            Return PointF.Empty
+            Select Case Type
+                Case Design.cIDesign.cDesignTypeEnum.Plan
+                    Return New PointF(dEast, -dNorth)
+                Case Design.cIDesign.cDesignTypeEnum.Profile
+                    Return New PointF(dExtended, -dElevation)
+                Case Else
+                    Return PointF.Empty
+            End Select
         End Function
     End Class
 End Namespace
