@@ -12,12 +12,6 @@ Namespace cSurveyPC.cSurvey
             oSurvey = Survey
         End Sub
 
-        Public ReadOnly Property Survey As cSurvey
-            Get
-                Return oSurvey
-            End Get
-        End Property
-
         Public Sub Append(Segment As cSegment)
             oItems.Add(Segment)
         End Sub
