@@ -1,7 +1,8 @@
 ' Stands in for DockPanelSuite's theme packages (VS2005/VS2012/VS2015 themes), which NuGet does not serve here.
 ' DockPanelSuite 3.1.1 will not show content while DockPanel.Theme is the library's own placeholder theme
 ' ("DockPanel.Theme must be set"), so this theme takes that placeholder's factories (read from a new DockPanel's
-' Theme) under a theme of its own. Those library parts draw no pane tabs and no pane captions.
+' Theme) under a theme of its own; those draw no pane tabs and no pane captions, so the plain tab strip and
+' caption (PlainDockPaneStrip, PlainDockPaneCaption) take their place.
 ' Use: oDockPanel.Theme = New WeifenLuo.WinFormsUI.Docking.PlainTheme (before any content is shown).
 Namespace WeifenLuo.WinFormsUI.Docking
 
@@ -18,8 +19,8 @@ Namespace WeifenLuo.WinFormsUI.Docking
           .WindowSplitterControlFactory = oDefault.WindowSplitterControlFactory
           .FloatWindowFactory = oDefault.FloatWindowFactory
           .DockWindowFactory = oDefault.DockWindowFactory
-          .DockPaneCaptionFactory = oDefault.DockPaneCaptionFactory
-          .DockPaneStripFactory = oDefault.DockPaneStripFactory
+          .DockPaneCaptionFactory = New PlainDockPaneCaption.Factory
+          .DockPaneStripFactory = New PlainDockPaneStrip.Factory
           .AutoHideStripFactory = oDefault.AutoHideStripFactory
           .AutoHideWindowFactory = oDefault.AutoHideWindowFactory
           .PaneIndicatorFactory = oDefault.PaneIndicatorFactory
