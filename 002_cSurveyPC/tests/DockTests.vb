@@ -25,6 +25,9 @@ Namespace cSurveyPC.Tests
                 oData.Pane.ActiveContent = oData
                 Application.DoEvents()
                 Assert.Same(oData, oData.Pane.ActiveContent)
+                ' The right pane has a caption and nothing lies over it.
+                Assert.True(oLayers.Pane.Controls.OfType(Of DockPaneCaptionBase).Single.Height > 0)
+                Assert.Same(oLayers.Pane.Parent, oPanel.GetChildAtPoint(oPanel.PointToClient(oLayers.Pane.PointToScreen(New Point(10, 10)))))
 
                 ' A left click on the second tab, through the strip's mouse-down path (it hit-tests the mouse position).
                 Dim oStrip As DockPaneStripBase = oData.Pane.TabStripControl

@@ -21,7 +21,7 @@ Namespace WeifenLuo.WinFormsUI.Docking
           .DockWindowFactory = oDefault.DockWindowFactory
           .DockPaneCaptionFactory = New PlainDockPaneCaption.Factory
           .DockPaneStripFactory = New PlainDockPaneStrip.Factory
-          .AutoHideStripFactory = oDefault.AutoHideStripFactory
+          .AutoHideStripFactory = New cAutoHideStripFactory(oDefault.AutoHideStripFactory)
           .AutoHideWindowFactory = oDefault.AutoHideWindowFactory
           .PaneIndicatorFactory = oDefault.PaneIndicatorFactory
           .PanelIndicatorFactory = oDefault.PanelIndicatorFactory
@@ -30,6 +30,28 @@ Namespace WeifenLuo.WinFormsUI.Docking
         End With
       End Using
     End Sub
+
+    ' The library lays its auto-hide strip over the whole panel and clips it with a Region, which Mono does not
+    ' apply to child controls: there it hides the side panes. Kept behind the dock windows, the strip still
+    ' shows in the panel's padding, where its tabs go.
+    Private Class cAutoHideStripFactory
+      Implements DockPanelExtender.IAutoHideStripFactory
+
+      Private ReadOnly oDefault As DockPanelExtender.IAutoHideStripFactory
+
+      Public Sub New(DefaultFactory As DockPanelExtender.IAutoHideStripFactory)
+        oDefault = DefaultFactory
+      End Sub
+
+      Public Function CreateAutoHideStrip(Panel As DockPanel) As AutoHideStripBase Implements DockPanelExtender.IAutoHideStripFactory.CreateAutoHideStrip
+        Dim oStrip As AutoHideStripBase = oDefault.CreateAutoHideStrip(Panel)
+        AddHandler Panel.Layout, Sub()
+                                   Dim iIndex As Integer = Panel.Controls.GetChildIndex(oStrip, False)
+                                   If iIndex >= 0 AndAlso iIndex < Panel.Controls.Count - 1 Then oStrip.SendToBack()
+                                 End Sub
+        Return oStrip
+      End Function
+    End Class
 
   End Class
 
