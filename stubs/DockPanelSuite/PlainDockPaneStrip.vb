@@ -63,7 +63,8 @@ Namespace WeifenLuo.WinFormsUI.Docking
     End Function
 
     Protected Overrides Function GetTabBounds(Tab As Tab) As Rectangle
-      Return pTabRectangle(Tabs.IndexOf(Tab))
+      Dim iIndex As Integer = Tabs.IndexOf(Tab)
+      Return If(iIndex < 0, Rectangle.Empty, pTabRectangle(iIndex))
     End Function
 
     ' Drag outline (screen coordinates): the pane with the tab.
