@@ -33,6 +33,18 @@ Namespace cSurveyPC.cSurvey
             Return oSegment
         End Function
 
+        Friend Sub Insert(Index As Integer, Segment As cSegment)
+            oItems.Insert(Index, Segment)
+        End Sub
+
+        Friend Sub Remove(Segment As cSegment)
+            oItems.Remove(Segment)
+        End Sub
+
+        Friend Sub SetItems(Items As IEnumerable(Of cSegment))
+            oItems = Items.ToList
+        End Sub
+
         ' The shots of one cave and branch ("" = the shots with no branch).
         Public Function GetCaveSegments(Cave As String, Branch As String) As cSegmentCollection
             Dim oSegments As New cSegmentCollection(oSurvey)
