@@ -22,6 +22,7 @@ Namespace cSurveyPC.cSurvey.Design
         Private oPen As cPen
         Private oBrush As cBrush
         Private oBindedSegments As New List(Of cSegment)
+        Private bDeleted As Boolean
 
         Public Property Name As String = ""
         Public Property Locked As Boolean
@@ -96,10 +97,13 @@ Namespace cSurveyPC.cSurvey.Design
         End Property
 
         ' Removed from its layer.
-        Public ReadOnly Property Deleted As Boolean
+        Public Property Deleted As Boolean
             Get
-                Return oLayer Is Nothing OrElse Not oLayer.Items.Contains(Me)
+                Return bDeleted
             End Get
+            Friend Set(value As Boolean)
+                bDeleted = value
+            End Set
         End Property
 
 #Region "What the item allows"

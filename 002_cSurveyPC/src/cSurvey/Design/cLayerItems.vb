@@ -42,10 +42,11 @@ Namespace cSurveyPC.cSurvey.Design
             oItems.Remove(Item)
             oItems.Insert(Math.Min(Index, oItems.Count), Item)
             Item.Layer = oLayer
+            Item.Deleted = False
         End Sub
 
         Public Sub Remove(Item As cItem)
-            oItems.Remove(Item)
+            If oItems.Remove(Item) Then Item.Deleted = True
         End Sub
 
         Public Sub Clear()
