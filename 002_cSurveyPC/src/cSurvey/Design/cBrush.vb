@@ -111,9 +111,7 @@ Namespace cSurveyPC.cSurvey.Design
         Public Sub Paint(Graphics As Graphics, Area As Drawing2D.GraphicsPath)
             If iType = BrushTypeEnum.None Then Exit Sub
             If HatchType <> HatchTypeEnum.None Then
-                Using oBrush As New Drawing2D.HatchBrush(pHatchStyle, Color, Color.Transparent)
-                    Graphics.FillPath(oBrush, Area)
-                End Using
+                pPaintHatch(Graphics, Area)
             ElseIf PatternType = PatternTypeEnum.None Then
                 Using oBrush As New SolidBrush(Color)
                     Graphics.FillPath(oBrush, Area)
@@ -122,18 +120,33 @@ Namespace cSurveyPC.cSurvey.Design
             If PatternType <> PatternTypeEnum.None Then pPaintPattern(Graphics, Area)
         End Sub
 
-        Private ReadOnly Property pHatchStyle As Drawing2D.HatchStyle
-            Get
-                Select Case HatchType
-                    Case HatchTypeEnum.Horizontal : Return Drawing2D.HatchStyle.Horizontal
-                    Case HatchTypeEnum.Vertical : Return Drawing2D.HatchStyle.Vertical
-                    Case HatchTypeEnum.Cross : Return Drawing2D.HatchStyle.Cross
-                    Case HatchTypeEnum.ForwardDiagonal : Return Drawing2D.HatchStyle.ForwardDiagonal
-                    Case HatchTypeEnum.BackwardDiagonal : Return Drawing2D.HatchStyle.BackwardDiagonal
-                    Case Else : Return Drawing2D.HatchStyle.DiagonalCross
-                End Select
-            End Get
-        End Property
+        ' Hatch lines 25 cm apart, at the angles of HatchType.
+        Private Sub pPaintHatch(Graphics As Graphics, Area As Drawing2D.GraphicsPath)
+            Dim oAngles As Integer()
+            Select Case HatchType
+                Case HatchTypeEnum.Horizontal : oAngles = {0}
+                Case HatchTypeEnum.Vertical : oAngles = {90}
+                Case HatchTypeEnum.Cross : oAngles = {0, 90}
+                Case HatchTypeEnum.ForwardDiagonal : oAngles = {45}
+                Case HatchTypeEnum.BackwardDiagonal : oAngles = {135}
+                Case Else : oAngles = {45, 135}
+            End Select
+            Dim sSpacing As Single = 0.25
+            Dim oBounds As RectangleF = Area.GetBounds
+            Dim cx As Single = oBounds.Left + oBounds.Width / 2, cy As Single = oBounds.Top + oBounds.Height / 2
+            Dim r As Single = CSng(Math.Sqrt(oBounds.Width ^ 2 + oBounds.Height ^ 2) / 2)
+            Dim oState As Drawing2D.GraphicsState = Graphics.Save
+            Graphics.SetClip(Area, Drawing2D.CombineMode.Intersect)
+            Using oPen As New Pen(Color, Math.Max(sSpacing / 8, LocalLineWidth))
+                For Each iAngle As Integer In oAngles
+                    Dim tx As Single = CSng(Math.Cos(iAngle * Math.PI / 180)), ty As Single = CSng(Math.Sin(iAngle * Math.PI / 180))
+                    For d As Single = -r To r Step sSpacing
+                        Graphics.DrawLine(oPen, cx - ty * d - tx * r, cy + tx * d - ty * r, cx - ty * d + tx * r, cy + tx * d + ty * r)
+                    Next
+                Next
+            End Using
+            Graphics.Restore(oState)
+        End Sub
 
         Private Sub pPaintPattern(Graphics As Graphics, Area As Drawing2D.GraphicsPath)
             Dim oBounds As RectangleF = Area.GetBounds
