@@ -200,15 +200,16 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
-        Public Sub BindingAnswersForTheDesign()
-            Dim oItem As cItem = pLine(0, 0, 1, 1)
-            Dim oSegment As New cSegment
-            Assert.False(oDesign.IsBinded(oSegment))
+        Public Sub BindingMakesTheShotBoundAndLocked()
+            Dim oSegment As cSegment = oSurvey.Segments.Append()
+            Dim oItem As cItem = CType(oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Borders), cLayerBorders).CreateBorder("", "")
+            Assert.False(oSegment.IsBinded)
             oItem.BindedSegments.Add(oSegment)
-            Assert.True(oDesign.IsBinded(oSegment))
-            Assert.False(oDesign.IsLocked(oSegment))
+            Assert.True(oSegment.IsPlanBinded)
+            Assert.False(oSegment.IsProfileBinded)
+            Assert.False(oSegment.GetLocked)
             oItem.SegmentsLocked = True
-            Assert.True(oDesign.IsLocked(oSegment))
+            Assert.True(oSegment.GetLocked)
         End Sub
     End Class
 End Namespace
