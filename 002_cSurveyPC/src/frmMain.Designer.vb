@@ -951,6 +951,18 @@ Partial Class frmMain
         pPlace(pnlDesignSurface, chkDesignSnapToGrid, lblDesignSnapToGrid0, txtDesignSnapToGrid, lblDesignSnapToGridUM, txtDesignLeft, txtDesignTop, txtDesignRotate, cmdDesignRotateRightByDegree, chkDesignRotateCenterOnOrigin, txtDesignScaleWidth, txtDesignScaleHeight)
         pPlace(pnl3dPlotModel, lbl3dPlotModelMode, cbo3dPlotModelMode, lbl3dPlotModelColoringMode, cbo3dPlotModelColoringMode, chk3dModelColorGray)
         pPlace(pnl3DPlot, chk3DPlotShowModel, pnl3dPlotModel)
+        ' Combos whose index is stored as an enum list that enum's values in order.
+        pFillEnum(cboPropPenStyle, GetType(cSurvey.Design.cPen.PenStylesEnum))
+        pFillEnum(cboPropPenDecoration, GetType(cSurvey.Design.cPen.DecorationStylesEnum))
+        pFillEnum(cboPropPenDecorationAlignment, GetType(cSurvey.Design.cPen.DecorationAlignmentEnum))
+        pFillEnum(cboPropBrushHatch, GetType(cSurvey.Design.cBrush.HatchTypeEnum))
+        pFillEnum(cboPropBrushPatternType, GetType(cSurvey.Design.cBrush.PatternTypeEnum))
+        pFillEnum(cboPropBrushPatternPen, GetType(cSurvey.Design.cPen.PenStylesEnum))
+        pFillEnum(cboPropBrushClipartAngleMode, GetType(cSurvey.Design.cBrush.ClipartAngleModeEnum))
+        pFillEnum(cboPropImageResizeMode, GetType(cSurvey.Design.Items.cIItemImage.ImageResizeModeEnum))
+        pFillEnum(cboPropSignFlip, GetType(cSurvey.Design.Items.cIItemSign.SignFlipEnum))
+        pFillEnum(cboPropSignSize, GetType(cSurvey.Design.Items.cIItemSign.SignSizeEnum))
+        pFillEnum(cboPropSignRotateMode, GetType(cSurvey.Design.Items.cIItemSign.SignRotateModeEnum))
         lvPropSegmentsBinded.View = View.Details
         lvPropSegmentsBinded.Columns.Add(colPropSegmentsBindedSegment)
         imlPopup.Images.Add("error", My.Resources.[error])
@@ -964,6 +976,11 @@ Partial Class frmMain
         Me.Text = "Survey"
         Me.ResumeLayout(False)
         Me.PerformLayout()
+    End Sub
+
+    Private Shared Sub pFillEnum(Combo As ComboBox, EnumType As Type)
+        Combo.DropDownStyle = ComboBoxStyle.DropDownList
+        Combo.Items.AddRange([Enum].GetNames(EnumType))
     End Sub
 
     ''' <summary>
