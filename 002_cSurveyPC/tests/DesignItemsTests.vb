@@ -200,6 +200,27 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
+        Public Sub RebindTakesTheNearestShotOfEachPointUnlessLocked()
+            Dim oEast As cSegment = oSurvey.Segments.Append()
+            oEast.From = "A" : oEast.To = "B" : oEast.Bearing = 90 : oEast.Distance = 10
+            Dim oSouth As cSegment = oSurvey.Segments.Append()
+            oSouth.From = "B" : oSouth.To = "C" : oSouth.Bearing = 180 : oSouth.Distance = 10
+            oSurvey.Calculate()
+            Dim oItem As cItem = CType(oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Borders), cLayerBorders).CreateBorder("", "")
+            oItem.Points.AddFromPaintPoint(New PointF(2, -1))
+            oItem.Points.AddFromPaintPoint(New PointF(6, 1))
+            oItem.Rebind()
+            Assert.Equal({oEast}, oItem.BindedSegments)
+            oItem.Points.AddFromPaintPoint(New PointF(11, 8))
+            oItem.SegmentsLocked = True
+            oItem.Rebind()
+            Assert.Equal({oEast}, oItem.BindedSegments)
+            oItem.SegmentsLocked = False
+            oItem.Rebind()
+            Assert.Equal({oEast, oSouth}, oItem.BindedSegments)
+        End Sub
+
+        <Fact>
         Public Sub BindingMakesTheShotBoundAndLocked()
             Dim oSegment As cSegment = oSurvey.Segments.Append()
             Dim oItem As cItem = CType(oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Borders), cLayerBorders).CreateBorder("", "")

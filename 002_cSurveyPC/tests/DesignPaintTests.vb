@@ -51,6 +51,29 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
+        Public Sub PlanPaintsTheShotsBetweenTheirStations()
+            For Each oShot As Decimal() In {New Decimal() {90, 5}, New Decimal() {180, 5}}
+                Dim oSegment As cSegment = oSurvey.Segments.Append()
+                oSegment.From = If(oShot(0) = 90, "A", "B")
+                oSegment.To = If(oShot(0) = 90, "B", "C")
+                oSegment.Bearing = oShot(0)
+                oSegment.Distance = oShot(1)
+            Next
+            oSurvey.Calculate()
+            Dim oImage As New Bitmap(200, 200)
+            Using oGraphics As Graphics = Graphics.FromImage(oImage)
+                oGraphics.Clear(Color.White)
+                oGraphics.ScaleTransform(10, 10)
+                oGraphics.TranslateTransform(5, 5)
+                oSurvey.Plan.Paint(oGraphics, oOptions)
+            End Using
+            ' A at (50, 50) px, B 5 m east at (100, 50), C 5 m south of B at (100, 100).
+            Assert.True(pInked(oImage, New Rectangle(70, 47, 10, 7)) > 0)
+            Assert.True(pInked(oImage, New Rectangle(97, 70, 7, 10)) > 0)
+            Assert.Equal(0, pInked(oImage, New Rectangle(60, 60, 30, 30)))
+        End Sub
+
+        <Fact>
         Public Sub PenPropertiesChangeThePainting()
             Dim oItem As cItemFreeHandLine = pLine(2, 10, 18, 10)
             oItem.Pen.Type = cPen.PenTypeEnum.Pen
