@@ -58,7 +58,7 @@ Namespace cSurveyPC.Tests
             Assert.Equal(33.5, oCopy.Brush.ClipartAngle)
             Assert.Equal(New Size(3, 2), oCopy.Brush.ClipartImage.Size)
             Assert.Equal("B1", oCopy.Branch)
-            Assert.Equal("pockettopo", oCopy.DataProperties.GetValue("import_source"))
+            Assert.Equal("pockettopo", oCopy.DataProperties.GetValue("import_source", Nothing))
             Dim oSignCopy As cItemSign = oLoaded.Layers(cLayers.LayerTypeEnum.Signs).Items.OfType(Of cItemSign).Single
             Assert.Equal(cIItemSign.SignEnum.Sump, oSignCopy.Sign)
             Assert.Equal("Cave name", oLoaded.Layers(cLayers.LayerTypeEnum.Signs).Items.OfType(Of cItemText).Single.Font.Name)

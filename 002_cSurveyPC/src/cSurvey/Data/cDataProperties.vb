@@ -36,6 +36,7 @@ Namespace cSurveyPC.cSurvey.Data
         End Sub
 
         Friend Sub LoadFrom(Element As XmlElement)
+            oValues.Clear()
             For Each oValueElement As XmlElement In Element.SelectNodes("value")
                 Dim iTypeCode As TypeCode = [Enum].Parse(GetType(TypeCode), oValueElement.GetAttribute("type"))
                 If iTypeCode = TypeCode.DateTime Then

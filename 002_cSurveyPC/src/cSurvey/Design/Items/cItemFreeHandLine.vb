@@ -8,7 +8,7 @@ Namespace cSurveyPC.cSurvey.Design.Items
         Implements cIItemLine
 
         Private iLineType As cIItemLine.LineTypeEnum = cIItemLine.LineTypeEnum.Splines
-        Private oDataProperties As New cItemDataProperties
+        Private oDataProperties As New Data.cDataProperties
 
         Public Sub New(Survey As cSurvey, Design As cDesign, Layer As cLayer, Optional Category As cIItem.cItemCategoryEnum = cIItem.cItemCategoryEnum.None)
             MyBase.New(Survey, Design, Layer, cIItem.cItemTypeEnum.FreeHandLine, Category)
@@ -23,7 +23,7 @@ Namespace cSurveyPC.cSurvey.Design.Items
             End Set
         End Property
 
-        Public ReadOnly Property DataProperties As cItemDataProperties
+        Public ReadOnly Property DataProperties As Data.cDataProperties
             Get
                 Return oDataProperties
             End Get
