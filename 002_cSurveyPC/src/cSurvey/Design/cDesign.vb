@@ -63,14 +63,19 @@ Namespace cSurveyPC.cSurvey.Design
 
         ' Paints the design in its coordinates (the caller sets Graphics' transform): the shots and
         ' stations, then each layer's items in z-order, then the selection. Items of other caves
-        ' than Cave/Branch follow the options' UnselectedLevelDrawingMode.
-        Public Sub Paint(Graphics As Graphics, Options As cOptions, Optional Cave As String = "", Optional Branch As String = "", Optional SelectedItem As cItem = Nothing, Optional SelectedPoint As cPoint = Nothing)
+        ' than Cave/Branch follow the options' UnselectedLevelDrawingMode. Items that Filter
+        ' rejects are hidden or, on a WhiteBoard, drawn greyed.
+        Public Sub Paint(Graphics As Graphics, Options As cOptions, Optional Cave As String = "", Optional Branch As String = "", Optional SelectedItem As cItem = Nothing, Optional SelectedPoint As cPoint = Nothing, Optional Filter As Func(Of cItem, Boolean) = Nothing, Optional WhiteBoard As Boolean = False)
             Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             If Options.DrawSegments Then oPlot.Paint(Graphics, Options)
             Dim oOptionsDesign As cOptionsDesign = TryCast(Options, cOptionsDesign)
             For Each oLayer As cLayer In oLayers
                 For Each oItem As cItem In oLayer.Items
                     If oItem.HiddenInDesign Then Continue For
+                    If Filter IsNot Nothing AndAlso Not Filter(oItem) Then
+                        If WhiteBoard Then oItem.Paint(Graphics, Options, Color.LightGray)
+                        Continue For
+                    End If
                     If cLayer.IsInCave(oItem, Cave, Branch) OrElse oOptionsDesign Is Nothing Then
                         oItem.Paint(Graphics, Options, Nothing)
                     Else
