@@ -79,13 +79,15 @@ Namespace cSurveyPC.Tests
             Assert.True(oTools.Undo.IsUndoable)
         End Sub
 
-        ' An ended item with no points is not kept; Unselect drops the selection after OnItemEnd.
+        ' An ended item with no points is not kept (and adds no undo step); Unselect drops the
+        ' selection after OnItemEnd.
         <Fact>
         Public Sub ItemWithoutPointsIsNotKept()
             Dim oTools As cEditDesignTools = pTools()
             Dim oNew As New cItemFreeHandLine(oSurvey, oDesign, Nothing) With {.Name = "n"}
             oTools.SelectItem(oNew)
             oTools.EndItem(True)
+            Assert.False(oTools.Undo.IsUndoable)
             Dim oOld As cItemFreeHandLine = pLine("", 0, 0)
             oOld.Name = "o"
             oTools.SelectItem(oOld)
@@ -133,6 +135,7 @@ Namespace cSurveyPC.Tests
             Assert.Equal("10,20 14,20 14,22", pCoords(oPasted))
             Assert.Equal({"wall", "A", Color.Blue.ToArgb.ToString, oItem.Pen.Type.ToString}, {oPasted.Name, oPasted.Cave, oPasted.Pen.Color.ToArgb.ToString, oPasted.Pen.Type.ToString})
             Assert.Same(oPasted, oTools.CurrentItem)
+            Assert.Equal({"layer Borders", "select wall", "select -", "delete wall", "end wall new", "select wall"}, oEvents.ToArray)
         End Sub
 
         <Fact>

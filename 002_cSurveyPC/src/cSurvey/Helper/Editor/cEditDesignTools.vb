@@ -215,7 +215,7 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
         ' an item that is in no layer yet (nor a group) is a new item, in edit until EndItem.
         Public Sub SelectItem(Item As cItem)
             If bIsInCombine Then
-                If Item Is Nothing OrElse Item Is oCurrentItem Then Exit Sub
+                If Item Is Nothing OrElse Item Is oCurrentItem OrElse Not Item.CanBeCombined Then Exit Sub
                 oCurrentItem.Layer.Items.Combine(oCurrentItem, Item)
                 TakeUndoSnapshot()
                 RaiseEvent OnItemCombine(Me, pArgs(oCurrentItem))
@@ -255,12 +255,11 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
             If oItem IsNot Nothing Then
                 If bNew AndAlso oItem.Points.Count > 0 AndAlso Not TypeOf oItem Is cItemTrigpoint AndAlso Not TypeOf oItem Is cItemSegment Then
                     oCurrentLayer.Items.Add(oItem)
-                    TakeUndoSnapshot()
-                ElseIf Not bNew AndAlso oItem.Points.Count = 0 AndAlso oItem.HaveEditablePoints AndAlso oItem.Layer IsNot Nothing AndAlso oItem.Layer.Items.Contains(oItem) Then
+                ElseIf Not bNew AndAlso oItem.Points.Count = 0 AndAlso oItem.HaveEditablePoints AndAlso oItem.Layer IsNot Nothing Then
                     oItem.Layer.Items.Remove(oItem)
-                    TakeUndoSnapshot()
                 End If
             End If
+            TakeUndoSnapshot()
             bIsInEdit = False
             bIsNewItem = False
             bIsInPointEdit = False
@@ -303,7 +302,7 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
             If bIsNewPoint Then oCurrentItem.Points.Add(oCurrentItemPoint)
             bIsNewPoint = False
             bIsInPointEdit = False
-            If Not bIsNewItem Then TakeUndoSnapshot()
+            TakeUndoSnapshot()
             RaiseEvent OnItemPointEnd(Me, pArgs(oCurrentItem, bIsNewItem))
         End Sub
 #End Region
@@ -337,9 +336,12 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
 #End Region
 
 #Region "Clipboard"
+        ' Only items kept in a layer are copied (not the station and shot handles).
         Public Sub CopyItem()
             If oCurrentItem Is Nothing Then Exit Sub
             Dim oItems As IEnumerable(Of cItem) = If(TypeOf oCurrentItem Is cItemItems, DirectCast(oCurrentItem, cItemItems), {oCurrentItem})
+            oItems = oItems.Where(Function(oItem) oItem.Layer IsNot Nothing AndAlso oItem.Layer.Items.Contains(oItem)).ToList
+            If Not oItems.Any Then Exit Sub
             Dim oXml As New XmlDocument
             Dim oRoot As XmlElement = oXml.AppendChild(oXml.CreateElement("design"))
             For Each oItem As cItem In oItems
@@ -357,8 +359,8 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
             DeleteItem()
         End Sub
 
-        ' Adds the items on the clipboard to their layers, with their top-left corner at Location,
-        ' and selects them.
+        ' Adds the items on the clipboard to their layers, with their top-left corner at Location;
+        ' each is announced as a new item ended, then they are selected.
         Public Sub PasteItem(Format As String, Location As PointF, Mode As PasteSpecialEnum)
             If Format = "" Then Format = sDataFormat
             Dim sXml As String = TryCast(Clipboard.GetData(Format), String)
@@ -384,6 +386,9 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
             Dim oBounds As RectangleF = oSelection.GetBounds
             oSelection.MoveBy(Location.X - oBounds.Left, Location.Y - oBounds.Top)
             TakeUndoSnapshot()
+            For Each oItem As cItem In oItems
+                RaiseEvent OnItemEnd(Me, pArgs(oItem, True))
+            Next
             SelectItem(oSelection)
         End Sub
 #End Region

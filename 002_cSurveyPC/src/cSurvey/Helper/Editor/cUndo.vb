@@ -1,7 +1,8 @@
 Namespace cSurveyPC.cSurvey.Helper.Editor
     ''' <summary>
     ''' Undo steps of one editor: each state is an XML string that GetState reads and Restore puts back.
-    ''' The state at creation is the first one; every snapshot adds the state after a change.
+    ''' The state at creation is the first one; every snapshot adds the state after a change
+    ''' (a snapshot of an unchanged state adds no step).
     ''' </summary>
     Public Class cUndo
         Private oGetState As Func(Of String)
@@ -21,7 +22,8 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
         End Property
 
         Public Sub TakeSnapshot()
-            oStates.Push(oGetState())
+            Dim sState As String = oGetState()
+            If sState <> oStates.Peek Then oStates.Push(sState)
         End Sub
 
         ' Drops the last snapshot and restores the state before it.
