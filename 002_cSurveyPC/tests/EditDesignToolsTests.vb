@@ -101,6 +101,22 @@ Namespace cSurveyPC.Tests
             Assert.Equal({"select n new", "edit n new", "end n new", "select -", "layer Borders", "select o", "end o", "select -"}, oEvents.ToArray)
         End Sub
 
+        ' A point not in the item is new until its edit ends, which appends it.
+        <Fact>
+        Public Sub NewPointIsAppendedWhenItsEditEnds()
+            Dim oItem As cItemFreeHandLine = pLine("", 0, 0)
+            Dim oTools As cEditDesignTools = pTools()
+            oTools.SelectItem(oItem)
+            Dim oPoint As New cPoint(2, 3)
+            oTools.EditItemPoint(oPoint)
+            Assert.True(oTools.IsInPointEdit AndAlso oTools.IsNewPoint)
+            oTools.EndItemPoint()
+
+            Assert.False(oTools.IsInPointEdit OrElse oTools.IsNewPoint)
+            Assert.Equal("0,0 2,3", pCoords(oItem))
+            Assert.True(oTools.Undo.IsUndoable)
+        End Sub
+
         <Fact>
         Public Sub UndoAfterAMoveRestoresThePoints()
             pLine("", 0, 0, 4, 0, 4, 2)
