@@ -26,7 +26,7 @@ Partial Public Class frmMain
 
   Private WithEvents oHolos As cHolosViewer
 
-  Private Sub frmMain_KeyDown(sender As Object, e As KeyEventArgs)
+  Private Sub frmMain_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
     Select Case e.KeyCode
       Case Keys.G
         If e.Control Then pDesignSnapToGrid(Not bSnapToGrid)
@@ -136,7 +136,7 @@ Partial Public Class frmMain
     Me.bDisableZoomEvent = bZoomEventDisabled
   End Sub
 
-  Private Sub frmMain_KeyUp(sender As Object, e As KeyEventArgs)
+  Private Sub frmMain_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
     Select Case e.KeyCode
       Case Keys.ControlKey, Keys.Menu, Keys.Shift, Keys.Alt
         If picMap.Focused Then
@@ -181,10 +181,18 @@ Partial Public Class frmMain
   Private WithEvents oDockLS As frmLinkedSurveys
 #End Region
 
+  ' Maps the persist strings of a saved dock layout back to the dock windows.
+  Private Function GetContentFromPersistString(PersistString As String) As IDockContent
+    For Each oContent As DockContent In {oDockData, oDockDesigner, oDockLayers, oDockProperties, oDockConsole, oDockClipart, oDockText, oDockJoinPoints, oDockAV, oDockIV, oDockLS}
+      If oContent.GetType.ToString = PersistString OrElse oContent.Name = PersistString Then Return oContent
+    Next
+    Return Nothing
+  End Function
+
   Private bFirstRun As Boolean
   Dim oCommandLine As cCommandLineParameters
 
-  Private Sub frmMain_Load(sender As Object, e As EventArgs)
+  Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles Me.Load
     pDockStateLoad()
     pToolbarStateLoad()
 

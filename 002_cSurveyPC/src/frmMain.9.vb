@@ -117,6 +117,45 @@ Partial Public Class frmMain
       pWorkspacesManage()
 
    End Sub
+   Private ReadOnly Property sWorkspacesPath As String
+      Get
+         Return Path.Combine(Application.UserAppDataPath, "workspaces")
+      End Get
+   End Property
+   Private Sub pWorkspacesManage()
+
+      Using oForm As New frmManageWorkspaces(sWorkspacesPath)
+         AddHandler oForm.OnGetWorkspaceState, AddressOf frmManagekWorkspaces_OnGetWorkspaceState
+         AddHandler oForm.OnSetWorkspaceState, AddressOf frmManagekWorkspaces_OnSetWorkspaceState
+         oForm.ShowDialog(Me)
+      End Using
+      pWorkspacesMenuAndToolbarUpdate()
+
+   End Sub
+   ''' <summary>
+   ''' Lists the saved workspaces in the View menu and on the workspaces toolbar, each applying its document.
+   ''' </summary>
+   Private Sub pWorkspacesMenuAndToolbarUpdate()
+
+      For Each oItems As ToolStripItemCollection In {mnuViewWorkspacesRestore.Owner.Items, tbWorkspaces.Items}
+         For Each oItem As ToolStripItem In oItems.OfType(Of ToolStripItem).Where(Function(o) TypeOf o.Tag Is String).ToList
+            oItems.Remove(oItem)
+         Next
+      Next
+      If Not Directory.Exists(sWorkspacesPath) Then Exit Sub
+      For Each sFile As String In Directory.GetFiles(sWorkspacesPath, "*.xml").OrderBy(Function(f) f)
+         mnuViewWorkspacesRestore.Owner.Items.Add(New ToolStripMenuItem(Path.GetFileNameWithoutExtension(sFile), Nothing, AddressOf pWorkspaceItem_Click) With {.Tag = sFile})
+         tbWorkspaces.Items.Insert(tbWorkspaces.Items.IndexOf(btnWorkspaceSep2), New ToolStripButton(Path.GetFileNameWithoutExtension(sFile), Nothing, AddressOf pWorkspaceItem_Click) With {.Tag = sFile})
+      Next
+
+   End Sub
+   Private Sub pWorkspaceItem_Click(sender As Object, e As EventArgs)
+
+      Dim oDocument As New System.Xml.XmlDocument
+      oDocument.Load(sender.Tag)
+      pWorkspaceApply(oDocument)
+
+   End Sub
 #End Region
 
 #Region "Export ---------------------------------------------------------------------------------"
@@ -262,6 +301,16 @@ Partial Public Class frmMain
          pTemplatesEnumerate()
 
       End Using
+
+   End Sub
+   Private Sub pTemplatesEnumerate()
+
+      oTemplates = New List(Of cTemplateEntry)
+      If Directory.Exists(sTemplatesPath) Then
+         For Each sFile As String In Directory.GetFiles(sTemplatesPath, "*.csz").OrderBy(Function(f) f)
+            oTemplates.Add(New cTemplateEntry(sFile))
+         Next
+      End If
 
    End Sub
    Private Sub mnuFileManageTemplates_Click(sender As Object, e As EventArgs) Handles mnuFileManageTemplates.Click

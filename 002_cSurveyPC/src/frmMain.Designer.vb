@@ -260,10 +260,6 @@ Partial Class frmMain
     Friend pnlDockData As Panel
     Friend pnlDockLayers As Panel
 
-    Public Sub New(CommandLine As cCommandLineParameters)
-        InitializeComponent()
-    End Sub
-
     Private Sub InitializeComponent()
         Me.btnAltMode = New ToolStripButton("Alternative")
         Me.btnCopy = New ToolStripButton("Copy")

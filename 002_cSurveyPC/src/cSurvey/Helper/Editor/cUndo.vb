@@ -15,6 +15,13 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
             oStates.Push(oGetState())
         End Sub
 
+        ' The states held: the first one and one a snapshot.
+        Public ReadOnly Property Count As Integer
+            Get
+                Return oStates.Count
+            End Get
+        End Property
+
         Public ReadOnly Property IsUndoable As Boolean
             Get
                 Return oStates.Count > 1
