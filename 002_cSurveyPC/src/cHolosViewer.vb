@@ -109,6 +109,7 @@ Namespace cSurveyPC
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             MyBase.OnMouseDown(e)
             oLastMouse = e.Location
+            Focus()
         End Sub
 
         Protected Overrides Sub OnMouseMove(e As MouseEventArgs)

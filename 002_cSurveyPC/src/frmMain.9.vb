@@ -119,7 +119,7 @@ Partial Public Class frmMain
    End Sub
    Private ReadOnly Property sWorkspacesPath As String
       Get
-         Return Path.Combine(Application.UserAppDataPath, "workspaces")
+         Return Path.Combine(Path.GetDirectoryName(Application.UserAppDataPath), "workspaces")
       End Get
    End Property
    Private Sub pWorkspacesManage()
@@ -170,7 +170,7 @@ Partial Public Class frmMain
       mnuFileExportTrack.Enabled = oSurvey.Properties.GPS.Enabled AndAlso oGPSBaseEntity IsNot Nothing AndAlso Not oGPSBaseEntity.Coordinate(False)
 
    End Sub
-   Private Sub btnExport_DropDownOpening(sender As Object, e As EventArgs)
+   Private Sub btnExport_DropDownOpening(sender As Object, e As EventArgs) Handles btnExport.DropDownOpening
 
       btnExport3D.Enabled = oHolos.RedrawCount > 0
 
@@ -245,13 +245,13 @@ Partial Public Class frmMain
 
       ' Signs with no gallery entry leave Args unchanged.
       If oGalleryIndex.ContainsKey(Args.Sign) Then
-         Me.sFilename = oGalleryIndex.Item(Args.Sign)
+         Dim sFilename As String = oGalleryIndex.Item(Args.Sign)
 
-         If Me.sFilename.StartsWith("file://") Then
-            Args.Filename = Me.sFilename.Substring(7)
+         If sFilename.StartsWith("file://") Then
+            Args.Filename = sFilename.Substring(7)
             Args.DataFormat = Design.Items.cIItemClipartBase.cClipartDataFormatEnum.SVGFile
-         ElseIf Me.sFilename.StartsWith("id://") Then
-            Args.Filename = Me.sFilename.Substring(5)
+         ElseIf sFilename.StartsWith("id://") Then
+            Args.Filename = sFilename.Substring(5)
             Args.DataFormat = Design.Items.cIItemClipartBase.cClipartDataFormatEnum.SVGResource
          End If
 

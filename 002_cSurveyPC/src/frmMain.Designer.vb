@@ -259,6 +259,9 @@ Partial Class frmMain
 
     Friend pnlDockData As Panel
     Friend pnlDockLayers As Panel
+    Friend WithEvents btnDesignPlan As ToolStripButton
+    Friend WithEvents btnDesignProfile As ToolStripButton
+    Friend WithEvents btnDesign3D As ToolStripButton
 
     Private Sub InitializeComponent()
         Me.btnAltMode = New ToolStripButton("Alternative")
@@ -857,6 +860,10 @@ Partial Class frmMain
         tbMain.Items.AddRange({btnUndo, ToolStripSeparator12, btnCut, btnCopy, btnPaste, btnDelete, ToolStripMenuItem115, btnProperty, btnViewer, btnExport})
         btnExport.DropDownItems.AddRange({btnExport3D, btnExportTrack})
         tbView.Items.AddRange({btnScrollMode, btnMultiSelMode1, btnMultiSelMode2, btnAltMode})
+        Me.btnDesignPlan = New ToolStripButton("Plan") With {.DisplayStyle = ToolStripItemDisplayStyle.Text}
+        Me.btnDesignProfile = New ToolStripButton("Profile") With {.DisplayStyle = ToolStripItemDisplayStyle.Text}
+        Me.btnDesign3D = New ToolStripButton("3D") With {.DisplayStyle = ToolStripItemDisplayStyle.Text}
+        tbView.Items.AddRange({New ToolStripSeparator, btnDesignPlan, btnDesignProfile, btnDesign3D})
         tbLayers.Items.AddRange({btnLayer_Base, btnLayer_Soil, btnLayer_Water, btnLayer_Rocks, btnLayer_TerrainLevel, btnLayer_Borders, btnLayer_Signs, New ToolStripSeparator, btnFilterWhiteboard, btnFilterInvertFilter})
         tbDesign.Items.AddRange({btnEndEdit, btnPenSmooting, cboPensSmooting})
         cboPensSmooting.Items.AddRange({"0.5", "1", "2", "5"})

@@ -61,7 +61,8 @@ Partial Public Class frmMain
         sZoomDefault = 10
         sZoomRatio = 1
         sPaintZoom = sZoomDefault
-        sTemplatesPath = IO.Path.Combine(Application.UserAppDataPath, "templates")
+        ' Beside, not inside, the folder named after the build's version, so templates outlive an update.
+        sTemplatesPath = IO.Path.Combine(IO.Path.GetDirectoryName(Application.UserAppDataPath), "templates")
         oMousePointer = New cMousePointer(Me)
 
         oVSB = New VScrollBar With {.Dock = DockStyle.Right}
@@ -139,6 +140,7 @@ Partial Public Class frmMain
         pDesignSet(oSurvey.Plan)
         pSurveyCalculate(True)
         pZoomReset()
+        pMapCenter()
         pSurveyCaption()
     End Sub
 
@@ -237,10 +239,18 @@ Partial Public Class frmMain
         Dim b3D As Boolean = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.ThreeDModel
         oHolos.Visible = b3D
         picMap.Visible = Not b3D
+        btnDesignPlan.Checked = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.Plan
+        btnDesignProfile.Checked = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.Profile
+        btnDesign3D.Checked = b3D
         frmU.Undo = pGetCurrentDesignTools.Undo
         pSurveyLoadTreeLayers()
         pObjectPropertyLoad()
         pMapInvalidate()
+    End Sub
+
+    Private Sub btnDesign_Click(sender As Object, e As EventArgs) Handles btnDesignPlan.Click, btnDesignProfile.Click, btnDesign3D.Click
+        pDesignSet(If(sender Is btnDesignProfile, oSurvey.Profile, If(sender Is btnDesign3D, oSurvey.ThreeDModel, oSurvey.Plan)))
+        If sender IsNot btnDesign3D Then pMapCenter()
     End Sub
 
     Private Sub pMapInvalidate()
@@ -257,6 +267,10 @@ Partial Public Class frmMain
         pMapInvalidate()
     End Sub
 
+    Private Sub frmU_OnUndo(Sender As Object, e As EventArgs) Handles frmU.OnUndo
+        pMapInvalidate()
+    End Sub
+
     Private Sub pSurvey3DRedraw(Type As cHolosViewer.InvalidateType)
         oHolos.Invalidate(Type)
     End Sub
@@ -264,6 +278,14 @@ Partial Public Class frmMain
     ' Zoom is in pixels a metre; the map paints at (design + translation) * zoom.
     Private Sub pMapZoom(Zoom As Single)
         sPaintZoom = Zoom * sZoomRatio
+        pMapScrollBarsRefresh()
+        pMapInvalidate()
+    End Sub
+
+    ' Puts the middle of the design in the middle of the map.
+    Private Sub pMapCenter()
+        Dim oBounds As RectangleF = oCurrentDesign.GetBounds(oCurrentOptions)
+        oPaintTranslation = New PointF(picMap.Width / sPaintZoom / 2 - (oBounds.Left + oBounds.Width / 2), picMap.Height / sPaintZoom / 2 - (oBounds.Top + oBounds.Height / 2))
         pMapScrollBarsRefresh()
         pMapInvalidate()
     End Sub
@@ -305,6 +327,11 @@ Partial Public Class frmMain
         Else
             pSurveyDraw(e.Graphics, False)
         End If
+    End Sub
+
+    ' A picture box takes no focus by itself; the keys that act on the map need it.
+    Private Sub picMap_MouseDown(sender As Object, e As MouseEventArgs) Handles picMap.MouseDown
+        picMap.Focus()
     End Sub
 
     Private Sub pMapSetCursor(Ctrl As Boolean, Shift As Boolean, Alt As Boolean, Buttons As MouseButtons)

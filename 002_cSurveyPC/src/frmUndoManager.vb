@@ -41,6 +41,21 @@ Namespace cSurveyPC
             cmdUndo.Enabled = oUndo IsNot Nothing AndAlso oUndo.IsUndoable
         End Sub
 
+        ' Closing hides the window, so the main form can show it again.
+        Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
+            MyBase.OnFormClosing(e)
+            If e.CloseReason = CloseReason.UserClosing Then
+                e.Cancel = True
+                Hide()
+            End If
+        End Sub
+
+        ' The steps are listed afresh each time the window is shown.
+        Protected Overrides Sub OnVisibleChanged(e As EventArgs)
+            MyBase.OnVisibleChanged(e)
+            If Visible Then RefreshSteps()
+        End Sub
+
         Private Sub cmdUndo_Click(sender As Object, e As EventArgs)
             oUndo.Undo()
             RefreshSteps()
