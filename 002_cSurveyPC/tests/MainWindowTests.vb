@@ -66,6 +66,7 @@ Namespace cSurveyPC.Tests
                 Using oForm As frmMain = pShow(sArgument)
                     Assert.Equal(4, CType(pField(oForm, "oSurvey"), cSurvey.cSurvey).Segments.Count)
                     Assert.Contains("Grotta [" & sFilename & "]", oForm.Text)
+                    Assert.Equal(sFilename, GetType(frmMain).GetMethod("pSurveyRecentsLoad", iFlags).Invoke(oForm, Nothing)(0))
                     oForm.Close()
                 End Using
             Next
