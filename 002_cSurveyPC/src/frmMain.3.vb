@@ -42,7 +42,7 @@ Partial Public Class frmMain
         pMapInvalidate()
     End Sub
 
-    Private Sub mnuDesignItem_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub mnuDesignItem_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles mnuDesignItem.Opening
         '  0. leggi stato
         Try
             Dim item As cSurveyPC.cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
@@ -400,7 +400,7 @@ Partial Public Class frmMain
         pObjectPropertyLoad()
     End Sub
 
-    Private Sub cboSessionList_DrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+    Private Sub cboSessionList_DrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles cboSessionList.DrawItem
         Try
             ' An index of -1 means there is no entry to draw, so nothing is painted.
             If e.Index >= 0 Then

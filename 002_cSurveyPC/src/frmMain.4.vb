@@ -442,7 +442,7 @@ Partial Public Class frmMain
     ''' Shifts every item of the design so that the design's left bound lands on the entered value.
     ''' For example, a left bound of 12.5 with 10 entered gives a move of -2.5.
     ''' </summary>
-    Private Sub txtDesignLeft_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs)
+    Private Sub txtDesignLeft_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles txtDesignLeft.PreviewKeyDown
         If e.KeyCode = Keys.Return Then
             If bDisabledObjectPropertyEvent = False Then
                 Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
@@ -453,13 +453,14 @@ Partial Public Class frmMain
                 ' With no items there is nothing to move, and the panel is left unchanged.
                 If oItems.Count > 0 Then
                     oItems.MoveBy(fMove, 0)
+                    oDt.TakeUndoSnapshot()
                     pObjectPropertyLoad()
                     pMapInvalidate()
                 End If
             End If
         End If
     End Sub
-    Private Sub txtDesignTop_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs)
+    Private Sub txtDesignTop_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles txtDesignTop.PreviewKeyDown
         If e.KeyCode = Keys.Return Then
             If bDisabledObjectPropertyEvent = False Then
                 Try
@@ -470,6 +471,7 @@ Partial Public Class frmMain
                     oItems.AddRange(oCurrentDesign.GetAllItems)
                     If oItems.Count > 0 Then
                         oItems.MoveBy(0, fMove)
+                        pGetCurrentDesignTools().TakeUndoSnapshot()
                         pObjectPropertyLoad()
                         pMapInvalidate()
                     End If
@@ -530,10 +532,10 @@ Partial Public Class frmMain
         Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
         If oDt.IsInPointEdit AndAlso oDt.CurrentItemPoint IsNot Nothing Then
             oDt.CurrentItemPoint.MoveBy(0, -fMove)
-            txtPropTop.Text = oDt.CurrentItemPoint.Y
+            txtPropTop.Text = -oDt.CurrentItemPoint.Y
         Else
             oDt.CurrentItem.MoveBy(0, -fMove)
-            txtPropTop.Text = oDt.CurrentItem.Location.Y
+            txtPropTop.Text = -oDt.CurrentItem.Location.Y
         End If
         oDt.TakeUndoSnapshot()
         oDt = Nothing
@@ -549,10 +551,10 @@ Partial Public Class frmMain
         Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
         If oDt.IsInPointEdit AndAlso oDt.CurrentItemPoint IsNot Nothing Then
             oDt.CurrentItemPoint.MoveBy(0, fMove)
-            txtPropTop.Text = oDt.CurrentItemPoint.Y
+            txtPropTop.Text = -oDt.CurrentItemPoint.Y
         Else
             oDt.CurrentItem.MoveBy(0, fMove)
-            txtPropTop.Text = oDt.CurrentItem.Location.Y
+            txtPropTop.Text = -oDt.CurrentItem.Location.Y
         End If
         oDt.TakeUndoSnapshot()
         oDt = Nothing

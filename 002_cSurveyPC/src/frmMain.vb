@@ -349,72 +349,664 @@ Partial Public Class frmMain
 #End Region
 
 #Region "Lists"
+    ' Row n of the grid is oSurvey.Segments(n); filling it raises no change of the shots.
     Private Sub pSurveySegmentsRefresh(Flag As Boolean)
+        Dim bDisabled As Boolean = bDisableSegmentsChangeEvent
+        bDisableSegmentsChangeEvent = True
+        grdSegments.Rows.Clear()
+        For Each oSegment As cSurvey.cSegment In oSurvey.Segments
+            pSegmentRowSet(grdSegments.Rows(grdSegments.Rows.Add()), oSegment)
+        Next
+        bDisableSegmentsChangeEvent = bDisabled
     End Sub
 
+    Private Sub pSegmentRowSet(Row As DataGridViewRow, Segment As cSurvey.cSegment)
+        With Segment
+            Row.Cells(colFrom.Index).Value = .From
+            Row.Cells(colTo.Index).Value = .To
+            Row.Cells(colDist.Index).Value = .Distance
+            Row.Cells(colDirezione.Index).Value = .Bearing
+            Row.Cells(colInclinazione.Index).Value = .Inclination
+            Row.Cells(colSinistra.Index).Value = .Left
+            Row.Cells(colDestra.Index).Value = .Right
+            Row.Cells(colAlto.Index).Value = .Up
+            Row.Cells(colBasso.Index).Value = .Down
+            Row.Cells(colInverted.Index).Value = (.Direction = cSurvey.cSurvey.DirectionEnum.Left)
+            Row.Cells(colExclude.Index).Value = CBool(.DataProperties.GetValue("exclude", False))
+            Row.Cells(colSegmentNote.Index).ToolTipText = .Note
+            Row.Cells(colSegmentSession.Index).Value = If(.Session Is Nothing, "", .Session.Description)
+            Row.Cells(colCaveBranchColor.Index).Value = If(.Branch = "", .Cave, .Cave & " \ " & .Branch)
+        End With
+    End Sub
+
+    Private Function pGridDecimal(Value As Object) As Decimal
+        Dim dValue As Decimal
+        If Decimal.TryParse(CStr(If(Value, "")), Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, dValue) Then Return dValue
+        Decimal.TryParse(CStr(If(Value, "")), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dValue)
+        Return dValue
+    End Function
+
+    ' A typed row goes into its shot (the new-row line appends one) and the survey is recalculated.
+    ' The whole row is read: the grid may report a new row's first cell before it holds the value.
+    Private Sub grdSegments_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles grdSegments.CellValueChanged, grdSegments.RowValidated
+        If bDisableSegmentsChangeEvent OrElse oSurvey Is Nothing OrElse e.RowIndex < 0 OrElse e.RowIndex >= grdSegments.Rows.Count Then Exit Sub
+        Dim oRow As DataGridViewRow = grdSegments.Rows(e.RowIndex)
+        If oRow.IsNewRow OrElse (e.RowIndex >= oSurvey.Segments.Count AndAlso oRow.Cells.Cast(Of DataGridViewCell).All(Function(oCell) oCell.Value Is Nothing)) Then Exit Sub
+        Dim oSegment As cSurvey.cSegment = If(e.RowIndex < oSurvey.Segments.Count, oSurvey.Segments(e.RowIndex), oSurvey.Segments.Append)
+        Dim sBefore As String = pSegmentRowText(oSegment)
+        With oSegment
+            .From = Trim(CStr(If(oRow.Cells(colFrom.Index).Value, "")))
+            .To = Trim(CStr(If(oRow.Cells(colTo.Index).Value, "")))
+            .Distance = pGridDecimal(oRow.Cells(colDist.Index).Value)
+            .Bearing = pGridDecimal(oRow.Cells(colDirezione.Index).Value)
+            .Inclination = pGridDecimal(oRow.Cells(colInclinazione.Index).Value)
+            .Left = pGridDecimal(oRow.Cells(colSinistra.Index).Value)
+            .Right = pGridDecimal(oRow.Cells(colDestra.Index).Value)
+            .Up = pGridDecimal(oRow.Cells(colAlto.Index).Value)
+            .Down = pGridDecimal(oRow.Cells(colBasso.Index).Value)
+            .Direction = If(CBool(If(oRow.Cells(colInverted.Index).Value, False)), cSurvey.cSurvey.DirectionEnum.Left, cSurvey.cSurvey.DirectionEnum.Right)
+            .DataProperties.SetValue("exclude", CBool(If(oRow.Cells(colExclude.Index).Value, False)))
+        End With
+        If pSegmentRowText(oSegment) = sBefore Then Exit Sub
+        oSegment.Save(False, cSurvey.cSegment.SaveOptionsEnum.None)
+        oTools.TakeUndoSnapshot()
+        pSurveyCalculate(False)
+        pSurveyTrigpointsRefresh(False)
+    End Sub
+
+    Private Function pSegmentRowText(Segment As cSurvey.cSegment) As String
+        With Segment
+            Return String.Join(vbTab, .From, .To, .Distance, .Bearing, .Inclination, .Left, .Right, .Up, .Down, .Direction, .DataProperties.GetValue("exclude", False))
+        End With
+    End Function
+
+    ' A check box cell is stored at once, not when the cell is left.
+    Private Sub grdSegments_CurrentCellDirtyStateChanged(sender As Object, e As EventArgs) Handles grdSegments.CurrentCellDirtyStateChanged
+        If TypeOf grdSegments.CurrentCell Is DataGridViewCheckBoxCell AndAlso grdSegments.IsCurrentCellDirty Then grdSegments.CommitEdit(DataGridViewDataErrorContexts.Commit)
+    End Sub
+
+    Private Sub grdSegments_CurrentCellChanged(sender As Object, e As EventArgs) Handles grdSegments.CurrentCellChanged
+        If bDisableSegmentsChangeEvent OrElse oSurvey Is Nothing OrElse grdSegments.CurrentCell Is Nothing Then Exit Sub
+        Dim iRow As Integer = grdSegments.CurrentCell.RowIndex
+        If iRow >= 0 AndAlso iRow < oSurvey.Segments.Count AndAlso oSurvey.Segments(iRow) IsNot oTools.CurrentSegment Then oTools.SelectSegment(oSurvey.Segments(iRow))
+    End Sub
+
+    ' The calculated stations, with their plan and profile coordinates (X east, Y north, Z up).
     Private Sub pSurveyTrigpointsRefresh(Flag As Boolean)
+        Dim oTrigPoints As List(Of cSurvey.cTrigPoint) = oSurvey.TrigPoints.OrderBy(Function(oTrigPoint) oTrigPoint.Name).ToList
+        Dim bDisabled As Boolean = bDisableTrigpointsChangeEvent
+        bDisableTrigpointsChangeEvent = True
+        lvTrigPoints.SetObjects(oTrigPoints)
+        For Each oItem As BrightIdeasSoftware.OLVListItem In lvTrigPoints.Items
+            Dim oTrigPoint As cSurvey.cTrigPoint = oItem.RowObject
+            Dim oConnections As List(Of String) = pTrigpointConnections(oTrigPoint)
+            For Each oColumn As ColumnHeader In lvTrigPoints.Columns
+                Dim sText As String = ""
+                If oColumn Is colTrigpointsStation Then
+                    sText = oTrigPoint.Name
+                ElseIf oColumn Is colTrigpointsX AndAlso oTrigPoint.IsCalculated Then
+                    sText = oTrigPoint.East.ToString("0.00")
+                ElseIf oColumn Is colTrigpointsY AndAlso oTrigPoint.IsCalculated Then
+                    sText = oTrigPoint.North.ToString("0.00")
+                ElseIf oColumn Is colTrigpointsZ AndAlso oTrigPoint.IsCalculated Then
+                    sText = oTrigPoint.Elevation.ToString("0.00")
+                ElseIf oColumn Is colTrigpointsConnections Then
+                    sText = String.Join(", ", oConnections)
+                ElseIf oColumn Is colTrigpointsConnectionsCount Then
+                    sText = oConnections.Count.ToString
+                End If
+                If oColumn.Index = 0 Then oItem.Text = sText Else oItem.SubItems(oColumn.Index).Text = sText
+            Next
+        Next
+        If oTools.CurrentTrigpoint IsNot Nothing Then lvTrigPoints.SelectedObject = oTools.CurrentTrigpoint
+        bDisableTrigpointsChangeEvent = bDisabled
     End Sub
 
+    Private Function pTrigpointConnections(Trigpoint As cSurvey.cTrigPoint) As List(Of String)
+        Dim oConnections As New List(Of String)
+        For Each oSegment As cSurvey.cSegment In oSurvey.Segments
+            If oSegment.From = Trigpoint.Name AndAlso oSegment.To <> "" Then oConnections.Add(oSegment.To)
+            If oSegment.To = Trigpoint.Name AndAlso oSegment.From <> "" Then oConnections.Add(oSegment.From)
+        Next
+        Return oConnections.Distinct.ToList
+    End Function
+
+    Private Sub lvTrigPoints_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lvTrigPoints.SelectedIndexChanged
+        If bDisableTrigpointsChangeEvent OrElse lvTrigPoints.SelectedObject Is Nothing Then Exit Sub
+        If lvTrigPoints.SelectedObject IsNot oTools.CurrentTrigpoint Then oTools.SelectTrigPoint(lvTrigPoints.SelectedObject)
+    End Sub
+
+    ' Sessions are drawn by cboSessionList_DrawItem: date and description on two lines.
     Private Sub pSurveyFillSessionList(Flag As Boolean)
+        cboSessionList.ItemHeight = cboSessionList.Font.Height * 2
+        cboSessionList.Items.Clear()
+        For Each oSession As cSurvey.cSession In oSurvey.Properties.Sessions
+            cboSessionList.Items.Add(oSession)
+        Next
     End Sub
 
     Private Sub pSurveyFillCaveList(Flag As Boolean)
+        cboSegmentCaveList.Items.Clear()
+        cboSegmentCaveList.Items.Add("")
+        For Each oCave As cSurvey.cCaveInfo In oSurvey.Properties.CaveInfos
+            cboSegmentCaveList.Items.Add(oCave.Name)
+        Next
     End Sub
 
+    ' With Layer and Item, adds the new item under its layer; otherwise rebuilds the current design's tree.
     Private Sub pSurveyLoadTreeLayers(Optional Layer As cSurvey.Design.cLayer = Nothing, Optional Item As cSurvey.Design.cItem = Nothing)
+        If Layer IsNot Nothing AndAlso Item IsNot Nothing Then
+            For Each oNode As TreeNode In tvLayers2.Nodes
+                If oNode.Tag Is Layer Then
+                    oNode.Nodes.Add(New TreeNode(pItemCaption(Item)) With {.Tag = Item})
+                    Exit Sub
+                End If
+            Next
+        End If
+        tvLayers2.BeginUpdate()
+        tvLayers2.Nodes.Clear()
+        If oCurrentDesign IsNot Nothing Then
+            For Each oLayer As cSurvey.Design.cLayer In oCurrentDesign.Layers
+                Dim oNode As TreeNode = tvLayers2.Nodes.Add(oLayer.Type.ToString)
+                oNode.Tag = oLayer
+                For Each oItem As cSurvey.Design.cItem In oLayer.Items
+                    oNode.Nodes.Add(New TreeNode(pItemCaption(oItem)) With {.Tag = oItem})
+                Next
+            Next
+        End If
+        tvLayers2.EndUpdate()
+    End Sub
+
+    Private Function pItemCaption(Item As cSurvey.Design.cItem) As String
+        Return If(Item.Name = "", Item.Type.ToString, Item.Name)
+    End Function
+
+    Private Sub tvLayers2_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles tvLayers2.AfterSelect
+        If e.Action = TreeViewAction.Unknown OrElse oCurrentDesign Is Nothing Then Exit Sub
+        If TypeOf e.Node.Tag Is cSurvey.Design.cItem Then
+            pGetCurrentDesignTools.SelectItem(e.Node.Tag)
+        ElseIf TypeOf e.Node.Tag Is cSurvey.Design.cLayer Then
+            pGetCurrentDesignTools.SelectLayer(e.Node.Tag)
+        End If
     End Sub
 
     Private Sub pSurveyLayerSelectAllInCurrentLayer()
+        With pGetCurrentDesignTools()
+            If .CurrentLayer.Items.Count = 0 Then Exit Sub
+            Dim oItems As New cSurvey.Design.Items.cItemItems(oSurvey, oCurrentDesign, .CurrentLayer)
+            oItems.AddRange(.CurrentLayer.Items)
+            .SelectItem(oItems)
+        End With
+        pMapInvalidate()
     End Sub
 
+    ' The layer buttons act as one choice: the pressed one selects its layer, the others go up.
+    Private Sub btnLayer_Click(sender As Object, e As EventArgs) Handles btnLayer_Base.Click, btnLayer_Borders.Click, btnLayer_Rocks.Click, btnLayer_Signs.Click, btnLayer_Soil.Click, btnLayer_TerrainLevel.Click, btnLayer_Water.Click
+        Dim oButtons As New Dictionary(Of ToolStripButton, cSurvey.Design.cLayers.LayerTypeEnum) From {
+            {btnLayer_Base, cSurvey.Design.cLayers.LayerTypeEnum.Base}, {btnLayer_Borders, cSurvey.Design.cLayers.LayerTypeEnum.Borders},
+            {btnLayer_Rocks, cSurvey.Design.cLayers.LayerTypeEnum.RocksAndConcretion}, {btnLayer_Signs, cSurvey.Design.cLayers.LayerTypeEnum.Signs},
+            {btnLayer_Soil, cSurvey.Design.cLayers.LayerTypeEnum.Soil}, {btnLayer_TerrainLevel, cSurvey.Design.cLayers.LayerTypeEnum.CeilingMorphologies},
+            {btnLayer_Water, cSurvey.Design.cLayers.LayerTypeEnum.WaterAndFloorMorphologies}}
+        For Each oButton As ToolStripButton In oButtons.Keys
+            oButton.Checked = oButton Is sender
+        Next
+        If oCurrentDesign IsNot Nothing Then pGetCurrentDesignTools.SelectLayer(oCurrentDesign.Layers(oButtons(sender)))
+    End Sub
+
+    ' The editor fields (cave, session, Z survey, cut splay) go into the shot that was current.
     Private Sub pSegmentSave(Segment As cSurvey.cSegment)
+        If Segment Is Nothing OrElse Not oSurvey.Segments.Contains(Segment) Then Exit Sub
+        If Segment.Cave <> cboSegmentCaveList.Text Then Segment.SetCave(cboSegmentCaveList.Text, "")
+        Segment.SetSession(TryCast(cboSessionList.SelectedItem, cSurvey.cSession))
+        Segment.DataProperties.SetValue("zsurvey", chkSegmentZSurvey.Checked)
+        Segment.DataProperties.SetValue("cutsplay", chkSegmentCutSplay.Checked)
+        Dim iIndex As Integer = oSurvey.Segments.ToList.IndexOf(Segment)
+        If iIndex < grdSegments.Rows.Count AndAlso Not grdSegments.Rows(iIndex).IsNewRow Then
+            Dim bDisabled As Boolean = bDisableSegmentsChangeEvent
+            bDisableSegmentsChangeEvent = True
+            pSegmentRowSet(grdSegments.Rows(iIndex), Segment)
+            bDisableSegmentsChangeEvent = bDisabled
+        End If
     End Sub
 
     Private Sub pSegmentLoad(Segment As cSurvey.cSegment)
+        lvSegmentInfo.Items.Clear()
+        If Segment Is Nothing Then Exit Sub
+        cboSegmentCaveList.Text = Segment.Cave
+        cboSessionList.SelectedItem = Segment.Session
+        chkSegmentZSurvey.Checked = CBool(Segment.DataProperties.GetValue("zsurvey", False))
+        chkSegmentCutSplay.Checked = CBool(Segment.DataProperties.GetValue("cutsplay", False))
+        pSegmentAddDetailInfo("Shot", Segment.From & " - " & Segment.To)
+        pSegmentAddDetailInfo("Distance", Segment.Distance.ToString)
+        pSegmentAddDetailInfo("Bearing", Segment.Bearing.ToString)
+        pSegmentAddDetailInfo("Inclination", Segment.Inclination.ToString)
+        If Segment.Splay Then pSegmentAddDetailInfo("Splay", "Yes")
+        If Segment.IsValid Then
+            Dim oFrom As PointF = Segment.GetFromPoint(cSurvey.Design.cIDesign.cDesignTypeEnum.Plan)
+            Dim oTo As PointF = Segment.GetToPoint(cSurvey.Design.cIDesign.cDesignTypeEnum.Plan)
+            pSegmentAddDetailInfo("Plan length", Math.Sqrt((oTo.X - oFrom.X) ^ 2 + (oTo.Y - oFrom.Y) ^ 2).ToString("0.00"))
+        Else
+            pSegmentAddDetailInfo("Calculated", "No", Color.Red)
+        End If
     End Sub
 
     Private Sub pSegmentSelect(Segment As cSurvey.cSegment, Flag1 As Boolean, Flag2 As Boolean)
+        Dim iIndex As Integer = oSurvey.Segments.ToList.IndexOf(Segment)
+        If iIndex < 0 OrElse iIndex >= grdSegments.Rows.Count Then Exit Sub
+        grdSegments.CurrentCell = grdSegments.Rows(iIndex).Cells(colFrom.Index)
+        If Segment IsNot oTools.CurrentSegment Then oTools.SelectSegment(Segment)
     End Sub
 
     Private Sub pSegmentDelete()
+        Dim oSegment As cSurvey.cSegment = oTools.CurrentSegment
+        If oSegment Is Nothing OrElse Not oSurvey.Segments.Contains(oSegment) Then Exit Sub
+        If MsgBox("Delete the shot " & oSegment.From & " - " & oSegment.To & "?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then Exit Sub
+        oTools.SelectSegment(Nothing)
+        oSurvey.Segments.Remove(oSegment)
+        oTools.TakeUndoSnapshot()
+        pSurveyCalculate(True)
     End Sub
 
     Private Sub pSegmentsShow(Show As Boolean)
+        If Show Then
+            oDockData.Activate()
+            grdSegments.Focus()
+        End If
     End Sub
 
     Private Sub pTrigpointsShow(Show As Boolean)
+        If Show Then
+            oDockData.Activate()
+            lvTrigPoints.Focus()
+        End If
     End Sub
 
+    ' A station is rebuilt by every calculation and keeps no edits of its own: nothing to store.
     Private Sub pTrigPointSave(Trigpoint As cSurvey.cTrigPoint)
     End Sub
 
     Private Sub pTrigpointLoad(Trigpoint As cSurvey.cTrigPoint)
+        lvTrigpointInfo.Items.Clear()
+        grdTrigPointAliases.Rows.Clear()
+        If Trigpoint Is Nothing Then Exit Sub
+        If Not bDisableTrigpointsChangeEvent AndAlso lvTrigPoints.SelectedObject IsNot Trigpoint Then
+            bDisableTrigpointsChangeEvent = True
+            lvTrigPoints.SelectedObject = Trigpoint
+            bDisableTrigpointsChangeEvent = False
+        End If
+        pTrigpointAddDetailInfo("Station", Trigpoint.Name)
+        If Trigpoint.IsCalculated Then
+            pTrigpointAddDetailInfo("X", Trigpoint.East.ToString("0.00"))
+            pTrigpointAddDetailInfo("Y", Trigpoint.North.ToString("0.00"))
+            pTrigpointAddDetailInfo("Z", Trigpoint.Elevation.ToString("0.00"))
+        Else
+            pTrigpointAddDetailInfo("Calculated", "No", Color.Red)
+        End If
+        pTrigpointAddDetailInfo("Connections", String.Join(", ", pTrigpointConnections(Trigpoint)))
     End Sub
 #End Region
 
 #Region "Object properties"
+    Private WithEvents tmrObjectPropertyLoad As New Timer With {.Interval = 100}
+    Private bFloatingToolbarWired As Boolean
+
+    ' Shows the current item's properties in the panels that fit its kind; with nothing selected
+    ' only the design-wide ones. The change handlers write nothing back while it runs.
     Private Sub pObjectPropertyLoad()
+        If oSurvey Is Nothing OrElse oCurrentDesign Is Nothing Then Exit Sub
+        tmrObjectPropertyLoad.Stop()
+        Dim bDisabled As Boolean = bDisabledObjectPropertyEvent
+        bDisabledObjectPropertyEvent = True
+        Try
+            Dim oDesignTools As cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+            Dim oItem As cSurvey.Design.cItem = oDesignTools.CurrentItem
+            Dim bItem As Boolean = oItem IsNot Nothing
+            Dim bLine As Boolean = bItem AndAlso oItem.HaveEditablePoints
+            pnlPropInfo.Visible = bItem
+            pnlPropPosition.Visible = bItem AndAlso oItem.CanBeMoved
+            pnlPropSize.Visible = bItem AndAlso oItem.CanBeResized
+            pnlPropPen.Visible = bLine
+            pnlPropBrush.Visible = bLine
+            pnlPropSign.Visible = TypeOf oItem Is cSurvey.Design.Items.cItemSign
+            pnlPropTextFont.Visible = TypeOf oItem Is cSurvey.Design.Items.cItemText
+            pnlPropSegmentsBinding.Visible = bItem AndAlso oItem.CanBeBinded
+            pnlTrigpointName.Visible = TypeOf oItem Is cSurvey.Design.Items.cItemSegment OrElse TypeOf oItem Is cSurvey.Design.Items.cItemTrigpoint
+            pnlPropCaveBranches.Visible = Not bItem
+            Dim oBounds As RectangleF = oCurrentDesign.GetBounds(oCurrentOptions)
+            txtDesignLeft.Text = oBounds.Left.ToString("0.00")
+            txtDesignTop.Text = oBounds.Top.ToString("0.00")
+            If Not bItem Then Exit Sub
+            chkPropLock.Checked = oItem.Locked
+            frmMFT.btnPenLock.Checked = oItem.Locked
+            optPropObjectSequence.Enabled = bLine AndAlso oDesignTools.CurrentItemPoint IsNot Nothing
+            If Not optPropObjectSequence.Enabled Then optPropObjectSequence.Checked = False
+            If oDesignTools.IsInPointEdit AndAlso oDesignTools.CurrentItemPoint IsNot Nothing Then pPropertyItemPointBounds() Else pPropertyItemBounds()
+            If bLine Then
+                Dim oPen As cSurvey.Design.cPen = oItem.Pen
+                If optPropObjectSequence.Checked Then
+                    Dim oSequencePen As cSurvey.Design.cPen = oItem.Points.GetSequence(oDesignTools.CurrentItemPoint).First.Pen
+                    If oSequencePen IsNot Nothing Then oPen = oSequencePen
+                End If
+                cboPropPenPattern.SelectedIndex = pComboIndexOfType(cboPropPenPattern, oPen.Type)
+                picPropPenColor.BackColor = oPen.Color
+                txtPropPenWidth.Value = pUpDownValue(txtPropPenWidth, oPen.Width)
+                cboPropPenStyle.SelectedIndex = oPen.Style
+                cboPropPenDecoration.SelectedIndex = oPen.DecorationStyle
+                cboPropPenDecorationAlignment.SelectedIndex = oPen.DecorationAlignment
+                txtPropPenDecorationSpacePercentage.Value = pUpDownValue(txtPropPenDecorationSpacePercentage, oPen.DecorationSpacePercentage)
+                cboPropBrushPattern.SelectedIndex = pComboIndexOfType(cboPropBrushPattern, oItem.Brush.Type)
+                picPropBrushColor.BackColor = oItem.Brush.Color
+                cboPropBrushHatch.SelectedIndex = oItem.Brush.HatchType
+            End If
+            If TypeOf oItem Is cSurvey.Design.Items.cItemSign Then
+                With DirectCast(oItem, cSurvey.Design.Items.cItemSign)
+                    cboPropSign.SelectedIndex = Array.IndexOf([Enum].GetValues(GetType(cSurvey.Design.Items.cIItemSign.SignEnum)), .Sign)
+                    cboPropSignSize.SelectedIndex = .SignSize
+                    cboPropSignRotateMode.SelectedIndex = .SignRotateMode
+                    cboPropSignFlip.SelectedIndex = .SignFlip
+                End With
+            End If
+            If TypeOf oItem Is cSurvey.Design.Items.cIItemImage Then cboPropImageResizeMode.SelectedIndex = DirectCast(oItem, cSurvey.Design.Items.cIItemImage).ImageResizeMode
+            If oItem.CanBeBinded Then
+                lvPropSegmentsBinded.Items.Clear()
+                For Each oSegment As cSurvey.cSegment In oItem.BindedSegments
+                    lvPropSegmentsBinded.Items.Add(oSegment.From & " - " & oSegment.To)
+                Next
+                chkPropSegmentsLocked.Checked = oItem.SegmentsLocked
+            End If
+        Catch ex As Exception
+            pLogAdd(ex)
+        Finally
+            bDisabledObjectPropertyEvent = bDisabled
+        End Try
     End Sub
 
+    Private Function pComboIndexOfType(Combo As ComboBox, Type As Object) As Integer
+        For i As Integer = 0 To Combo.Items.Count - 1
+            If CInt(Combo.Items(i).Type) = CInt(Type) Then Return i
+        Next
+        Return -1
+    End Function
+
+    Private Function pUpDownValue(UpDown As NumericUpDown, Value As Single) As Decimal
+        Return Math.Max(UpDown.Minimum, Math.Min(UpDown.Maximum, CDec(Value)))
+    End Function
+
+    ' A selection can change many times in a row (a click, a drag): the panel loads once it settles.
     Private Sub pObjectPropertyDelayedLoad()
+        tmrObjectPropertyLoad.Stop()
+        tmrObjectPropertyLoad.Start()
+    End Sub
+
+    Private Sub tmrObjectPropertyLoad_Tick(sender As Object, e As EventArgs) Handles tmrObjectPropertyLoad.Tick
+        pObjectPropertyLoad()
     End Sub
 
     Private Sub pObjectPropShow(Show As Boolean)
+        If Show Then oDockProperties.Activate()
     End Sub
 
+    ' Top is shown as the negated design Y (north up), as txtPropTop reads it back.
     Private Sub pPropertyItemBounds(Optional Flag As Boolean = False)
+        Dim oItem As cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
+        If oItem Is Nothing Then Exit Sub
+        Dim bDisabled As Boolean = bDisabledObjectPropertyEvent
+        bDisabledObjectPropertyEvent = True
+        txtPropLeft.Text = oItem.Location.X.ToString("0.00")
+        txtPropTop.Text = (-oItem.Location.Y).ToString("0.00")
+        txtPropWidth.Text = oItem.Size.Width.ToString("0.00")
+        txtPropHeight.Text = oItem.Size.Height.ToString("0.00")
+        bDisabledObjectPropertyEvent = bDisabled
     End Sub
 
     Private Sub pPropertyItemPointBounds()
+        Dim oPoint As cSurvey.Design.cPoint = pGetCurrentDesignTools().CurrentItemPoint
+        If oPoint Is Nothing Then Exit Sub
+        txtPropLeft.Text = oPoint.X.ToString("0.00")
+        txtPropTop.Text = (-oPoint.Y).ToString("0.00")
     End Sub
 
     Private Sub pPropertyItemSegment()
+        pObjectPropertyLoad()
     End Sub
 
     Private Sub pFloatingToolbarHide()
+        frmMFT.Hide()
     End Sub
 
+    ' The floating toolbar follows a selected item that can be edited, over the map's top-left corner.
+    Private Sub pFloatingToolbarShow()
+        Dim oItem As cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
+        If oItem Is Nothing OrElse Not picMap.Visible OrElse Not Visible Then
+            pFloatingToolbarHide()
+            Exit Sub
+        End If
+        frmMFT.btnPenLock.Checked = oItem.Locked
+        frmMFT.btnPenEndEdit.Enabled = pGetCurrentDesignTools().IsInEdit
+        frmMFT.btnPenDelete.Enabled = oItem.CanBeDeleted
+        frmMFT.btnPenCut.Enabled = oItem.CanBeDeleted
+        frmMFT.Location = picMap.PointToScreen(New Point(8, 8))
+        If Not bFloatingToolbarWired Then
+            ' The toolbar's buttons are made with it at run time.
+            AddHandler frmMFT.btnPenLock.Click, AddressOf frmMFT_btnPenLock_Click
+            AddHandler frmMFT.btnPenEndEdit.Click, AddressOf btnEndEdit_Click
+            For Each oButton As ToolStripButton In {frmMFT.btnPenCut, frmMFT.btnPenCopy, frmMFT.btnPenPaste, frmMFT.btnPenDelete}
+                AddHandler oButton.Click, AddressOf frmMFT_btnPenEdit_Click
+            Next
+            bFloatingToolbarWired = True
+        End If
+        If Not frmMFT.Visible Then frmMFT.Show(Me)
+    End Sub
+
+    Private Sub frmMFT_btnPenLock_Click(sender As Object, e As EventArgs)
+        Dim oItem As cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
+        If oItem Is Nothing Then Exit Sub
+        oItem.Locked = frmMFT.btnPenLock.Checked
+        chkPropLock.Checked = oItem.Locked
+        pGetCurrentDesignTools().TakeUndoSnapshot()
+        pMapInvalidate()
+    End Sub
+
+    Private Sub frmMFT_btnPenEdit_Click(sender As Object, e As EventArgs)
+        picMap.Focus()
+        If sender Is frmMFT.btnPenCut Then
+            pClipboardCut()
+        ElseIf sender Is frmMFT.btnPenCopy Then
+            pClipboardCopy()
+        ElseIf sender Is frmMFT.btnPenPaste Then
+            pClipboardPaste(String.Empty, FromPaintPoint(New Point(picMap.Width \ 2, picMap.Height \ 2), sPaintZoom, oPaintTranslation))
+        Else
+            pDesignItemDelete()
+        End If
+    End Sub
+
+    ' The info entry names what the menu was opened on and where (design coordinates, Y north).
     Private Sub pMapInfoMenu(Location As Point, InfoItem As ToolStripMenuItem)
+        Dim oPoint As PointF = FromPaintPoint(picMap.PointToClient(Location), sPaintZoom, oPaintTranslation)
+        Dim oItem As cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
+        Dim sText As String = ""
+        If TypeOf oItem Is cSurvey.Design.Items.cItemSegment Then
+            With DirectCast(oItem, cSurvey.Design.Items.cItemSegment).Segment
+                sText = "Shot " & .From & " - " & .To
+            End With
+        ElseIf oItem IsNot Nothing Then
+            sText = pItemCaption(oItem) & If(oItem.Layer Is Nothing, "", " (" & oItem.Layer.Type.ToString & ")")
+        End If
+        InfoItem.Text = sText & "  X " & oPoint.X.ToString("0.00") & "  Y " & (-oPoint.Y).ToString("0.00")
+        InfoItem.Enabled = False
+    End Sub
+#End Region
+
+#Region "Map mouse"
+    Private oMapMenuNone As ContextMenuStrip
+    Private iDrawPenType As cSurvey.Design.cPen.PenTypeEnum = cSurvey.Design.cPen.PenTypeEnum.CavePen
+    Private oDrawItem As cSurvey.Design.cItem
+
+    ' True while a line started on the map is being drawn.
+    Private Function pMapIsDrawing() As Boolean
+        With pGetCurrentDesignTools()
+            Return oDrawItem IsNot Nothing AndAlso .IsInEdit AndAlso .IsNewItem AndAlso .CurrentItem Is oDrawItem
+        End With
+    End Function
+
+    ' Distance from P to the stretch A-B.
+    Private Function pDistance(P As PointF, A As PointF, B As PointF) As Single
+        Dim dX As Single = B.X - A.X
+        Dim dY As Single = B.Y - A.Y
+        Dim sLength As Single = dX * dX + dY * dY
+        Dim sT As Single = If(sLength = 0, 0, Math.Max(0, Math.Min(1, ((P.X - A.X) * dX + (P.Y - A.Y) * dY) / sLength)))
+        Return Math.Sqrt((P.X - A.X - sT * dX) ^ 2 + (P.Y - A.Y - sT * dY) ^ 2)
+    End Function
+
+    ' The point of the current item at Point (design coordinates), within Tolerance.
+    Private Function pMapHitPoint(Point As PointF, Tolerance As Single) As cSurvey.Design.cPoint
+        Dim oItem As cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
+        If oItem Is Nothing OrElse Not oItem.HaveEditablePoints Then Return Nothing
+        Return oItem.Points.Where(Function(oPoint) pDistance(Point, oPoint.Point, oPoint.Point) <= Tolerance).OrderBy(Function(oPoint) pDistance(Point, oPoint.Point, oPoint.Point)).FirstOrDefault
+    End Function
+
+    ' The topmost shown item at Point: a line within Tolerance of its drawn strokes (or inside a
+    ' filled sequence), any other item within its bounds; else a shot's leg, when the legs are drawn.
+    Private Function pMapHitItem(Point As PointF, Tolerance As Single) As cSurvey.Design.cItem
+        Dim oDesignTools As cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+        For Each oItem As cSurvey.Design.cItem In Enumerable.Reverse(oCurrentDesign.GetAllItems)
+            If oItem.HiddenInDesign OrElse Not oDesignTools.Filter.IsVisible(oItem) OrElse oItem.Points.Count = 0 Then Continue For
+            If oItem.HaveEditablePoints Then
+                For Each oSequence As cSurvey.Design.cSequence In oItem.Points.GetSequences
+                    Using oPath As Drawing2D.GraphicsPath = cSurvey.Design.cPen.GetPath(oSequence.ToPoints, oItem.PaintLineType, oSequence.IsClosed), oPen As New Pen(Color.Black, Tolerance * 2)
+                        If oSequence.IsClosed AndAlso oItem.Brush.Type <> cSurvey.Design.cBrush.BrushTypeEnum.None AndAlso oPath.IsVisible(Point) Then Return oItem
+                        If oPath.IsOutlineVisible(Point, oPen) Then Return oItem
+                    End Using
+                Next
+            Else
+                Dim oBounds As RectangleF = oItem.GetBounds
+                oBounds.Inflate(Tolerance, Tolerance)
+                If oBounds.Contains(Point) Then Return oItem
+            End If
+        Next
+        If oCurrentOptions.DrawSegments Then
+            For Each oSegment As cSurvey.cSegment In oSurvey.Segments
+                If oSegment.IsValid AndAlso pDistance(Point, oSegment.GetFromPoint(oCurrentDesign.Type), oSegment.GetToPoint(oCurrentDesign.Type)) <= Tolerance Then
+                    Return New cSurvey.Design.Items.cItemSegment(oSurvey, oCurrentDesign, oSegment)
+                End If
+            Next
+        End If
+        Return Nothing
+    End Function
+
+    Private Function pMapDrawingLayerChecked() As Boolean
+        Return {btnLayer_Base, btnLayer_Borders, btnLayer_Rocks, btnLayer_Signs, btnLayer_Soil, btnLayer_TerrainLevel, btnLayer_Water}.Any(Function(oButton) oButton.Checked)
+    End Function
+
+    ' Adds a point at Point to the line being drawn; its last point is the one that follows the mouse.
+    Private Sub pMapDrawPoint(Point As PointF)
+        With pGetCurrentDesignTools()
+            .EditItemPoint(New cSurvey.Design.cPoint(Point.X, Point.Y))
+            .EndItemPoint()
+        End With
+    End Sub
+
+    ' Left click: while drawing, fixes the point under the mouse; else selects the point of the
+    ' selected item or the item under the mouse; on empty map with a layer button down, starts a
+    ' new line there with the current pen. Right click: selects likewise and picks the context menu.
+    Private Sub picMap_MouseDown(sender As Object, e As MouseEventArgs) Handles picMap.MouseDown
+        If oCurrentDesign Is Nothing Then Exit Sub
+        picMap.Focus()
+        If oMapMenuNone Is Nothing Then oMapMenuNone = picMap.ContextMenuStrip
+        Dim oDesignTools As cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+        Dim oPoint As PointF = FromPaintPoint(e.Location, sPaintZoom, oPaintTranslation)
+        Dim sTolerance As Single = 5 / sPaintZoom
+        If pMapIsDrawing() Then
+            If e.Button = MouseButtons.Left Then
+                oDesignTools.CurrentItem.Points.Last.MoveTo(oPoint.X, oPoint.Y)
+                pMapDrawPoint(oPoint)
+            End If
+            picMap.ContextMenuStrip = mnuDesignItem
+            Exit Sub
+        End If
+        If e.Button <> MouseButtons.Left AndAlso e.Button <> MouseButtons.Right Then Exit Sub
+        Dim oHitPoint As cSurvey.Design.cPoint = pMapHitPoint(oPoint, sTolerance)
+        If oHitPoint IsNot Nothing Then
+            oDesignTools.EditItemPoint(oHitPoint)
+            picMap.ContextMenuStrip = mnuDesignItemPoint
+        Else
+            Dim oItem As cSurvey.Design.cItem = pMapHitItem(oPoint, sTolerance)
+            If TypeOf oItem Is cSurvey.Design.Items.cItemSegment Then
+                Dim oSegment As cSurvey.cSegment = DirectCast(oItem, cSurvey.Design.Items.cItemSegment).Segment
+                If oSegment Is oTools.CurrentSegment AndAlso TypeOf oDesignTools.CurrentItem Is cSurvey.Design.Items.cItemSegment Then
+                    oItem = oDesignTools.CurrentItem
+                Else
+                    pSegmentSelect(oSegment, False, False)
+                    If oTools.CurrentSegment IsNot oSegment Then oTools.SelectSegment(oSegment)
+                    oItem = oDesignTools.CurrentItem
+                End If
+            ElseIf oItem IsNot Nothing Then
+                If oItem IsNot oDesignTools.CurrentItem Then oDesignTools.SelectItem(oItem)
+            ElseIf e.Button = MouseButtons.Left AndAlso pMapDrawingLayerChecked() Then
+                Dim oLine As New cSurvey.Design.Items.cItemFreeHandLine(oSurvey, oCurrentDesign, oDesignTools.CurrentLayer, If(oDesignTools.CurrentLayer.Type = cSurvey.Design.cLayers.LayerTypeEnum.Borders, cSurvey.Design.Items.cIItem.cItemCategoryEnum.Border, cSurvey.Design.Items.cIItem.cItemCategoryEnum.None))
+                oLine.Pen.Type = iDrawPenType
+                oDrawItem = oLine
+                oDesignTools.SelectItem(oLine)
+                pMapDrawPoint(oPoint)
+                pMapDrawPoint(oPoint)
+                frmMFT.btnPenEndEdit.Enabled = True
+                btnEndEdit.Enabled = True
+                mnuDesignEndEdit.Enabled = True
+            Else
+                If oDesignTools.IsInEdit Then oDesignTools.EndItem(True) Else oDesignTools.Reset()
+            End If
+            picMap.ContextMenuStrip = If(oDesignTools.CurrentItem Is Nothing, oMapMenuNone, mnuDesignItem)
+        End If
+        If oDesignTools.CurrentItem IsNot Nothing AndAlso e.Button = MouseButtons.Left Then pFloatingToolbarShow() Else pFloatingToolbarHide()
+        pMapInvalidate()
+    End Sub
+
+    ' While drawing, the line's last point follows the mouse.
+    Private Sub picMap_MouseMove(sender As Object, e As MouseEventArgs) Handles picMap.MouseMove
+        If oCurrentDesign Is Nothing Then Exit Sub
+        With pGetCurrentDesignTools()
+            If pMapIsDrawing() AndAlso .CurrentItem.Points.Count > 1 Then
+                Dim oPoint As PointF = FromPaintPoint(e.Location, sPaintZoom, oPaintTranslation)
+                .CurrentItem.Points.Last.MoveTo(oPoint.X, oPoint.Y)
+                picMap.Invalidate()
+            End If
+        End With
+    End Sub
+
+    ' While an item is in edit the map shows a frozen image: the line being drawn and the selection
+    ' are painted over it.
+    Private Sub picMap_PaintEditItem(sender As Object, e As PaintEventArgs) Handles picMap.Paint
+        If oFrozenDesktop Is Nothing OrElse oCurrentDesign Is Nothing Then Exit Sub
+        Dim oDesignTools As cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+        If oDesignTools.CurrentItem Is Nothing Then Exit Sub
+        e.Graphics.ScaleTransform(sPaintZoom, sPaintZoom)
+        e.Graphics.TranslateTransform(oPaintTranslation.X, oPaintTranslation.Y)
+        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        If pMapIsDrawing() AndAlso oDrawItem.Points.Count > 1 Then oDrawItem.Paint(e.Graphics, oCurrentOptions, Nothing)
+        oDesignTools.CurrentItem.PaintSelection(e.Graphics, oCurrentOptions, oDesignTools.CurrentItemPoint)
+        e.Graphics.ResetTransform()
+    End Sub
+
+    Private Sub picMap_VisibleChanged(sender As Object, e As EventArgs) Handles picMap.VisibleChanged
+        If Not picMap.Visible Then pFloatingToolbarHide()
+    End Sub
+
+    ' End edit drops the point that follows the mouse, as Escape does, and keeps the line selected.
+    Private Sub btnEndEdit_Click(sender As Object, e As EventArgs) Handles btnEndEdit.Click
+        With pGetCurrentDesignTools()
+            If Not .IsInEdit Then Exit Sub
+            If pMapIsDrawing() AndAlso .CurrentItem.Points.Count > 1 Then .CurrentItem.Points.Remove(.CurrentItem.Points.Last)
+            .EndAndSelectItem()
+        End With
+        frmMFT.btnPenEndEdit.Enabled = False
+        btnEndEdit.Enabled = False
+        mnuDesignEndEdit.Enabled = False
+        pMapInvalidate()
+    End Sub
+
+    ' A pen button also sets the pen of the lines drawn next.
+    Private Sub tbPens_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles tbPens.ItemClicked
+        If e.ClickedItem.Tag IsNot Nothing AndAlso e.ClickedItem.Name.StartsWith("btnPens_") Then iDrawPenType = CInt(e.ClickedItem.Tag)
     End Sub
 #End Region
 
