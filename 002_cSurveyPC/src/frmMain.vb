@@ -820,9 +820,10 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    ' The info entry names what the menu was opened on and where (design coordinates, Y north).
+    ' The info entry names what the menu was opened on and where the map was clicked (Location
+    ' when it was not: design coordinates, Y north).
     Private Sub pMapInfoMenu(Location As Point, InfoItem As ToolStripMenuItem)
-        Dim oPoint As PointF = FromPaintPoint(picMap.PointToClient(Location), sPaintZoom, oPaintTranslation)
+        Dim oPoint As PointF = If(oMapMousePoint, FromPaintPoint(picMap.PointToClient(Location), sPaintZoom, oPaintTranslation))
         Dim oItem As cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
         Dim sText As String = ""
         If TypeOf oItem Is cSurvey.Design.Items.cItemSegment Then
@@ -841,6 +842,9 @@ Partial Public Class frmMain
     Private oMapMenuNone As ContextMenuStrip
     Private iDrawPenType As cSurvey.Design.cPen.PenTypeEnum = cSurvey.Design.cPen.PenTypeEnum.CavePen
     Private oDrawItem As cSurvey.Design.cItem
+    ' Set when the user picks a pen or a layer button: the next click on empty map starts a line.
+    Private bDrawArmed As Boolean
+    Private oMapMousePoint As PointF?
 
     ' True while a line started on the map is being drawn.
     Private Function pMapIsDrawing() As Boolean
@@ -916,6 +920,7 @@ Partial Public Class frmMain
         Dim oDesignTools As cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
         Dim oPoint As PointF = FromPaintPoint(e.Location, sPaintZoom, oPaintTranslation)
         Dim sTolerance As Single = 5 / sPaintZoom
+        oMapMousePoint = oPoint
         If pMapIsDrawing() Then
             If e.Button = MouseButtons.Left Then
                 oDesignTools.CurrentItem.Points.Last.MoveTo(oPoint.X, oPoint.Y)
@@ -927,10 +932,12 @@ Partial Public Class frmMain
         If e.Button <> MouseButtons.Left AndAlso e.Button <> MouseButtons.Right Then Exit Sub
         Dim oHitPoint As cSurvey.Design.cPoint = pMapHitPoint(oPoint, sTolerance)
         If oHitPoint IsNot Nothing Then
+            bDrawArmed = False
             oDesignTools.EditItemPoint(oHitPoint)
             picMap.ContextMenuStrip = mnuDesignItemPoint
         Else
             Dim oItem As cSurvey.Design.cItem = pMapHitItem(oPoint, sTolerance)
+            If oItem IsNot Nothing Then bDrawArmed = False
             If TypeOf oItem Is cSurvey.Design.Items.cItemSegment Then
                 Dim oSegment As cSurvey.cSegment = DirectCast(oItem, cSurvey.Design.Items.cItemSegment).Segment
                 If oSegment Is oTools.CurrentSegment AndAlso TypeOf oDesignTools.CurrentItem Is cSurvey.Design.Items.cItemSegment Then
@@ -942,7 +949,7 @@ Partial Public Class frmMain
                 End If
             ElseIf oItem IsNot Nothing Then
                 If oItem IsNot oDesignTools.CurrentItem Then oDesignTools.SelectItem(oItem)
-            ElseIf e.Button = MouseButtons.Left AndAlso pMapDrawingLayerChecked() Then
+            ElseIf e.Button = MouseButtons.Left AndAlso bDrawArmed AndAlso pMapDrawingLayerChecked() Then
                 Dim oLine As New cSurvey.Design.Items.cItemFreeHandLine(oSurvey, oCurrentDesign, oDesignTools.CurrentLayer, If(oDesignTools.CurrentLayer.Type = cSurvey.Design.cLayers.LayerTypeEnum.Borders, cSurvey.Design.Items.cIItem.cItemCategoryEnum.Border, cSurvey.Design.Items.cIItem.cItemCategoryEnum.None))
                 oLine.Pen.Type = iDrawPenType
                 oDrawItem = oLine
@@ -957,7 +964,9 @@ Partial Public Class frmMain
             End If
             picMap.ContextMenuStrip = If(oDesignTools.CurrentItem Is Nothing, oMapMenuNone, mnuDesignItem)
         End If
-        If oDesignTools.CurrentItem IsNot Nothing AndAlso e.Button = MouseButtons.Left Then pFloatingToolbarShow() Else pFloatingToolbarHide()
+        If e.Button = MouseButtons.Left Then
+            If oDesignTools.CurrentItem Is Nothing Then pFloatingToolbarHide() Else pFloatingToolbarShow()
+        End If
         pMapInvalidate()
     End Sub
 
@@ -1006,7 +1015,14 @@ Partial Public Class frmMain
 
     ' A pen button also sets the pen of the lines drawn next.
     Private Sub tbPens_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles tbPens.ItemClicked
-        If e.ClickedItem.Tag IsNot Nothing AndAlso e.ClickedItem.Name.StartsWith("btnPens_") Then iDrawPenType = CInt(e.ClickedItem.Tag)
+        If e.ClickedItem.Tag IsNot Nothing AndAlso e.ClickedItem.Name.StartsWith("btnPens_") Then
+            iDrawPenType = CInt(e.ClickedItem.Tag)
+            bDrawArmed = True
+        End If
+    End Sub
+
+    Private Sub tbLayers_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles tbLayers.ItemClicked
+        If {btnLayer_Base, btnLayer_Borders, btnLayer_Rocks, btnLayer_Signs, btnLayer_Soil, btnLayer_TerrainLevel, btnLayer_Water}.Contains(e.ClickedItem) Then bDrawArmed = True
     End Sub
 #End Region
 
