@@ -911,8 +911,9 @@ Partial Public Class frmMain
     End Sub
 
     ' Left click: while drawing, fixes the point under the mouse; else selects the point of the
-    ' selected item or the item under the mouse; on empty map with a layer button down, starts a
-    ' new line there with the current pen. Right click: selects likewise and picks the context menu.
+    ' selected item or the item under the mouse (a leg selects its shot); on empty map, once the user
+    ' has picked a pen or a layer button, starts a new line in that layer with the current pen.
+    ' Right click: selects likewise and picks the context menu.
     Private Sub picMap_MouseDown(sender As Object, e As MouseEventArgs) Handles picMap.MouseDown
         If oCurrentDesign Is Nothing Then Exit Sub
         picMap.Focus()

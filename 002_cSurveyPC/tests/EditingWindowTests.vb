@@ -167,5 +167,26 @@ Namespace cSurveyPC.Tests
                 oForm.Close()
             End Using
         End Sub
+
+        <Fact>
+        Public Sub ClicksOnEmptyMapDrawALineInThePickedLayer()
+            Using oForm As frmMain = pForm()
+                ' The user presses the Borders button, then clicks three points and ends the edit.
+                oForm.btnLayer_Borders.PerformClick()
+                GetType(ToolStrip).GetMethod("OnItemClicked", iFlags).Invoke(oForm.tbLayers, {New ToolStripItemClickedEventArgs(oForm.btnLayer_Borders)})
+                For Each oPoint As PointF In {New PointF(2, 2), New PointF(6, 2), New PointF(6, 6)}
+                    pMouseDown(oForm, MouseButtons.Left, oPoint)
+                Next
+                Assert.True(oForm.btnEndEdit.Enabled)
+                oForm.btnEndEdit.PerformClick()
+                ' The point that followed the mouse is dropped; the line is a cave border, listed in the layers tree.
+                Dim oLine As cItem = pBorderNow(oForm)
+                Assert.Equal({New PointF(2, 2), New PointF(6, 2), New PointF(6, 6)}, oLine.Points.Select(Function(o) o.Point))
+                Assert.Equal(cPen.PenTypeEnum.CavePen, oLine.Pen.Type)
+                Assert.Same(oLine, oForm.tvLayers2.Nodes.Cast(Of TreeNode).Single(Function(o) o.Tag Is oLine.Layer).Nodes(0).Tag)
+                Assert.False(oForm.btnEndEdit.Enabled)
+                oForm.Close()
+            End Using
+        End Sub
     End Class
 End Namespace
