@@ -330,10 +330,6 @@ Partial Public Class frmMain
     End Sub
 
     ' A picture box takes no focus by itself; the keys that act on the map need it.
-    Private Sub picMap_MouseDown(sender As Object, e As MouseEventArgs) Handles picMap.MouseDown
-        picMap.Focus()
-    End Sub
-
     Private Sub pMapSetCursor(Ctrl As Boolean, Shift As Boolean, Alt As Boolean, Buttons As MouseButtons)
         If Ctrl Then
             picMap.Cursor = Cursors.Hand
