@@ -22,6 +22,9 @@ Namespace cSurveyPC
             BackColor = Color.White
         End Sub
 
+        ' The model options (frmMain's 3D panel); Nothing draws the plain legs.
+        Public Property Options As cSurvey.Design.cOptions
+
         Public Property Survey As cSurvey.cSurvey
             Get
                 Return oSurvey
@@ -99,8 +102,17 @@ Namespace cSurveyPC
             e.Graphics.TranslateTransform(10, 10)
             e.Graphics.ScaleTransform(sScale, sScale)
             e.Graphics.TranslateTransform(-sMinX, -sMinY)
+            Dim bModel As Boolean = Options IsNot Nothing AndAlso Options.DrawModel
+            Dim oLegs As List(Of Single()) = pGetLegs()
+            Dim sMinZ As Single = oLegs.Min(Function(l) Math.Min(l(2), l(5))), sRangeZ As Single = Math.Max(1, oLegs.Max(Function(l) Math.Max(l(2), l(5))) - sMinZ)
             Using oPen As New Pen(Color.Red, 0)
+                If bModel AndAlso Options.DrawModelMode = cSurvey.Design.cOptions.DrawModelModeEnum.Solid Then oPen.Width = 4 / sScale
                 For i As Integer = 0 To oLines.Count - 1 Step 2
+                    If bModel Then
+                        ' Depth colouring: the deeper the leg, the darker.
+                        Dim iShade As Integer = If(Options.DrawModelColoringMode = cSurvey.Design.cOptions.DrawModelColoringModeEnum.Depth, CInt(200 * ((oLegs(i \ 2)(2) + oLegs(i \ 2)(5)) / 2 - sMinZ) / sRangeZ), 200)
+                        oPen.Color = If(Options.DrawModelColorGray, Color.FromArgb(iShade, iShade, iShade), Color.FromArgb(iShade, 0, 0))
+                    End If
                     e.Graphics.DrawLine(oPen, oLines(i), oLines(i + 1))
                 Next
             End Using

@@ -11,14 +11,5 @@ Namespace cSurveyPC
             ClientSize = New Size(300, 120)
             Text = "Disto"
         End Sub
-
-        ' Closing hides the window, so the main form can show it again.
-        Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
-            MyBase.OnFormClosing(e)
-            If e.CloseReason = CloseReason.UserClosing Then
-                e.Cancel = True
-                Hide()
-            End If
-        End Sub
     End Class
 End Namespace

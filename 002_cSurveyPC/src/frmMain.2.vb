@@ -136,6 +136,56 @@ Partial Public Class frmMain
     Me.bDisableZoomEvent = bZoomEventDisabled
   End Sub
 
+  Private Sub mnuZoomZoomIn_Click(sender As Object, e As EventArgs) Handles mnuZoomZoomIn.Click
+    pZoomBy(sZoomStep)
+  End Sub
+
+  Private Sub mnuZoomZoomOut_Click(sender As Object, e As EventArgs) Handles mnuZoomZoomOut.Click
+    pZoomBy(1 / sZoomStep)
+  End Sub
+
+  Private Sub mnuZoomZoomToFit_Click(sender As Object, e As EventArgs) Handles mnuZoomZoomToFit.Click, btnZoomsToFit.Click
+    pZoomToFit()
+  End Sub
+
+  ' Zoom center: the design's middle in the map's middle, at the same zoom.
+  Private Sub mnuZoomZoomCenter_Click(sender As Object, e As EventArgs) Handles mnuZoomZoomCenter.Click
+    If oCurrentDesign IsNot Nothing Then pMapCenter()
+  End Sub
+
+  Private Sub mnuZoom_DropDownOpening(sender As Object, e As EventArgs) Handles mnuZoom.DropDownOpening
+    Dim bCanZoom As Boolean = oCurrentDesign IsNot Nothing AndAlso oCurrentDesign.Type <> cSurvey.Design.cIDesign.cDesignTypeEnum.ThreeDModel
+    mnuZoomZoomCenter.Enabled = bCanZoom
+    mnuZoomZoomToFit.Enabled = bCanZoom
+    mnuZoomZoomIn.Enabled = bCanZoom
+    mnuZoomZoomOut.Enabled = bCanZoom
+  End Sub
+
+  ' Zooms by Factor keeping the point in the map's middle where it is.
+  Private Sub pZoomBy(Factor As Single)
+    If oCurrentDesign Is Nothing Then Exit Sub
+    Dim oCenter As New PointF(picMap.Width / sPaintZoom / 2 - oPaintTranslation.X, picMap.Height / sPaintZoom / 2 - oPaintTranslation.Y)
+    Dim bZoomEventDisabled As Boolean = Me.bDisableZoomEvent
+    Me.bDisableZoomEvent = True
+    pMapZoom(sPaintZoom / Me.sZoomRatio * Factor)
+    oPaintTranslation = New PointF(picMap.Width / sPaintZoom / 2 - oCenter.X, picMap.Height / sPaintZoom / 2 - oCenter.Y)
+    pMapScrollBarsRefresh()
+    Me.bDisableZoomEvent = bZoomEventDisabled
+  End Sub
+
+  ' The whole design in the map, with a tenth to spare.
+  Private Sub pZoomToFit()
+    If oCurrentDesign Is Nothing OrElse oCurrentDesign.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.ThreeDModel Then Exit Sub
+    Dim oBounds As RectangleF = oCurrentDesign.GetBounds(oCurrentOptions)
+    If oBounds.Width <= 0 AndAlso oBounds.Height <= 0 Then Exit Sub
+    Dim sFit As Single = Math.Min(picMap.Width / Math.Max(oBounds.Width, 0.001F), picMap.Height / Math.Max(oBounds.Height, 0.001F)) * 0.9F
+    Dim bZoomEventDisabled As Boolean = Me.bDisableZoomEvent
+    Me.bDisableZoomEvent = True
+    pMapZoom(sFit / Me.sZoomRatio)
+    pMapCenter()
+    Me.bDisableZoomEvent = bZoomEventDisabled
+  End Sub
+
   Private Sub frmMain_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
     Select Case e.KeyCode
       Case Keys.ControlKey, Keys.Menu, Keys.Shift, Keys.Alt
@@ -384,6 +434,17 @@ Partial Public Class frmMain
       oDockLS.Show(oDockPanel, DockState.DockRight)
       oDockLS.Hide()
     End If
+  End Sub
+
+  Private Sub mnuViewWorkspacesRestore_Click(sender As Object, e As EventArgs) Handles mnuViewWorkspacesRestore.Click
+    pDockStateLoad(True)
+    pToolbarStateLoad(True)
+    pWorkspacesMenuAndToolbarUpdate()
+  End Sub
+
+  ' The progress bar takes a fifth of the status bar; the text springs into the rest.
+  Private Sub sbMain_Resize(sender As Object, e As EventArgs) Handles sbMain.Resize
+    pnlStatusProgress.Width = Math.Max(50, sbMain.Width \ 5)
   End Sub
 
   Private Sub pJumplistCreate()

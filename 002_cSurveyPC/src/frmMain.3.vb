@@ -31,6 +31,18 @@ Partial Public Class frmMain
         End Try
     End Sub
 
+    Private Sub mnuDesignItemGeneric_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemGeneric.DropDownOpening
+        Try
+            Dim oItem As cSurveyPC.cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
+            mnuDesignItemGenericDivide.Enabled = oItem.CanBeDivided
+            mnuDesignItemGenericCombine.Enabled = oItem.CanBeCombined
+            mnuDesignItemGenericCombineAllSequences.Enabled = oItem.HaveEditablePoints
+            mnuDesignItemGenericCloseAllSequences.Enabled = oItem.HaveEditablePoints
+            mnuDesignItemGenericReorderSequence.Enabled = oItem.HaveEditablePoints
+        Catch ex As Exception
+        End Try
+    End Sub
+
     Private Sub mnuDesignItemLock_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemLock.Click
         ' The menu check is flipped first and then copied to the item. The toolbar button and the
         ' property checkbox are then set from the item, so all three controls agree.
@@ -250,6 +262,36 @@ Partial Public Class frmMain
         pSurveyRedraw()
     End Sub
 
+    Private Sub chk3DPlotShowModel_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chk3DPlotShowModel.CheckedChanged
+        pnl3dPlotModel.Enabled = chk3DPlotShowModel.Checked
+        If bDisabledObjectPropertyEvent Then Exit Sub
+        oCurrentOptions.DrawModel = chk3DPlotShowModel.Checked
+        p3DModelRedraw()
+    End Sub
+
+    Private Sub cbo3dPlotModelMode_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbo3dPlotModelMode.SelectedIndexChanged
+        If bDisabledObjectPropertyEvent Then Exit Sub
+        oCurrentOptions.DrawModelMode = cbo3dPlotModelMode.SelectedIndex
+        p3DModelRedraw()
+    End Sub
+
+    Private Sub cbo3dPlotModelColoringMode_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbo3dPlotModelColoringMode.SelectedIndexChanged
+        If bDisabledObjectPropertyEvent Then Exit Sub
+        oCurrentOptions.DrawModelColoringMode = cbo3dPlotModelColoringMode.SelectedIndex
+        p3DModelRedraw()
+    End Sub
+
+    Private Sub chk3dModelColorGray_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chk3dModelColorGray.CheckedChanged
+        If bDisabledObjectPropertyEvent Then Exit Sub
+        oCurrentOptions.DrawModelColorGray = chk3dModelColorGray.Checked
+        p3DModelRedraw()
+    End Sub
+
+    Private Sub p3DModelRedraw()
+        oHolos.Options = oCurrentOptions
+        pSurvey3DRedraw(cHolosViewer.InvalidateType.All)
+    End Sub
+
     Private Sub mnuDesignItemGenericDivide_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemGenericDivide.Click
         Try
             Dim item As cSurveyPC.cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
@@ -271,6 +313,40 @@ Partial Public Class frmMain
             pGetCurrentDesignTools().CombineItem(pGetCurrentDesignTools().CurrentItem)
             picMap.Cursor = Cursors.Help
         Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub mnuDesignItemItemsCombineGroup_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemItemsCombineGroup.Click
+        pItemsCombine(Nothing)
+    End Sub
+
+    Private Sub mnuDesignItemItemsCombineRockClipart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemItemsCombineRockClipart.Click, mnuDesignItemItemsCombineConcretionClipart.Click
+        pItemsCombine(oCurrentDesign.Layers(cSurveyPC.cSurvey.Design.cLayers.LayerTypeEnum.RocksAndConcretion))
+    End Sub
+
+    Private Sub mnuDesignItemItemsCombineSignClipart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemItemsCombineSignClipart.Click
+        pItemsCombine(oCurrentDesign.Layers(cSurveyPC.cSurvey.Design.cLayers.LayerTypeEnum.Signs))
+    End Sub
+
+    ' The selected items become one item (the first, holding the lines of all); Layer, if given, takes it.
+    Private Sub pItemsCombine(ByVal Layer As cSurveyPC.cSurvey.Design.cLayer)
+        Try
+            Dim tool As cSurveyPC.cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+            Dim oItems As List(Of cSurveyPC.cSurvey.Design.cItem) = DirectCast(tool.CurrentItem, cItemItems).Where(Function(oItem) oItem.CanBeCombined).ToList
+            If oItems.Count = 0 Then Exit Sub
+            Dim oFirst As cSurveyPC.cSurvey.Design.cItem = oItems(0)
+            oMousePointer.Push(Cursors.WaitCursor)
+            For Each oOther As cSurveyPC.cSurvey.Design.cItem In oItems.Skip(1)
+                oFirst.Layer.Items.Combine(oFirst, oOther)
+            Next
+            If Layer IsNot Nothing Then Layer.Items.Add(oFirst)
+            oMousePointer.Pop()
+            tool.SelectItem(oFirst)
+            tool.TakeUndoSnapshot()
+            pSurveyLoadTreeLayers()
+            pMapInvalidate()
+        Catch ex As Exception
+            pLogAdd(ex)
         End Try
     End Sub
 

@@ -407,6 +407,91 @@ Partial Public Class frmMain
             End Try
         End If
     End Sub
+    Private Sub cboPropBrushClipartAngleMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropBrushClipartAngleMode.SelectedIndexChanged
+        If bDisabledObjectPropertyEvent = False Then
+            Try
+                Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                oDt.CurrentItem.Brush.ClipartAngleMode = cboPropBrushClipartAngleMode.SelectedIndex
+                oDt.TakeUndoSnapshot()
+                pObjectPropertyLoad()
+                pMapInvalidate()
+            Catch
+
+            End Try
+        End If
+    End Sub
+    Private Sub txtPropBrushClipartAngle_ValueChanged(sender As Object, e As EventArgs) Handles txtPropBrushClipartAngle.ValueChanged
+        If bDisabledObjectPropertyEvent = False Then
+            Try
+                Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                oDt.CurrentItem.Brush.ClipartAngle = CType(txtPropBrushClipartAngle.Value, Single)
+                oDt.TakeUndoSnapshot()
+                pObjectPropertyLoad()
+                pMapInvalidate()
+            Catch
+
+            End Try
+        End If
+    End Sub
+    Private Sub txtPropBrushClipartDensity_ValueChanged(sender As Object, e As EventArgs) Handles txtPropBrushClipartDensity.ValueChanged
+        If bDisabledObjectPropertyEvent = False Then
+            Try
+                Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                oDt.CurrentItem.Brush.ClipartDensity = CType(txtPropBrushClipartDensity.Value, Single)
+                oDt.TakeUndoSnapshot()
+                pObjectPropertyLoad()
+                pMapInvalidate()
+            Catch
+
+            End Try
+        End If
+    End Sub
+    Private Sub txtPropBrushClipartZoomFactor_ValueChanged(sender As Object, e As EventArgs) Handles txtPropBrushClipartZoomFactor.ValueChanged
+        If bDisabledObjectPropertyEvent = False Then
+            Try
+                Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                oDt.CurrentItem.Brush.ClipartZoomFactor = CType(txtPropBrushClipartZoomFactor.Value, Single)
+                oDt.TakeUndoSnapshot()
+                pObjectPropertyLoad()
+                pMapInvalidate()
+            Catch
+
+            End Try
+        End If
+    End Sub
+    ''' <summary>
+    ''' The picked image becomes the brush's clipart, and the brush scatters it.
+    ''' </summary>
+    Private Sub cmdPropBrushBrowseClipart_Click(sender As Object, e As EventArgs) Handles cmdPropBrushBrowseClipart.Click
+        Using oDlg As New OpenFileDialog
+            oDlg.Filter = "Images (*.PNG;*.BMP;*.JPG;*.GIF)|*.PNG;*.BMP;*.JPG;*.GIF"
+            If oDlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                Try
+                    Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                    Using oImage As Image = Image.FromFile(oDlg.FileName)
+                        oDt.CurrentItem.Brush.ClipartImage = New Bitmap(oImage)
+                    End Using
+                    oDt.CurrentItem.Brush.PatternType = cBrush.PatternTypeEnum.Clipart
+                    picPropBrushClipartImage.Image = oDt.CurrentItem.Brush.ClipartImage
+                    oDt.TakeUndoSnapshot()
+                    pObjectPropertyLoad()
+                    pMapInvalidate()
+                Catch ex As Exception
+                    pLogAdd(ex)
+                End Try
+            End If
+        End Using
+    End Sub
+    Private Sub cmdPropBrushReseed_Click(sender As Object, e As EventArgs) Handles cmdPropBrushReseed.Click
+        Try
+            Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+            oDt.CurrentItem.Brush.Reseed()
+            oDt.TakeUndoSnapshot()
+            pMapInvalidate()
+        Catch
+
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Resizing applies only when Return is pressed, not on every keystroke. The text is converted

@@ -42,6 +42,15 @@ Partial Public Class frmMain
         oDesignTools.TakeUndoSnapshot()
         pMapInvalidate()
     End Sub
+    Private Sub mnuDesignItemGenericCombineAllSequences_Click(sender As Object, e As EventArgs) Handles mnuDesignItemGenericCombineAllSequences.Click
+        Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+
+        oDesignTools.CurrentItem.Points.CombineSequences()
+
+        oDesignTools.TakeUndoSnapshot()
+        pObjectPropertyLoad()
+        pMapInvalidate()
+    End Sub
     Private Sub cmdPropImageBrowse_Click(sender As Object, e As EventArgs) Handles cmdPropImageBrowse.Click
         Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
         Dim oItem As Items.cIItemImage = oDesignTools.CurrentItem
@@ -69,6 +78,28 @@ Partial Public Class frmMain
 
         oDesignTools.TakeUndoSnapshot()
         pObjectPropertyLoad()
+        pMapInvalidate()
+    End Sub
+    Private Sub cboPropCrossSectionMarkerArrowSize_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropCrossSectionMarkerArrowSize.SelectedIndexChanged
+        If bDisabledObjectPropertyEvent Then Exit Sub
+
+        Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+        Dim oItem As Items.cItemMarker = oDesignTools.CurrentItem
+        oItem.ArrowSize = cboPropCrossSectionMarkerArrowSize.SelectedIndex
+
+        oDesignTools.TakeUndoSnapshot()
+        pMapInvalidate()
+    End Sub
+    Private Sub chkPropCrossSectionMarkerArrowSizeEnabled_CheckedChanged(sender As Object, e As EventArgs) Handles chkPropCrossSectionMarkerArrowSizeEnabled.CheckedChanged
+        cboPropCrossSectionMarkerArrowSize.Enabled = chkPropCrossSectionMarkerArrowSizeEnabled.Checked
+        lblPropCrossSectionMarkerArrowSize.Enabled = chkPropCrossSectionMarkerArrowSizeEnabled.Checked
+        If bDisabledObjectPropertyEvent Then Exit Sub
+
+        Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+        Dim oItem As Items.cItemMarker = oDesignTools.CurrentItem
+        oItem.ArrowSizeEnabled = chkPropCrossSectionMarkerArrowSizeEnabled.Checked
+
+        oDesignTools.TakeUndoSnapshot()
         pMapInvalidate()
     End Sub
     Private Sub cmdPropImageScale100_Click(sender As Object, e As EventArgs) Handles cmdPropImageScale100.Click
@@ -238,9 +269,42 @@ Partial Public Class frmMain
     Private Sub pUndoRefresh()
         ' The toolbar button and the menu item both follow IsUndoable of the tools in use, so they
         ' are always enabled or disabled together.
-        Dim bUndo As Boolean = pGetCurrentTools().Undo.IsUndoable
+        Dim bUndo As Boolean = pGetCurrentUndo().IsUndoable
         btnUndo.Enabled = bUndo
         mnuEditUndo.Enabled = bUndo
+    End Sub
+    ' The data's history while the data dock has the focus, the current design's otherwise.
+    Private Function pGetCurrentUndo() As Editor.cUndo
+        If pnlDockData.ContainsFocus OrElse oCurrentDesign Is Nothing Then Return pGetCurrentTools().Undo
+        Return pGetCurrentDesignTools().Undo
+    End Function
+    Private Sub oTools_OnUndoChange(Sender As Object, e As EventArgs) Handles oTools.OnUndoChange, oPlanTools.OnUndoChange, oProfileTools.OnUndoChange, o3DTools.OnUndoChange
+        pUndoRefresh()
+    End Sub
+    Private Sub mnuEditUndo_Click(sender As Object, e As EventArgs) Handles mnuEditUndo.Click, btnUndo.Click
+        pUndo()
+    End Sub
+    ' One step back; a design step brings back new item objects, so the layers tree and panel are refilled.
+    Private Sub pUndo()
+        Dim oUndo As Editor.cUndo = pGetCurrentUndo()
+        If oUndo.IsUndoable Then
+            oMousePointer.Push(Cursors.WaitCursor)
+            Try
+                oUndo.Undo()
+            Catch ex As Exception
+                pLogAdd(ex)
+            End Try
+            oMousePointer.Pop()
+            If oUndo Is pGetCurrentTools().Undo Then
+                pSurveyCalculate(True)
+            Else
+                pSurveyLoadTreeLayers()
+                pObjectPropertyLoad()
+                pMapInvalidate()
+            End If
+            pClipboardAlign()
+        End If
+        pUndoRefresh()
     End Sub
     ''' <summary>
     ''' The previous frozen bitmap is disposed before a new one replaces it, so repeated edits do
@@ -372,7 +436,7 @@ Partial Public Class frmMain
         pMapInvalidate()
         pClipboardAlign()
     End Sub
-    Private Sub oPlanTools_OnItemSelect(ByVal Sender As Object, ByVal ToolEventArgs As Editor.cEditDesignTools.cEditDesignToolsEventArgs) Handles oProfileTools.OnItemSelect, oPlanTools.OnItemSelect
+    Private Sub oPlanTools_OnItemSelect(ByVal Sender As Object, ByVal ToolEventArgs As Editor.cEditDesignTools.cEditDesignToolsEventArgs) Handles oProfileTools.OnItemSelect, oPlanTools.OnItemSelect, o3DTools.OnItemSelect
         'Refresh the map 
         pMapInvalidate()
 

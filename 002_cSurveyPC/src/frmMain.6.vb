@@ -41,7 +41,7 @@ Namespace cSurveyPC
 Partial Public Class frmMain
     Inherits cForm
 
-    Private Sub mnuDesignObjectProp_Click(sender As Object, e As EventArgs)
+    Private Sub mnuDesignObjectProp_Click(sender As Object, e As EventArgs) Handles mnuViewObjectProp.Click
         pObjectPropShow(True)
         tabObjectProp.SelectTab(tabObjectPropMain)
     End Sub
@@ -157,6 +157,23 @@ Partial Public Class frmMain
         Regkey.Close()
         Regkey.Dispose()
         frmF = Nothing
+    End Sub
+
+    ' A closed window is disposed: clearing the reference makes the next use build a new one.
+    Private Sub frmD_FormClosed(sender As Object, e As FormClosedEventArgs) Handles frmD.FormClosed
+        frmD = Nothing
+    End Sub
+
+    Private Sub frmProg_FormClosed(sender As Object, e As EventArgs) Handles frmProg.FormClosed, frmProg.Disposed
+        frmProg = Nothing
+    End Sub
+
+    Private Sub frmS_FormClosed(sender As Object, e As FormClosedEventArgs) Handles frmS.FormClosed
+        frmS = Nothing
+    End Sub
+
+    Private Sub frmV_FormClosed(sender As Object, e As FormClosedEventArgs) Handles frmV.FormClosed
+        frmV = Nothing
     End Sub
 
     Private Sub frmF_OnFind(Sender As Object, e As frmFind.cFindEventArg) Handles frmF.OnFind
@@ -660,6 +677,13 @@ Partial Public Class frmMain
         ' timer rather than repeatedly.
         tmrClipboard.Stop()
         pClipboardAlign()
+    End Sub
+
+    ' The map's floating toolbar stays with the map; the clipboard commands follow the dock that takes the focus.
+    Private Sub oDockDesigner_Leave(sender As Object, e As EventArgs) Handles oDockDesigner.Leave
+        pFloatingToolbarHide()
+        tmrClipboard.Stop()
+        tmrClipboard.Start()
     End Sub
 
     Private Sub chkDesignStyle0_CheckedChanged(sender As Object, e As EventArgs) Handles chkDesignStyle0.CheckedChanged

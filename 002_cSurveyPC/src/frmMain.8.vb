@@ -213,6 +213,21 @@ Partial Public Class frmMain
 
     End Sub
 
+    ' The data fields of the current shot go to the other selected shots.
+    Private Sub mnuSegmentsReplicateData_Click(sender As Object, e As EventArgs) Handles mnuSegmentsReplicateData.Click
+        Dim oSource As cSurvey.cSegment = pGetCurrentTools().CurrentSegment
+        If oSource Is Nothing Then Exit Sub
+        oMousePointer.Push(Cursors.WaitCursor)
+        bDisableSegmentsChangeEvent = True
+        For Each oSegment As cSurvey.cSegment In pSegmentsFromGridSelection(True)
+            If oSegment IsNot oSource Then oSegment.DataProperties.CopyFrom(oSource.DataProperties)
+        Next
+        bDisableSegmentsChangeEvent = False
+        pGetCurrentTools().TakeUndoSnapshot()
+        pSurveySegmentsRefresh(True)
+        oMousePointer.Pop()
+    End Sub
+
     Private Function pSegmentsIsProfileBinded(ByVal Segments As cSegmentCollection) As Boolean
         For Each oSegment As cSurvey.cSegment In Segments
             If oSegment.IsProfileBinded Then Return True
@@ -285,6 +300,51 @@ Partial Public Class frmMain
         mnuDesignItemSegmentDirection4.Enabled = Not bHasPlanBinded
 
         oMousePointer.Pop()
+    End Sub
+
+    Private Sub mnuDesignItemSegmentSplayCreateBorder_DropDownOpening(sender As Object, e As EventArgs) Handles mnuDesignItemSegmentSplayCreateBorder.DropDownOpening
+        oMousePointer.Push(Cursors.WaitCursor)
+        Try
+            Dim oSegment As cSurvey.cSegment = CType(pGetCurrentDesignTools().CurrentItem, cItemSegment).Segment
+            Dim Segments As cSegmentCollection = oSurvey.Segments.GetCaveSegments(oSegment.Cave, oSegment.Branch)
+            ' A border can be made from splays only where the cave and branch have some.
+            mnuDesignItemSegmentSplayCreateBorderPanel.Enabled = Segments.Any(Function(oItem) oItem.Splay)
+        Catch
+        End Try
+        oMousePointer.Pop()
+    End Sub
+
+    Private Sub chkPropSegmentsLocked_CheckedChanged(sender As Object, e As EventArgs) Handles chkPropSegmentsLocked.CheckedChanged
+        If bDisabledObjectPropertyEvent Then Exit Sub
+        Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+        oDt.CurrentItem.SegmentsLocked = chkPropSegmentsLocked.Checked
+        oDt.TakeUndoSnapshot()
+        pObjectPropertyLoad()
+        pMapInvalidate()
+    End Sub
+
+    Private Sub cmdPropSegmentsRebind_Click(sender As Object, e As EventArgs) Handles cmdPropSegmentsRebind.Click
+        Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+        oMousePointer.Push(Cursors.WaitCursor)
+        Try
+            oDt.CurrentItem.Rebind()
+        Finally
+            oMousePointer.Pop()
+        End Try
+        oDt.TakeUndoSnapshot()
+        pObjectPropertyLoad()
+        pMapInvalidate()
+    End Sub
+
+    ' A bound shot picked in the list is shown in the shots grid; the map keeps its selection.
+    Private Sub lvPropSegmentsBinded_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lvPropSegmentsBinded.SelectedIndexChanged
+        If bDisabledObjectPropertyEvent OrElse lvPropSegmentsBinded.SelectedIndices.Count = 0 Then Exit Sub
+        Dim oSegment As cSurvey.cSegment = pGetCurrentDesignTools().CurrentItem.BindedSegments(lvPropSegmentsBinded.SelectedIndices(0))
+        Dim iIndex As Integer = oSurvey.Segments.ToList.IndexOf(oSegment)
+        If iIndex < 0 OrElse iIndex >= grdSegments.Rows.Count Then Exit Sub
+        grdSegments.ClearSelection()
+        grdSegments.Rows(iIndex).Selected = True
+        grdSegments.FirstDisplayedScrollingRowIndex = iIndex
     End Sub
 
 #Region "Controlli proprietà"

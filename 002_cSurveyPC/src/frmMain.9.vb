@@ -258,6 +258,64 @@ Partial Public Class frmMain
       End If
 
    End Sub
+
+   Private Sub mnuDesignItemClipartExport_Click(sender As Object, e As EventArgs) Handles mnuDesignItemClipartExport.Click, mnuDesignItemSignExport.Click
+      pItemClipartExport()
+   End Sub
+
+   Private Sub mnuDesignItemClipartSaveInGallery_Click(sender As Object, e As EventArgs) Handles mnuDesignItemClipartSaveInGallery.Click, mnuDesignItemSignSaveInGallery.Click
+      pItemClipartSaveInGallery()
+   End Sub
+
+   Private Sub pItemClipartExport()
+      Dim oItem As cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
+      If oItem Is Nothing Then Exit Sub
+      Using oDlg As New SaveFileDialog
+         oDlg.Filter = "SVG (*.SVG)|*.SVG"
+         oDlg.FileName = If(oItem.Name = "", oItem.Type.ToString, oItem.Name) & ".svg"
+         If oDlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            Try
+               File.WriteAllText(oDlg.FileName, pItemToSVG(oItem))
+            Catch ex As Exception
+               pLogAdd(ex)
+            End Try
+         End If
+      End Using
+   End Sub
+
+   ' The item goes into the gallery of its category (a folder of the galleries folder), which is then re-read.
+   Private Sub pItemClipartSaveInGallery()
+      Dim oItem As cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
+      If oItem Is Nothing Then Exit Sub
+      Try
+         Dim sFolder As String = Path.Combine(Application.StartupPath, "galleries", oItem.Category.ToString.ToLower)
+         Directory.CreateDirectory(sFolder)
+         Dim sName As String = If(oItem.Name = "", oItem.Type.ToString & " " & Now.ToString("yyyyMMddHHmmss"), oItem.Name)
+         File.WriteAllText(Path.Combine(sFolder, sName & ".svg"), pItemToSVG(oItem))
+         oDockClipart.LoadGalleries()
+         oGalleryIndex = Nothing
+      Catch ex As Exception
+         pLogAdd(ex)
+      End Try
+   End Sub
+
+   ' An SVG holding the item as drawn, 100 pixels a metre.
+   Private Function pItemToSVG(Item As cSurvey.Design.cItem) As String
+      Dim oBounds As RectangleF = Item.GetBounds
+      oBounds.Inflate(0.5, 0.5)
+      Dim iWidth As Integer = Math.Max(1, CInt(oBounds.Width * 100)), iHeight As Integer = Math.Max(1, CInt(oBounds.Height * 100))
+      Using oImage As New Bitmap(iWidth, iHeight), oStream As New MemoryStream
+         Using oGraphics As Graphics = Graphics.FromImage(oImage)
+            oGraphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+            oGraphics.ScaleTransform(100, 100)
+            oGraphics.TranslateTransform(-oBounds.Left, -oBounds.Top)
+            Item.Paint(oGraphics, oCurrentOptions, Nothing)
+         End Using
+         oImage.Save(oStream, Imaging.ImageFormat.Png)
+         Return "<svg xmlns=""http://www.w3.org/2000/svg"" xmlns:xlink=""http://www.w3.org/1999/xlink"" width=""" & iWidth & """ height=""" & iHeight & """>" &
+            "<image width=""" & iWidth & """ height=""" & iHeight & """ xlink:href=""data:image/png;base64," & Convert.ToBase64String(oStream.ToArray) & """/></svg>"
+      End Using
+   End Function
 #End Region
 
 #Region "Table sign update ---------------------------------------------------------------------"
@@ -278,6 +336,28 @@ Partial Public Class frmMain
 
       End If
 
+   End Sub
+
+   Private Sub cboPropSignRotateMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropSignRotateMode.SelectedIndexChanged
+      If Not bDisabledObjectPropertyEvent Then
+         Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+         Dim oItem As cSurvey.Design.Items.cIItemSign = oDesignTools.CurrentItem
+         oItem.SignRotateMode = cboPropSignRotateMode.SelectedIndex
+         oDesignTools.TakeUndoSnapshot()
+         pMapInvalidate()
+      End If
+   End Sub
+
+   ' The size changes the sign's bounds, so the panel is reloaded.
+   Private Sub cboPropSignSize_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropSignSize.SelectedIndexChanged
+      If Not bDisabledObjectPropertyEvent Then
+         Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+         Dim oItem As cSurvey.Design.Items.cIItemSign = oDesignTools.CurrentItem
+         oItem.SignSize = cboPropSignSize.SelectedIndex
+         oDesignTools.TakeUndoSnapshot()
+         pObjectPropertyLoad()
+         pMapInvalidate()
+      End If
    End Sub
 #End Region
 

@@ -966,6 +966,13 @@ Partial Class frmMain
         pFillEnum(cboPropSignFlip, GetType(cSurvey.Design.Items.cIItemSign.SignFlipEnum))
         pFillEnum(cboPropSignSize, GetType(cSurvey.Design.Items.cIItemSign.SignSizeEnum))
         pFillEnum(cboPropSignRotateMode, GetType(cSurvey.Design.Items.cIItemSign.SignRotateModeEnum))
+        txtPropBrushClipartAngle.Maximum = 360
+        txtPropBrushClipartDensity.DecimalPlaces = 1 : txtPropBrushClipartDensity.Minimum = 0.1D : txtPropBrushClipartDensity.Increment = 0.5D
+        txtPropBrushClipartZoomFactor.DecimalPlaces = 1 : txtPropBrushClipartZoomFactor.Minimum = 0.1D : txtPropBrushClipartZoomFactor.Maximum = 10 : txtPropBrushClipartZoomFactor.Increment = 0.1D
+        txtPropPlanSplayInclinationRangeMin.Minimum = -90 : txtPropPlanSplayInclinationRangeMin.Maximum = 90 : txtPropPlanSplayInclinationRangeMin.Value = -90
+        pFillEnum(cboPropCrossSectionMarkerArrowSize, GetType(cSurvey.Design.Items.cItemMarker.ArrowSizeEnum))
+        pFillEnum(cbo3dPlotModelMode, GetType(cSurvey.Design.cOptions.DrawModelModeEnum))
+        pFillEnum(cbo3dPlotModelColoringMode, GetType(cSurvey.Design.cOptions.DrawModelColoringModeEnum))
         lvPropSegmentsBinded.View = View.Details
         lvPropSegmentsBinded.Columns.Add(colPropSegmentsBindedSegment)
         imlPopup.Images.Add("error", My.Resources.[error])

@@ -14,7 +14,7 @@ Partial Public Class frmMain
 
 #End Region
 #Region "Constants"
-
+    Private Const sZoomStep As Single = 1.5
 
 #End Region
 #Region "Private variables"
@@ -613,6 +613,58 @@ Partial Public Class frmMain
         End If
     End Sub
 
+    ' The editor's fields are written to the current shot as soon as they change.
+    Private Sub cboSegmentCaveList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboSegmentCaveList.SelectedIndexChanged
+        Dim oSegment As cSurvey.cSegment = pGetCurrentTools().CurrentSegment
+        If bDisableSegmentsChangeEvent OrElse oSegment Is Nothing OrElse oSegment.Cave = cboSegmentCaveList.Text Then Exit Sub
+        oSegment.SetCave(cboSegmentCaveList.Text, "")
+        pGetCurrentTools().TakeUndoSnapshot()
+        pSurveySegmentsRefresh(True)
+        pMapInvalidate()
+    End Sub
+
+    Private Sub chkSegmentZSurvey_CheckedChanged(sender As Object, e As EventArgs) Handles chkSegmentZSurvey.CheckedChanged, chkSegmentCutSplay.CheckedChanged
+        Dim oSegment As cSurvey.cSegment = pGetCurrentTools().CurrentSegment
+        If bDisableSegmentsChangeEvent OrElse oSegment Is Nothing Then Exit Sub
+        Dim sName As String = If(sender Is chkSegmentZSurvey, "zsurvey", "cutsplay")
+        If CBool(oSegment.DataProperties.GetValue(sName, False)) = sender.Checked Then Exit Sub
+        oSegment.DataProperties.SetValue(sName, sender.Checked)
+        pGetCurrentTools().TakeUndoSnapshot()
+    End Sub
+
+    ' Copies the info list's rows (or the selected ones): values only, or name and value a line.
+    Private Sub pInfoCopy(List As ListView, All As Boolean, ValueOnly As Boolean)
+        Dim oText As New System.Text.StringBuilder
+        For Each oItem As ListViewItem In List.Items.Cast(Of ListViewItem).Where(Function(o) All OrElse o.Selected)
+            oText.AppendLine(If(ValueOnly, "", oItem.Text & vbTab) & oItem.SubItems(1).Text)
+        Next
+        If oText.Length > 0 Then Clipboard.SetText(oText.ToString)
+    End Sub
+
+    Private Sub mnuSegmentInfoCopyValue_Click(sender As Object, e As EventArgs) Handles mnuSegmentInfoCopyValue.Click
+        pInfoCopy(lvSegmentInfo, False, True)
+    End Sub
+
+    Private Sub mnuSegmentInfoCopyAllValue_Click(sender As Object, e As EventArgs) Handles mnuSegmentInfoCopyAllValue.Click
+        pInfoCopy(lvSegmentInfo, True, True)
+    End Sub
+
+    Private Sub mnuTrigpointInfoCopy_Click(sender As Object, e As EventArgs) Handles mnuTrigpointInfoCopy.Click
+        pInfoCopy(lvTrigpointInfo, False, False)
+    End Sub
+
+    Private Sub mnuTrigpointInfoCopyAll_Click(sender As Object, e As EventArgs) Handles mnuTrigpointInfoCopyAll.Click
+        pInfoCopy(lvTrigpointInfo, True, False)
+    End Sub
+
+    Private Sub mnuTrigpointInfoCopyValue_Click(sender As Object, e As EventArgs) Handles mnuTrigpointInfoCopyValue.Click
+        pInfoCopy(lvTrigpointInfo, False, True)
+    End Sub
+
+    Private Sub mnuTrigpointInfoCopyAllValue_Click(sender As Object, e As EventArgs) Handles mnuTrigpointInfoCopyAllValue.Click
+        pInfoCopy(lvTrigpointInfo, True, True)
+    End Sub
+
     Private Sub pSegmentSelect(Segment As cSurvey.cSegment, Flag1 As Boolean, Flag2 As Boolean)
         Dim iIndex As Integer = oSurvey.Segments.ToList.IndexOf(Segment)
         If iIndex < 0 OrElse iIndex >= grdSegments.Rows.Count Then Exit Sub
@@ -642,6 +694,34 @@ Partial Public Class frmMain
             oDockData.Activate()
             lvTrigPoints.Focus()
         End If
+    End Sub
+
+    Private Sub cmdPropSegmentGoto_Click(sender As Object, e As EventArgs) Handles cmdPropSegmentGoto.Click
+        Try
+            Dim oSegment As cSurvey.cSegment = CType(pGetCurrentDesignTools().CurrentItem, cSurvey.Design.Items.cItemSegment).Segment
+            pSegmentsShow(True)
+            pSegmentSelect(oSegment, False, False)
+        Catch
+        End Try
+    End Sub
+
+    Private Sub cmdPropTrigpointGoto_Click(sender As Object, e As EventArgs) Handles cmdPropTrigpointGoto.Click
+        Try
+            Dim oTrigpoint As cSurvey.cTrigPoint = CType(pGetCurrentDesignTools().CurrentItem, cSurvey.Design.Items.cItemTrigpoint).Trigpoint
+            pTrigpointsShow(True)
+            lvTrigPoints.SelectedObject = oTrigpoint
+        Catch
+        End Try
+    End Sub
+
+    ' Marks the current station as an entrance of the cave (or not), kept in the survey's design properties.
+    Private Sub mnuPlotInfoEntrance_Click(sender As Object, e As EventArgs) Handles mnuPlotInfoEntrance.Click
+        Dim oTrigpoint As cSurvey.cTrigPoint = oTools.CurrentTrigpoint
+        If oTrigpoint Is Nothing Then Exit Sub
+        Dim sName As String = "entrance." & oTrigpoint.Name
+        mnuPlotInfoEntrance.Checked = Not CBool(oSurvey.Properties.DesignProperties.GetValue(sName, False))
+        oSurvey.Properties.DesignProperties.SetValue(sName, mnuPlotInfoEntrance.Checked)
+        pSurveyTrigpointsRefresh(False)
     End Sub
 
     ' A station is rebuilt by every calculation and keeps no edits of its own: nothing to store.
@@ -698,6 +778,7 @@ Partial Public Class frmMain
             Dim oBounds As RectangleF = oCurrentDesign.GetBounds(oCurrentOptions)
             txtDesignLeft.Text = oBounds.Left.ToString("0.00")
             txtDesignTop.Text = oBounds.Top.ToString("0.00")
+            txtPropPlanSplayInclinationRangeMin.Value = pUpDownValue(txtPropPlanSplayInclinationRangeMin, oSurvey.Properties.PlanSplayInclinationRangeMin)
             If Not bItem Then Exit Sub
             chkPropLock.Checked = oItem.Locked
             frmMFT.btnPenLock.Checked = oItem.Locked
@@ -720,6 +801,11 @@ Partial Public Class frmMain
                 cboPropBrushPattern.SelectedIndex = pComboIndexOfType(cboPropBrushPattern, oItem.Brush.Type)
                 picPropBrushColor.BackColor = oItem.Brush.Color
                 cboPropBrushHatch.SelectedIndex = oItem.Brush.HatchType
+                cboPropBrushClipartAngleMode.SelectedIndex = oItem.Brush.ClipartAngleMode
+                txtPropBrushClipartAngle.Value = pUpDownValue(txtPropBrushClipartAngle, oItem.Brush.ClipartAngle)
+                txtPropBrushClipartDensity.Value = pUpDownValue(txtPropBrushClipartDensity, oItem.Brush.ClipartDensity)
+                txtPropBrushClipartZoomFactor.Value = pUpDownValue(txtPropBrushClipartZoomFactor, oItem.Brush.ClipartZoomFactor)
+                picPropBrushClipartImage.Image = oItem.Brush.ClipartImage
             End If
             If TypeOf oItem Is cSurvey.Design.Items.cItemSign Then
                 With DirectCast(oItem, cSurvey.Design.Items.cItemSign)
@@ -728,6 +814,10 @@ Partial Public Class frmMain
                     cboPropSignRotateMode.SelectedIndex = .SignRotateMode
                     cboPropSignFlip.SelectedIndex = .SignFlip
                 End With
+            End If
+            If TypeOf oItem Is cSurvey.Design.Items.cItemMarker Then
+                chkPropCrossSectionMarkerArrowSizeEnabled.Checked = DirectCast(oItem, cSurvey.Design.Items.cItemMarker).ArrowSizeEnabled
+                cboPropCrossSectionMarkerArrowSize.SelectedIndex = DirectCast(oItem, cSurvey.Design.Items.cItemMarker).ArrowSize
             End If
             If TypeOf oItem Is cSurvey.Design.Items.cIItemImage Then cboPropImageResizeMode.SelectedIndex = DirectCast(oItem, cSurvey.Design.Items.cIItemImage).ImageResizeMode
             If oItem.CanBeBinded Then
@@ -791,6 +881,13 @@ Partial Public Class frmMain
 
     Private Sub pPropertyItemSegment()
         pObjectPropertyLoad()
+    End Sub
+
+    Private Sub txtPropPlanSplayInclinationRangeMin_ValueChanged(sender As Object, e As EventArgs) Handles txtPropPlanSplayInclinationRangeMin.ValueChanged
+        If bDisabledObjectPropertyEvent OrElse oSurvey Is Nothing Then Exit Sub
+        oSurvey.Properties.PlanSplayInclinationRangeMin = CType(txtPropPlanSplayInclinationRangeMin.Value, Single)
+        oSurvey.Plan.Plot.Redraw(oCurrentOptions)
+        pMapInvalidate()
     End Sub
 
     Private Sub pFloatingToolbarHide()

@@ -43,6 +43,9 @@ Namespace cSurveyPC.cSurvey
 
         Public Property SplayMode As cSurvey.SplayModeEnum = cSurvey.SplayModeEnum.Automatic
 
+        ' The plan leaves out splays that slope down more than this (degrees).
+        Public Property PlanSplayInclinationRangeMin As Single = -90
+
         ' The origin station's name; "" = the first shot's From.
         Public Property Origin As String = ""
 
@@ -52,6 +55,7 @@ Namespace cSurveyPC.cSurvey
             Dim oElement As XmlElement = Parent.AppendChild(oXml.CreateElement("properties"))
             oElement.SetAttribute("gps", If(oGPS.Enabled, "1", "0"))
             oElement.SetAttribute("splaymode", CInt(SplayMode).ToString)
+            oElement.SetAttribute("plansplayinclinationmin", XmlConvert.ToString(PlanSplayInclinationRangeMin))
             If Not Template Then oElement.SetAttribute("origin", Origin)
             oDesignProperties.SaveTo(oElement.AppendChild(oXml.CreateElement("designproperties")))
             oDataTables.SaveTo(oElement)
@@ -73,6 +77,7 @@ Namespace cSurveyPC.cSurvey
             Dim oElement As XmlElement = Parent("properties")
             oGPS.Enabled = oElement.GetAttribute("gps") = "1"
             SplayMode = CInt(oElement.GetAttribute("splaymode"))
+            If oElement.HasAttribute("plansplayinclinationmin") Then PlanSplayInclinationRangeMin = XmlConvert.ToSingle(oElement.GetAttribute("plansplayinclinationmin"))
             Origin = oElement.GetAttribute("origin")
             oDesignProperties.LoadFrom(oElement("designproperties"))
             oDataTables.LoadFrom(oElement)

@@ -12,6 +12,11 @@ Namespace cSurveyPC.cSurvey.Data
             oValues(Name) = Value
         End Sub
 
+        ' Takes every value of Source, in place of its own.
+        Public Sub CopyFrom(Source As cDataProperties)
+            oValues = New Dictionary(Of String, Object)(Source.oValues)
+        End Sub
+
         Public Function GetValue(Name As String, DefaultValue As Object) As Object
             Dim oValue As Object = Nothing
             If oValues.TryGetValue(Name, oValue) Then Return oValue

@@ -18,7 +18,8 @@ Namespace cSurveyPC.cSurvey.Design
             oShots = New List(Of PointF())
             oStations = New List(Of PointF)
             For Each oSegment As cSegment In oSurvey.Segments
-                If oSegment.IsValid Then oShots.Add({oSegment.GetFromPoint(oDesign.Type), oSegment.GetToPoint(oDesign.Type)})
+                Dim bHidden As Boolean = oDesign.Type = cIDesign.cDesignTypeEnum.Plan AndAlso oSegment.Splay AndAlso oSegment.Inclination < oSurvey.Properties.PlanSplayInclinationRangeMin
+                If oSegment.IsValid AndAlso Not bHidden Then oShots.Add({oSegment.GetFromPoint(oDesign.Type), oSegment.GetToPoint(oDesign.Type)})
             Next
             For Each oTrigPoint As cTrigPoint In oSurvey.TrigPoints
                 oStations.Add(oTrigPoint.GetPoint(oDesign.Type))

@@ -401,8 +401,12 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
 #End Region
 
 #Region "Undo"
+        ' Raised after each snapshot, so the undo commands can follow.
+        Public Event OnUndoChange(Sender As Object, e As EventArgs)
+
         Public Sub TakeUndoSnapshot()
             oUndo.TakeSnapshot()
+            RaiseEvent OnUndoChange(Me, EventArgs.Empty)
         End Sub
 
         ' The design's layers and items as the survey file writes them.
