@@ -150,7 +150,10 @@ Partial Public Class frmMain
 
   ' Zoom center: the design's middle in the map's middle, at the same zoom.
   Private Sub mnuZoomZoomCenter_Click(sender As Object, e As EventArgs) Handles mnuZoomZoomCenter.Click
-    If oCurrentDesign IsNot Nothing Then pMapCenter()
+    If oCurrentDesign IsNot Nothing Then
+      pMapCenter()
+      pZoomFrozenDesktopRefresh()
+    End If
   End Sub
 
   Private Sub mnuZoom_DropDownOpening(sender As Object, e As EventArgs) Handles mnuZoom.DropDownOpening
@@ -170,7 +173,14 @@ Partial Public Class frmMain
     pMapZoom(sPaintZoom / Me.sZoomRatio * Factor)
     oPaintTranslation = New PointF(picMap.Width / sPaintZoom / 2 - oCenter.X, picMap.Height / sPaintZoom / 2 - oCenter.Y)
     pMapScrollBarsRefresh()
+    pZoomFrozenDesktopRefresh()
     Me.bDisableZoomEvent = bZoomEventDisabled
+  End Sub
+
+  ' An item in edit shows the map as a frozen image: it is taken again at the new zoom.
+  Private Sub pZoomFrozenDesktopRefresh()
+    If oFrozenDesktop IsNot Nothing Then pFrozeDesktopImage()
+    pMapInvalidate()
   End Sub
 
   ' The whole design in the map, with a tenth to spare.
@@ -183,6 +193,7 @@ Partial Public Class frmMain
     Me.bDisableZoomEvent = True
     pMapZoom(sFit / Me.sZoomRatio)
     pMapCenter()
+    pZoomFrozenDesktopRefresh()
     Me.bDisableZoomEvent = bZoomEventDisabled
   End Sub
 
