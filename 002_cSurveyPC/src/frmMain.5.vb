@@ -281,6 +281,10 @@ Partial Public Class frmMain
     Private Sub oTools_OnUndoChange(Sender As Object, e As EventArgs) Handles oTools.OnUndoChange, oPlanTools.OnUndoChange, oProfileTools.OnUndoChange, o3DTools.OnUndoChange
         pUndoRefresh()
     End Sub
+    ' The focus going into or out of the data dock changes which history the undo commands follow.
+    Private Sub oDockData_EnterLeave(sender As Object, e As EventArgs) Handles oDockData.Enter, oDockData.Leave
+        If oSurvey IsNot Nothing Then pUndoRefresh()
+    End Sub
     Private Sub mnuEditUndo_Click(sender As Object, e As EventArgs) Handles mnuEditUndo.Click, btnUndo.Click
         pUndo()
     End Sub
