@@ -849,8 +849,7 @@ Partial Class frmMain
         mnuTrigpointInfo.Items.AddRange({mnuTrigpointInfoCopy, mnuTrigpointInfoCopyAll, ToolStripMenuItem108, mnuTrigpointInfoCopyValue, mnuTrigpointInfoCopyAllValue})
         Dim mnuSegmentInfo As New ContextMenuStrip
         mnuSegmentInfo.Items.AddRange({mnuSegmentInfoCopyValue, mnuSegmentInfoCopyAllValue})
-        Dim mnuPlotInfo As New ContextMenuStrip
-        mnuPlotInfo.Items.Add(mnuPlotInfoEntrance)
+        mnuDesignItemSegmentTrigpoint.DropDownItems.Add(mnuPlotInfoEntrance)
         Dim mnuAliases As New ContextMenuStrip
         mnuAliases.Items.AddRange({mnuAliasesRemove, ToolStripMenuItem109, mnuAliasesRemoveAll})
         Dim mnuLayersAndItems As New ContextMenuStrip
