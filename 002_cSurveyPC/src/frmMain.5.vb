@@ -228,7 +228,7 @@ Partial Public Class frmMain
         End If
         Return oItemX
     End Function
-    Private Sub mnuHelpInfo_Click(sender As Object, e As EventArgs)
+    Private Sub mnuHelpInfo_Click(sender As Object, e As EventArgs) Handles mnuHelpInfo.Click
         Using [oF] As New frmAbout()
             [oF].ShowDialog(Me)
         End Using
@@ -430,7 +430,7 @@ Partial Public Class frmMain
         pGetCurrentDesignTools().LastCenterPoint = New PointF(0, 0)
         pMapInvalidate()
     End Sub
-    Private Sub mnuFilePrint_Click(sender As Object, e As EventArgs)
+    Private Sub mnuFilePrint_Click(sender As Object, e As EventArgs) Handles mnuFilePrint.Click
         pSurveyPrint()
     End Sub
 
@@ -480,7 +480,7 @@ Partial Public Class frmMain
     End Sub
 #End Region
 #Region "Clipboard"
-    Private Sub btnCut_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnCut_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCut.Click
         pClipboardCut()
     End Sub
     ''' <summary>
@@ -659,48 +659,48 @@ Partial Public Class frmMain
         oDesignTool1 = Nothing
         oMousePointer.Pop()
     End Sub
-    Private Sub mnuEditCut_Click(sender As Object, e As EventArgs)
+    Private Sub mnuEditCut_Click(sender As Object, e As EventArgs) Handles mnuEditCut.Click
         pClipboardCut()
     End Sub
-    Private Sub mnuEditCopy_Click(sender As Object, e As EventArgs)
+    Private Sub mnuEditCopy_Click(sender As Object, e As EventArgs) Handles mnuEditCopy.Click
         pClipboardCopy()
     End Sub
-    Private Sub mnuEditPaste_Click(sender As Object, e As EventArgs)
+    Private Sub mnuEditPaste_Click(sender As Object, e As EventArgs) Handles mnuEditPaste.Click
         pClipboardPaste()
     End Sub
-    Private Sub btnPaste_Click(sender As Object, e As EventArgs)
+    Private Sub btnPaste_Click(sender As Object, e As EventArgs) Handles btnPaste.Click
         pClipboardPaste()
     End Sub
-    Private Sub btnCopy_Click(sender As Object, e As EventArgs)
+    Private Sub btnCopy_Click(sender As Object, e As EventArgs) Handles btnCopy.Click
         pClipboardCopy()
     End Sub
-    Private Sub btnEditDelete_Click(sender As Object, e As EventArgs)
+    Private Sub btnEditDelete_Click(sender As Object, e As EventArgs) Handles btnEditDelete.Click, mnuEditDelete.Click, mnuDesignItemDelete.Click
         pClipboardDelete()
     End Sub
-    Private Sub btnDelete_Click(sender As Object, e As EventArgs)
+    Private Sub btnDelete_Click(sender As Object, e As EventArgs) Handles btnDelete.Click
         pClipboardDelete()
     End Sub
-    Private Sub mnuSegmentsDelete_Click(sender As Object, e As EventArgs)
+    Private Sub mnuSegmentsDelete_Click(sender As Object, e As EventArgs) Handles mnuSegmentsDelete.Click
         pSegmentDelete()
     End Sub
-    Private Sub mnuSegmentsCut_Click(sender As Object, e As EventArgs)
+    Private Sub mnuSegmentsCut_Click(sender As Object, e As EventArgs) Handles mnuSegmentsCut.Click
         pClipboardCut()
     End Sub
-    Private Sub mnuSegmentsCopy_Click(sender As Object, e As EventArgs)
+    Private Sub mnuSegmentsCopy_Click(sender As Object, e As EventArgs) Handles mnuSegmentsCopy.Click
         pClipboardCopy()
     End Sub
-    Private Sub mnuSegmentsPaste_Click(sender As Object, e As EventArgs)
+    Private Sub mnuSegmentsPaste_Click(sender As Object, e As EventArgs) Handles mnuSegmentsPaste.Click
         pClipboardPaste()
     End Sub
 #End Region
 #Region "Settings"
-    Private Sub mnuViewGraphics1_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewGraphics1_Click(sender As Object, e As EventArgs) Handles mnuViewGraphics1.Click
         pSettingsSetDesignQuality(DesignQualityLevelEnum.MediumQuality)
     End Sub
-    Private Sub mnuViewGraphics0_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewGraphics0_Click(sender As Object, e As EventArgs) Handles mnuViewGraphics0.Click
         pSettingsSetDesignQuality(DesignQualityLevelEnum.Base)
     End Sub
-    Private Sub mnuViewGraphics2_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewGraphics2_Click(sender As Object, e As EventArgs) Handles mnuViewGraphics2.Click
         pSettingsSetDesignQuality(DesignQualityLevelEnum.HighQuality)
     End Sub
     Private Sub pSettingsSetDesignQuality(ByVal Quality As DesignQualityLevelEnum, Optional ByVal ForceSetting As Boolean = False)
@@ -716,9 +716,9 @@ Partial Public Class frmMain
     End Sub
 #End Region
 #Region "Windows"
-    Private Sub mnuViewBars_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewBars_Click(sender As Object, e As EventArgs) Handles mnuViewBars.Click
     End Sub
-    Private Sub mnuViewBars_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub mnuViewBars_DropDownOpening(sender As Object, e As EventArgs) Handles mnuViewBars.DropDownOpening
         'Update bar state
         mnuViewBarsMain.Checked = tbMain.Visible
         mnuViewBarsView.Checked = tbView.Visible
@@ -730,23 +730,23 @@ Partial Public Class frmMain
         mnuViewBarsPen.Checked = bShowPenBar
 
     End Sub
-    Private Sub mnuViewBarsMain_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewBarsMain_Click(sender As Object, e As EventArgs) Handles mnuViewBarsMain.Click
         tbMain.Visible = Not tbMain.Visible
     End Sub
-    Private Sub mnuViewBarsView_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewBarsView_Click(sender As Object, e As EventArgs) Handles mnuViewBarsView.Click
         tbView.Visible = Not tbView.Visible
     End Sub
-    Private Sub mnuViewBarsLayer_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewBarsLayer_Click(sender As Object, e As EventArgs) Handles mnuViewBarsLayer.Click
         tbLayers.Visible = Not tbLayers.Visible
     End Sub
-    Private Sub mnuViewBarsTools_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewBarsTools_Click(sender As Object, e As EventArgs) Handles mnuViewBarsTools.Click
         tbDesign.Visible = Not tbDesign.Visible
     End Sub
-    Private Sub mnuViewBarsPen_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewBarsPen_Click(sender As Object, e As EventArgs) Handles mnuViewBarsPen.Click
         bShowPenBar = Not bShowPenBar
     End Sub
 
-    Private Sub btnProperty_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnProperty_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProperty.Click
         pSurveyProperty(Nothing)
     End Sub
 #End Region

@@ -41,12 +41,12 @@ Namespace cSurveyPC
 Partial Public Class frmMain
     Inherits cForm
 
-    Private Sub mnuDesignObjectProp_Click(sender As Object, e As EventArgs)
+    Private Sub mnuDesignObjectProp_Click(sender As Object, e As EventArgs) Handles mnuDesignObjectProp.Click
         pObjectPropShow(True)
         tabObjectProp.SelectTab(tabObjectPropMain)
     End Sub
 
-    Private Sub mnuDesignEndEdit_Click(sender As Object, e As EventArgs)
+    Private Sub mnuDesignEndEdit_Click(sender As Object, e As EventArgs) Handles mnuDesignEndEdit.Click
         ' The three end-edit controls are disabled together once editing ends, keeping the
         ' toolbar, pen window and menu in step.
         If pGetCurrentDesignTools.IsInEdit Then
@@ -60,32 +60,32 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub btnPenSmooting_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub btnPenSmooting_CheckedChanged(sender As Object, e As EventArgs) Handles btnPenSmooting.CheckedChanged
         ' The smoothing amount can only be changed while smoothing is switched on.
         cboPensSmooting.Enabled = btnPenSmooting.Checked
     End Sub
 
-    Private Sub btnPenSmooting_Click(sender As Object, e As EventArgs)
+    Private Sub btnPenSmooting_Click(sender As Object, e As EventArgs) Handles btnPenSmooting.Click
         btnPenSmooting.Checked = Not btnPenSmooting.Checked
     End Sub
 
-    Private Sub cboPensSmooting_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cboPensSmooting_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPensSmooting.SelectedIndexChanged
         ' The value is parsed with the current culture and must be a valid number.
         sPointPrecision = Single.Parse(cboPensSmooting.Text)
     End Sub
 
-    Private Sub mnuAliasesRemove_Click(sender As Object, e As EventArgs)
+    Private Sub mnuAliasesRemove_Click(sender As Object, e As EventArgs) Handles mnuAliasesRemove.Click
         ' The grid's uncommitted new row cannot be removed, so it is skipped.
         If Not grdTrigPointAliases.CurrentRow.IsNewRow Then
             grdTrigPointAliases.Rows.Remove(grdTrigPointAliases.CurrentRow)
         End If
     End Sub
 
-    Private Sub mnuAliasesRemoveAll_Click(sender As Object, e As EventArgs)
+    Private Sub mnuAliasesRemoveAll_Click(sender As Object, e As EventArgs) Handles mnuAliasesRemoveAll.Click
         grdTrigPointAliases.Rows.Clear()
     End Sub
 
-    Private Sub btnViewer_Click(sender As Object, e As EventArgs)
+    Private Sub btnViewer_Click(sender As Object, e As EventArgs) Handles btnViewer.Click
         pSurveyViewer()
     End Sub
 
@@ -128,7 +128,7 @@ Partial Public Class frmMain
         frmF.Show(Me)
 
     End Sub
-    Private Sub mnuEditFind_Click(sender As Object, e As EventArgs)
+    Private Sub mnuEditFind_Click(sender As Object, e As EventArgs) Handles mnuEditFind.Click
         pFind()
     End Sub
 
@@ -278,9 +278,8 @@ Partial Public Class frmMain
                 Dim itemMax As Integer = lvTrigPoints.Items.Count
 
                 Do
-                    ' Items are scanned only while the index is below Items.Count - 1, so the last
-                    ' station is never searched.
-                    While iIndex < itemMax - 1
+                    ' Every station up to the last one is searched.
+                    While iIndex < itemMax
                         pStatusSet(String.Format(GetLocalizedString("main.textpart92"), iIndex))
 
                         For Each oCulumn As OLVColumn In lvTrigPoints.Columns
@@ -331,18 +330,18 @@ Partial Public Class frmMain
 
         End Select
 
-        oMousePointer.Push(Cursors.Default)
+        oMousePointer.Pop()
     End Sub
 
-    Private Sub mnuTrigPointsFind_Click(sender As Object, e As EventArgs)
+    Private Sub mnuTrigPointsFind_Click(sender As Object, e As EventArgs) Handles mnuTrigPointsFind.Click
         pFind(frmFind.FindWhereEnum.TrigPoints)
     End Sub
 
-    Private Sub mnuSegmentsFind_Click(sender As Object, e As EventArgs)
+    Private Sub mnuSegmentsFind_Click(sender As Object, e As EventArgs) Handles mnuSegmentsFind.Click
         pFind(frmFind.FindWhereEnum.Segments)
     End Sub
 
-    Private Sub mnuFileTherion_Click(sender As Object, e As EventArgs)
+    Private Sub mnuFileTherion_Click(sender As Object, e As EventArgs) Handles mnuFileTherion.Click
         pSurveyTherionPad()
     End Sub
 
@@ -505,7 +504,7 @@ Partial Public Class frmMain
         End Using
     End Sub
 
-    Private Sub mnuViewBarsLog_Click(sender As Object, e As EventArgs)
+    Private Sub mnuViewBarsLog_Click(sender As Object, e As EventArgs) Handles mnuViewBarsLog.Click
         oDockConsole.Visible = Not oDockConsole.Visible
     End Sub
 
@@ -698,7 +697,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub txtDesignRotate_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs)
+    Private Sub txtDesignRotate_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles txtDesignRotate.PreviewKeyDown
 
         If e.KeyCode = Keys.Enter Then
             Try

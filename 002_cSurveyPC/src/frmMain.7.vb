@@ -22,6 +22,7 @@ Partial Public Class frmMain
         Try
             oFrm.txtFilename.Text = Filename
             If oFrm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                oMousePointer.Push(Cursors.WaitCursor)
                 Dim bImportData As Boolean = oFrm.chkPocketTopoImportData.Checked
                 Dim bImportGraphics As Boolean = oFrm.chkPocketTopoImportGraphics.Checked
                 Dim sCaveName As String = oFrm.txtCaveName.Text
@@ -368,6 +369,13 @@ Partial Public Class frmMain
             ' The dialog is disposed whether it was confirmed or cancelled.
             If oFrm IsNot Nothing Then oFrm.Dispose()
         End Try
+    End Sub
+
+    ' Into the open survey; an empty one takes the file's name.
+    Private Sub mnuFileImportPocketTopo_Click(sender As Object, e As EventArgs) Handles mnuFileImportPocketTopo.Click
+        Using oDialog As New OpenFileDialog With {.Filter = "PocketTopo (*.TXT)|*.TXT"}
+            If oDialog.ShowDialog(Me) = DialogResult.OK Then pSurveyImportPocketTopo(oDialog.FileName, oSurvey.Segments.Count > 0)
+        End Using
     End Sub
 
 End Class

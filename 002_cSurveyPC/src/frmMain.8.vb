@@ -28,7 +28,7 @@ Partial Public Class frmMain
         pSequenceRevert()
     End Sub
 
-    Private Sub mnuDesignItemPoint_Opening(sender As Object, e As CancelEventArgs)
+    Private Sub mnuDesignItemPoint_Opening(sender As Object, e As CancelEventArgs) Handles mnuDesignItemPoint.Opening
         ' The conversion items appear only in debug mode. AndAlso means CurrentItem is read only
         ' when that mode is on.
         Dim bAdvancedLineTypeEnabled As Boolean = bIsInDebug AndAlso pGetCurrentDesignTools().CurrentItem.HaveLineType
@@ -196,7 +196,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub mnuSegmentsTrigPoints_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub mnuSegmentsTrigPoints_DropDownOpening(sender As Object, e As EventArgs) Handles mnuSegmentsTrigPoints.DropDownOpening
         ' With no current segment, both trig point entries are disabled.
         If pGetCurrentTools().CurrentSegment Is Nothing Then
             mnuSegmentsTrigPointsFrom.Enabled = False
@@ -273,7 +273,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub mnuDesignItemSegmentDirection_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub mnuDesignItemSegmentDirection_DropDownOpening(sender As Object, e As EventArgs) Handles mnuDesignItemSegmentDirection.DropDownOpening
         oMousePointer.Push(Cursors.WaitCursor)
         Dim oSegment As cSurvey.cSegment = CType(pGetCurrentDesignTools().CurrentItem, cItemSegment).Segment
         Dim Segments As cSegmentCollection = oSurvey.Segments.GetCaveSegments(oSegment.Cave, oSegment.Branch)
@@ -488,14 +488,14 @@ Partial Public Class frmMain
         pMapInvalidate()
     End Sub
 
-    Private Sub picMap_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub picMap_Validating(sender As Object, e As CancelEventArgs) Handles picMap.Validating
         ' The flag blocks only the next focus change. It is cleared right away, so a later attempt
         ' succeeds unless the flag is set again.
         e.Cancel = bPicMapPreventChangeFocus
         bPicMapPreventChangeFocus = False
     End Sub
 
-    Private Sub cmdPropItemsHSpace_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdPropItemsHSpace_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPropItemsHSpace.Click
         Dim oDesignTools = pGetCurrentDesignTools()
         Dim oItems = CType(oDesignTools.CurrentItem, cItemItems)
 
@@ -529,7 +529,7 @@ Partial Public Class frmMain
     End Sub
 #End Region
 
-    Private Sub btnPropWarningClose_Click(sender As Object, e As EventArgs)
+    Private Sub btnPropWarningClose_Click(sender As Object, e As EventArgs) Handles btnPropWarningClose.Click
         pPropPopupHide()
     End Sub
 
@@ -561,7 +561,7 @@ Partial Public Class frmMain
         End With
     End Sub
 
-    Private Sub mnuLayersAndItemsSelectAllInCurrentLevel_Click(sender As Object, e As EventArgs)
+    Private Sub mnuLayersAndItemsSelectAllInCurrentLevel_Click(sender As Object, e As EventArgs) Handles mnuLayersAndItemsSelectAllInCurrentLevel.Click
         Dim oParentLayer As cLayer
         ' The selected node may be an item, in which case its layer is used, or a layer. For
         ' anything else oParentLayer stays Nothing and nothing is selected.
@@ -576,11 +576,11 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub mnuFileCleanUp_Click(sender As Object, e As EventArgs)
+    Private Sub mnuFileCleanUp_Click(sender As Object, e As EventArgs) Handles mnuFileCleanUp.Click
         pSurveyCleanUp()
     End Sub
 
-    Private Sub mnuEditSelectAll_Click(sender As Object, e As EventArgs)
+    Private Sub mnuEditSelectAll_Click(sender As Object, e As EventArgs) Handles mnuEditSelectAll.Click
         pClipboardSelectAll()
     End Sub
 

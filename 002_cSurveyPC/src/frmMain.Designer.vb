@@ -70,6 +70,7 @@ Partial Class frmMain
     Friend WithEvents btnLayer_Water As ToolStripButton
     Friend WithEvents btnPaste As ToolStripButton
     Friend WithEvents btnPenSmooting As ToolStripButton
+    Friend WithEvents btnEditDelete As ToolStripButton
     Friend WithEvents btnProperty As ToolStripButton
     Friend WithEvents btnPropWarningClose As Button
     Friend WithEvents btnViewer As ToolStripButton
@@ -203,6 +204,7 @@ Partial Class frmMain
     Friend WithEvents mnuEditPaste As ToolStripMenuItem
     Friend WithEvents mnuEditSelectAll As ToolStripMenuItem
     Friend WithEvents mnuFileCleanUp As ToolStripMenuItem
+    Friend WithEvents mnuFileImportPocketTopo As ToolStripMenuItem
     Friend WithEvents mnuFileExport As ToolStripMenuItem
     Friend WithEvents mnuFilePrint As ToolStripMenuItem
     Friend WithEvents mnuFileTherion As ToolStripMenuItem
@@ -282,6 +284,7 @@ Partial Class frmMain
         Me.btnMultiSelMode2 = New ToolStripButton("Select (touch)")
         Me.btnPaste = New ToolStripButton("Paste")
         Me.btnPenSmooting = New ToolStripButton("Smoothing")
+        Me.btnEditDelete = New ToolStripButton("Delete")
         Me.btnProperty = New ToolStripButton("Properties")
         Me.btnPropWarningClose = New Button
         Me.btnScrollMode = New ToolStripButton("Scroll")
@@ -536,6 +539,7 @@ Partial Class frmMain
         Me.mnuEditSelectAll = New ToolStripMenuItem("Select all")
         Me.mnuEditUndo = New ToolStripMenuItem("Undo")
         Me.mnuFileCleanUp = New ToolStripMenuItem("Clean up")
+        Me.mnuFileImportPocketTopo = New ToolStripMenuItem("Import PocketTopo...")
         Me.mnuFileExport = New ToolStripMenuItem("Export")
         Me.mnuFileExport3D = New ToolStripMenuItem("3D model...")
         Me.mnuFileExportTrack = New ToolStripMenuItem("Track...")
@@ -812,6 +816,7 @@ Partial Class frmMain
         Dim mnuHelp As New ToolStripMenuItem("Help")
         mnuMain.Items.AddRange({mnuFile, mnuEdit, mnuView, mnuZoom, mnuHelp})
         mnuFile.DropDownItems.AddRange({mnuFileSaveAsTemplate, mnuFileManageTemplates, ToolStripMenuItem56, mnuFileExport, mnuFileTherion, mnuFilePrint, mnuFileCleanUp})
+        mnuFile.DropDownItems.Add(mnuFileImportPocketTopo)
         mnuFileExport.DropDownItems.AddRange({mnuFileExport3D, mnuFileExportTrack})
         mnuEdit.DropDownItems.AddRange({mnuEditUndo, ToolStripMenuItem28, mnuEditCut, mnuEditCopy, mnuEditPaste, mnuEditDelete, ToolStripMenuItem29, mnuEditSelectAll, mnuEditFind})
         mnuView.DropDownItems.AddRange({mnuViewBars, mnuViewObjectProp, mnuViewGraphics, mnuViewPlotSegments, mnuViewPlotShowAlso, mnuViewWorkspaces})
@@ -859,6 +864,7 @@ Partial Class frmMain
         tbView.Items.AddRange({btnScrollMode, btnMultiSelMode1, btnMultiSelMode2, btnAltMode})
         tbLayers.Items.AddRange({btnLayer_Base, btnLayer_Soil, btnLayer_Water, btnLayer_Rocks, btnLayer_TerrainLevel, btnLayer_Borders, btnLayer_Signs, New ToolStripSeparator, btnFilterWhiteboard, btnFilterInvertFilter})
         tbDesign.Items.AddRange({btnEndEdit, btnPenSmooting, cboPensSmooting})
+        tbDesign.Items.Add(btnEditDelete)
         cboPensSmooting.Items.AddRange({"0.5", "1", "2", "5"})
         cboPensSmooting.DropDownStyle = ComboBoxStyle.DropDownList
         tbWorkspaces.Items.AddRange({btnWorkspaceSep1, btnWorkspacesManage, btnWorkspaceSep2})
@@ -938,7 +944,10 @@ Partial Class frmMain
         tblPropBrush.Controls.AddRange({pnlPropBrushGeneric, pnlPropBrushCustom})
         pPlace(pnlPropBrush, tblPropBrush)
         pPlace(pnlPropSign, cboPropSign, lblPropSignSize, cboPropSignSize, lblPropSignRotateMode, cboPropSignRotateMode, lblPropSignFlip, cboPropSignFlip)
-        pPlace(pnlPropTextFont, cboPropTextStyle, cboPropTextFontChar, optPropTextAlignLeft, optPropTextAlignCenter, optPropTextAlignRight, optPropTextVAlignTop, optPropTextVAlignCenter, optPropTextVAlignBottom)
+        ' The vertical options get a panel of their own, so checking one does not uncheck a horizontal one.
+        Dim pnlPropTextVAlign As New Panel
+        pPlace(pnlPropTextVAlign, optPropTextVAlignTop, optPropTextVAlignCenter, optPropTextVAlignBottom)
+        pPlace(pnlPropTextFont, cboPropTextStyle, cboPropTextFontChar, optPropTextAlignLeft, optPropTextAlignCenter, optPropTextAlignRight, pnlPropTextVAlign)
         pPlace(pnlPropSegmentsBinding, Label41, lvPropSegmentsBinded, cmdPropSegmentsRebind, chkPropSegmentsLocked)
         pPlace(pnlTrigpointName, cmdPropTrigpointGoto, cmdPropSegmentGoto)
         pPlace(pnlPropCaveBranches, pnlPropCaveBranchesColor, txtPropPlanSplayInclinationRangeMin)

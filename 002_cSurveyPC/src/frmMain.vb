@@ -419,45 +419,211 @@ Partial Public Class frmMain
 #End Region
 
 #Region "Commands"
-    Private Sub pSequencesTo(LineType As cSurvey.Design.Items.cIItemLine.LineTypeEnum, Flag1 As Boolean, Flag2 As Boolean)
+    ' With Force every sequence of the current item is rebuilt from its points as anchors; otherwise
+    ' only sequences whose point count does not fit the line type are. Beziers take two control
+    ' points on the straight line between each pair of anchors.
+    Private Sub pSequencesTo(LineType As cSurvey.Design.Items.cIItemLine.LineTypeEnum, Force As Boolean, CurrentSequenceOnly As Boolean)
+        Dim oDesignTools As cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+        Dim oLine As cSurvey.Design.Items.cIItemLine = TryCast(oDesignTools.CurrentItem, cSurvey.Design.Items.cIItemLine)
+        If oLine Is Nothing Then Exit Sub
+        Dim oPoints As cSurvey.Design.cPoints = oDesignTools.CurrentItem.Points
+        Dim oLists As List(Of List(Of cSurvey.Design.cPoint)) = oPoints.SplitSequences()
+        For i As Integer = 0 To oLists.Count - 1
+            Dim oList As List(Of cSurvey.Design.cPoint) = oLists(i)
+            If CurrentSequenceOnly AndAlso Not oList.Contains(oDesignTools.CurrentItemPoint) Then Continue For
+            If LineType = cSurvey.Design.Items.cIItemLine.LineTypeEnum.Beziers AndAlso (Force OrElse (oList.Count - 1) Mod 3 <> 0) Then
+                Dim oBezier As New List(Of cSurvey.Design.cPoint) From {oList(0)}
+                For j As Integer = 1 To oList.Count - 1
+                    Dim oA As PointF = oList(j - 1).Point
+                    Dim oB As PointF = oList(j).Point
+                    oBezier.Add(New cSurvey.Design.cPoint(oA.X + (oB.X - oA.X) / 3, oA.Y + (oB.Y - oA.Y) / 3))
+                    oBezier.Add(New cSurvey.Design.cPoint(oA.X + (oB.X - oA.X) * 2 / 3, oA.Y + (oB.Y - oA.Y) * 2 / 3))
+                    oBezier.Add(oList(j))
+                Next
+                oLists(i) = oBezier
+            End If
+        Next
+        oPoints.SetSequences(oLists)
+        oLine.LineType = LineType
     End Sub
 
+    ' The sequences of the current item with the one holding the selected point; Nothing when no point is selected.
+    Private Function pSequencesGet(ByRef Index As Integer) As List(Of List(Of cSurvey.Design.cPoint))
+        Dim oDesignTools As cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+        If oDesignTools.CurrentItem Is Nothing OrElse oDesignTools.CurrentItemPoint Is Nothing Then Return Nothing
+        Dim oLists As List(Of List(Of cSurvey.Design.cPoint)) = oDesignTools.CurrentItem.Points.SplitSequences()
+        Index = oLists.FindIndex(Function(oList) oList.Contains(oDesignTools.CurrentItemPoint))
+        If Index < 0 Then Return Nothing
+        Return oLists
+    End Function
+
+    Private Sub pSequencesSet(Lists As List(Of List(Of cSurvey.Design.cPoint)))
+        Dim oDesignTools As cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+        oDesignTools.CurrentItem.Points.SetSequences(Lists)
+        oDesignTools.TakeUndoSnapshot()
+        pMapInvalidate()
+    End Sub
+
+    ' A point that starts its sequence joins it to the previous one; any other point joins the next one to it.
     Private Sub pSequenceCombine()
+        Dim iIndex As Integer
+        Dim oLists As List(Of List(Of cSurvey.Design.cPoint)) = pSequencesGet(iIndex)
+        If oLists Is Nothing Then Exit Sub
+        If oLists(iIndex)(0) Is pGetCurrentDesignTools().CurrentItemPoint Then iIndex -= 1
+        If iIndex < 0 OrElse iIndex + 1 >= oLists.Count Then Exit Sub
+        oLists(iIndex + 1)(0).Pen = Nothing
+        oLists(iIndex).AddRange(oLists(iIndex + 1))
+        oLists.RemoveAt(iIndex + 1)
+        pSequencesSet(oLists)
     End Sub
 
     Private Sub pSequenceDelete()
+        Dim iIndex As Integer
+        Dim oLists As List(Of List(Of cSurvey.Design.cPoint)) = pSequencesGet(iIndex)
+        If oLists Is Nothing Then Exit Sub
+        oLists.RemoveAt(iIndex)
+        pGetCurrentDesignTools().EndAndSelectItem()
+        pSequencesSet(oLists)
     End Sub
 
+    ' The sequence's pen stays with its first point.
     Private Sub pSequenceRevert()
+        Dim iIndex As Integer
+        Dim oLists As List(Of List(Of cSurvey.Design.cPoint)) = pSequencesGet(iIndex)
+        If oLists Is Nothing Then Exit Sub
+        Dim oList As List(Of cSurvey.Design.cPoint) = oLists(iIndex)
+        Dim oPen As cSurvey.Design.cPen = oList(0).Pen
+        oList(0).Pen = Nothing
+        oList.Reverse()
+        oList(0).Pen = oPen
+        pSequencesSet(oLists)
     End Sub
 
+    ' Only Nothing is passed: the dialog has one page.
     Private Sub pSurveyProperty(Arg As Object)
+        Using oForm As New frmSurveyProperty(oSurvey)
+            If oForm.ShowDialog(Me) = DialogResult.OK Then
+                pSurveyCaption()
+                pSurveyCalculate(True)
+            End If
+        End Using
     End Sub
 
+    ' The 3D view of the survey in a window of its own.
     Private Sub pSurveyViewer()
+        Dim oForm As New cForm With {.Text = oSurvey.Name, .ClientSize = New Size(640, 480)}
+        oForm.Controls.Add(New cHolosViewer With {.Dock = DockStyle.Fill, .Survey = oSurvey})
+        oForm.Show(Me)
     End Sub
 
     Private Sub pSurveyPrint()
+        Using oForm As New frmPreview(oSurvey, oCurrentDesign, oCurrentOptions)
+            oForm.ShowDialog(Me)
+        End Using
     End Sub
 
+    ' Drops the items that need points and have none (as an unfinished drawing leaves them), and
+    ' the sessions and caves that no shot uses.
     Private Sub pSurveyCleanUp()
+        oMousePointer.Push(Cursors.WaitCursor)
+        Dim iCount As Integer
+        For Each oDesign As cSurvey.Design.cDesign In {oSurvey.Plan, oSurvey.Profile}
+            For Each oItem As cSurvey.Design.cItem In oDesign.GetAllItems
+                If oItem.Points.Count = 0 AndAlso oItem.Layer IsNot Nothing AndAlso oItem.Layer.Items.Contains(oItem) AndAlso Not {cSurvey.Design.Items.cIItem.cItemTypeEnum.Group, cSurvey.Design.Items.cIItem.cItemTypeEnum.None, cSurvey.Design.Items.cIItem.cItemTypeEnum.Sketch, cSurvey.Design.Items.cIItem.cItemTypeEnum.CrossSectionMarker, cSurvey.Design.Items.cIItem.cItemTypeEnum.Trigpoint, cSurvey.Design.Items.cIItem.cItemTypeEnum.Segment}.Contains(oItem.Type) Then
+                    oItem.Layer.Items.Remove(oItem)
+                    iCount += 1
+                End If
+            Next
+        Next
+        For Each oSession As cSurvey.cSession In oSurvey.Properties.Sessions.ToList
+            If Not oSurvey.Segments.Any(Function(oSegment) oSegment.Session Is oSession) Then
+                oSurvey.Properties.Sessions.Remove(oSession)
+                iCount += 1
+            End If
+        Next
+        For Each oCave As cSurvey.cCaveInfo In oSurvey.Properties.CaveInfos.ToList
+            If Not oSurvey.Segments.Any(Function(oSegment) oSegment.Cave = oCave.Name) Then
+                oSurvey.Properties.CaveInfos.Remove(oCave)
+                iCount += 1
+            End If
+        Next
+        pGetCurrentDesignTools().Reset()
+        pGetCurrentDesignTools().TakeUndoSnapshot()
+        pSurveyFillSessionList(False)
+        pSurveyFillCaveList(False)
+        pSurveyLoadTreeLayers()
+        pMapInvalidate()
+        pStatusSet("Clean up: " & iCount & " removed")
+        oMousePointer.Pop()
     End Sub
 
+    ' Writes the shots as a Therion survey (survey.th) and a thconfig that runs Command on it in a
+    ' new temporary folder, then runs the Therion program named by the global setting
+    ' therion.path (or the THERION environment variable). Output gets its console output and log.
     Private Function pSurveyExportToTherion(Command As String, ByRef Output As String) As Boolean
-        Return False
+        Try
+            Dim sTherion As String = oSurvey.GetGlobalSetting("therion.path", Environment.GetEnvironmentVariable("THERION"))
+            If String.IsNullOrEmpty(sTherion) Then
+                Output = "No Therion program set (setting therion.path or THERION)."
+                Return False
+            End If
+            Dim sFolder As String = IO.Path.Combine(IO.Path.GetTempPath, IO.Path.GetRandomFileName)
+            IO.Directory.CreateDirectory(sFolder)
+            Dim oTh As New Text.StringBuilder
+            oTh.AppendLine("encoding utf-8")
+            oTh.AppendLine("survey survey -title " & Chr(34) & oSurvey.Name.Replace(Chr(34), "'") & Chr(34))
+            oTh.AppendLine("  centreline")
+            oTh.AppendLine("    data normal from to length compass clino")
+            For Each oSegment As cSurvey.cSegment In oSurvey.Segments
+                If oSegment.From <> "" AndAlso (oSegment.To <> "" OrElse oSegment.Splay) Then
+                    oTh.AppendLine("    extend " & If(oSegment.Direction = cSurvey.cSurvey.DirectionEnum.Left, "left", "right"))
+                    oTh.AppendLine(String.Join(" ", {"   ", pTherionName(oSegment.From), If(oSegment.To = "", "-", pTherionName(oSegment.To)),
+                        oSegment.Distance.ToString(Globalization.CultureInfo.InvariantCulture), oSegment.Bearing.ToString(Globalization.CultureInfo.InvariantCulture), oSegment.Inclination.ToString(Globalization.CultureInfo.InvariantCulture)}))
+                End If
+            Next
+            oTh.AppendLine("  endcentreline")
+            oTh.AppendLine("endsurvey")
+            IO.File.WriteAllText(IO.Path.Combine(sFolder, "survey.th"), oTh.ToString)
+            IO.File.WriteAllText(IO.Path.Combine(sFolder, "thconfig"), "source survey.th" & vbLf & Command & vbLf)
+
+            Dim oInfo As New ProcessStartInfo(sTherion, "thconfig") With {.WorkingDirectory = sFolder, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .CreateNoWindow = True}
+            Using oProcess As Process = Process.Start(oInfo)
+                Dim sOut As String = oProcess.StandardOutput.ReadToEnd & oProcess.StandardError.ReadToEnd
+                oProcess.WaitForExit()
+                Dim sLog As String = IO.Path.Combine(sFolder, "therion.log")
+                Output = sOut & If(IO.File.Exists(sLog), IO.File.ReadAllText(sLog), "")
+                Return oProcess.ExitCode = 0
+            End Using
+        Catch ex As Exception
+            pLogAdd(ex)
+            Output = ex.Message
+            Return False
+        End Try
     End Function
 
+    ' Therion station names take no spaces.
+    Private Function pTherionName(Name As String) As String
+        Return Name.Replace(" ", "_")
+    End Function
+
+    ' Shots of ours (plain text is the extra format the grid takes).
     Private Function pClipboardCheckDataFormat() As Boolean
-        Return False
+        Return Clipboard.ContainsData(GetType(cSurvey.cSegment).FullName)
     End Function
 
     Private Function pClipboardCheckDesignExtraFormats() As Boolean
-        Return False
+        Return Clipboard.ContainsText
     End Function
 
     Private Function pClipboardCheckDesignFormat() As Boolean
-        Return False
+        Return Clipboard.ContainsData(GetType(cSurvey.Design.cItem).FullName)
     End Function
+
+    ' Where the focus moves the clipboard commands are aligned, once the move is over.
+    Private Sub tmrClipboard_Restart(sender As Object, e As EventArgs) Handles grdSegments.Enter, lvTrigPoints.Enter, picMap.Enter, picMap.Leave, grdSegments.SelectionChanged
+        tmrClipboard.Stop()
+        tmrClipboard.Start()
+    End Sub
 #End Region
 
 End Class

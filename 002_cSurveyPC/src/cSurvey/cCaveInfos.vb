@@ -17,6 +17,10 @@ Namespace cSurveyPC.cSurvey
             Return oCaveInfo
         End Function
 
+        Public Sub Remove(CaveInfo As cCaveInfo)
+            oItems.Remove(CaveInfo)
+        End Sub
+
         Public ReadOnly Property Count As Integer
             Get
                 Return oItems.Count

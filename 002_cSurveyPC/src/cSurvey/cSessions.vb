@@ -34,6 +34,10 @@ Namespace cSurveyPC.cSurvey
             Return sID
         End Function
 
+        Public Sub Remove(Session As cSession)
+            oItems.Remove(Session)
+        End Sub
+
         Public ReadOnly Property Count As Integer
             Get
                 Return oItems.Count
