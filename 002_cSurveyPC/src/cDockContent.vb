@@ -20,6 +20,23 @@ Namespace cSurveyPC
             End If
         End Sub
 
+        ' Shown and hidden in the panel (Visible of the form alone would not); one the panel has not
+        ' placed yet goes to the bottom.
+        Public Shadows Property Visible As Boolean
+            Get
+                Return DockPanel IsNot Nothing AndAlso DockState <> DockState.Unknown AndAlso Not IsHidden
+            End Get
+            Set(value As Boolean)
+                If Not value Then
+                    Hide()
+                ElseIf DockState = DockState.Unknown Then
+                    Show(DockPanel, DockState.DockBottom)
+                Else
+                    Show()
+                End If
+            End Set
+        End Property
+
         Protected Overrides Function GetPersistString() As String
             Return Name
         End Function

@@ -559,7 +559,7 @@ Partial Public Class frmMain
 
     ' Writes the shots as a Therion survey (survey.th) and a thconfig that runs Command on it in a
     ' new temporary folder, then runs the Therion program named by the global setting
-    ' therion.path (or the THERION environment variable). Output gets its console output and log.
+    ' therion.path (or the THERION environment variable). Output gets its log (or its console output).
     Private Function pSurveyExportToTherion(Command As String, ByRef Output As String) As Boolean
         Try
             Dim sTherion As String = oSurvey.GetGlobalSetting("therion.path", Environment.GetEnvironmentVariable("THERION"))
@@ -591,7 +591,7 @@ Partial Public Class frmMain
                 Dim sOut As String = oProcess.StandardOutput.ReadToEnd & oProcess.StandardError.ReadToEnd
                 oProcess.WaitForExit()
                 Dim sLog As String = IO.Path.Combine(sFolder, "therion.log")
-                Output = sOut & If(IO.File.Exists(sLog), IO.File.ReadAllText(sLog), "")
+                Output = If(IO.File.Exists(sLog), IO.File.ReadAllText(sLog), sOut)
                 Return oProcess.ExitCode = 0
             End Using
         Catch ex As Exception

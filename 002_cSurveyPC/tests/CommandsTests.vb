@@ -25,20 +25,16 @@ Namespace cSurveyPC.Tests
             Return If(oField IsNot Nothing, oField.GetValue(Form), GetType(frmMain).GetProperty(Name, iFlags).GetValue(Form))
         End Function
 
-        Private Shared Function pSurvey(Form As frmMain) As cSurvey.cSurvey
-            Return pField(Form, "oSurvey")
-        End Function
-
         Private Shared Function pDesignTools(Form As frmMain) As Helper.Editor.cEditDesignTools
             Return pField(Form, "oPlanTools")
         End Function
 
         ' Lets the clipboard commands' timer run, as it does while the user moves on.
         Private Shared Sub pWait()
-            Dim dEnd As Date = Date.Now.AddMilliseconds(300)
-            Do While Date.Now < dEnd
+            For i As Integer = 1 To 30
+                Threading.Thread.Sleep(10)
                 Application.DoEvents()
-            Loop
+            Next
         End Sub
 
         ' Brings the dock holding Control to the front and focuses Control.
@@ -46,13 +42,13 @@ Namespace cSurveyPC.Tests
             If Dock IsNot Nothing Then Dock.Activate()
             Control.Focus()
             Application.DoEvents()
-            Assert.True(Control.Focused, Control.Name & " focus")
+            Assert.True(Control.Focused)
         End Sub
 
         <Fact>
         Public Sub CopyTwoShotsAndPasteThemIntoTheGrid()
             Using oForm As frmMain = pOpen()
-                Dim oSurvey As cSurvey.cSurvey = pSurvey(oForm)
+                Dim oSurvey As cSurvey.cSurvey = pField(oForm, "oSurvey")
                 With oForm.grdSegments
                     ' The rows the shot list shows (one a shot, in survey order).
                     If .Rows.Count <= 1 Then .Rows.Add(oSurvey.Segments.Count)
@@ -64,7 +60,7 @@ Namespace cSurveyPC.Tests
                     .Rows(1).Cells(2).Selected = True
                     CType(pField(oForm, "oTools"), Helper.Editor.cEditTools).SelectSegment(oSurvey.Segments(1))
                     pWait()
-                    Assert.True(oForm.mnuEditCopy.Enabled, "copy")
+                    Assert.True(oForm.mnuEditCopy.Enabled)
                     oForm.mnuEditCopy.PerformClick()
                     .CurrentCell = .Rows(3).Cells(0)
                     pWait()
@@ -73,21 +69,19 @@ Namespace cSurveyPC.Tests
                 Assert.Equal({"A-B", "B-C", "C-D", "A-B", "B-C", "B-"}, oSurvey.Segments.Select(Function(s) s.From & "-" & s.To).ToArray)
                 Assert.Equal(10D, oSurvey.Segments(4).Distance)
                 Assert.Equal("Ready", oForm.pnlStatusText.Text)
-                oForm.Close()
             End Using
         End Sub
 
         <Fact>
         Public Sub CutAnItemOnTheMapAndPasteIt()
             Using oForm As frmMain = pOpen()
-                Dim oSurvey As cSurvey.cSurvey = pSurvey(oForm)
+                Dim oSurvey As cSurvey.cSurvey = pField(oForm, "oSurvey")
                 Dim oLayer As cLayer = oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Borders)
                 Dim oItem As cItemFreeHandLine = CType(oLayer, cLayerBorders).CreateBorder("", "")
                 oItem.Points.AddFromPaintPoint(New PointF(1, 1))
                 oItem.Points.AddFromPaintPoint(New PointF(4, 5))
                 pDesignTools(oForm).SelectItem(oItem)
                 pFocus(oForm.picMap, pField(oForm, "oDockDesigner"))
-                Application.DoEvents()
                 oForm.mnuEditCut.PerformClick()
                 Assert.Empty(oLayer.Items)
                 Application.DoEvents()
@@ -96,19 +90,18 @@ Namespace cSurveyPC.Tests
                 Dim oPasted As cItemFreeHandLine = oLayer.Items.Single
                 Assert.Equal(2, oPasted.Points.Count)
                 Assert.Equal(3.0F, oPasted.Points(1).X - oPasted.Points(0).X)
-                oForm.Close()
             End Using
         End Sub
 
         <Fact>
         Public Sub FindStationsByNameWildcardsAndTheLastOne()
             Using oForm As frmMain = pOpen()
-                Dim oSurvey As cSurvey.cSurvey = pSurvey(oForm)
+                Dim oSurvey As cSurvey.cSurvey = pField(oForm, "oSurvey")
                 If oForm.lvTrigPoints.Items.Count = 0 Then
                     oForm.colTrigpointsStation.AspectName = "Name"
                     oForm.lvTrigPoints.SetObjects(oSurvey.TrigPoints)
                 End If
-                CType(pField(oForm, "oDockData"), cDockContent).Activate()
+                pField(oForm, "oDockData").Activate()
                 Application.DoEvents()
                 Dim sNames As String() = oForm.lvTrigPoints.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray
                 oForm.mnuTrigPointsFind.PerformClick()
@@ -122,35 +115,32 @@ Namespace cSurveyPC.Tests
                     oFind.cmdOk.PerformClick()
                     Assert.Equal(If(sFind = "?", sNames(0), sFind), CType(oForm.lvTrigPoints.SelectedObject, cTrigPoint).Name)
                 Next
-                oFind.Close()
-                oForm.Close()
             End Using
         End Sub
 
         <Fact>
         Public Sub TherionPlanExportWritesTheOutputThroughTheStandIn()
             Using oForm As frmMain = pOpen()
-                Dim sTherion As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(CommandsTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "..", "..", "stubs", "Therion", "bin", "Debug", "net48", "therion.exe"))
+                Dim sTherion As String = Path.GetFullPath(Path.GetDirectoryName(New Uri(GetType(CommandsTests).Assembly.CodeBase).LocalPath) & "/../../../../../stubs/Therion/bin/Debug/net48/therion.exe")
                 Assert.True(File.Exists(sTherion), sTherion)
                 Using oKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Tordebex\cSurvey")
                     oKey.SetValue("therion.path", sTherion)
                 End Using
                 Dim sOutput As String = Path.Combine(Path.GetTempPath, Path.GetRandomFileName & " plan.svg")
                 Dim oArgs As Object() = {"export map -proj plan -fmt svg -output """ & sOutput & """", Nothing}
-                Assert.True(GetType(frmMain).GetMethod("pSurveyExportToTherion", iFlags).Invoke(oForm, oArgs), CStr(oArgs(1)))
+                Assert.True(GetType(frmMain).GetMethod("pSurveyExportToTherion", iFlags).Invoke(oForm, oArgs))
+                Assert.Contains("written", CStr(oArgs(1)))
                 Dim sLines As String() = File.ReadAllLines(sOutput)
                 Assert.Contains("B 10 0", sLines)
                 Assert.Contains("C 10 8.66", sLines)
                 Assert.Contains("B C", sLines)
-                Assert.Contains("written", CStr(oArgs(1)))
-                oForm.Close()
             End Using
         End Sub
 
         <Fact>
         Public Sub PocketTopoSampleAddsShotsSessionCaveBordersAndOrigin()
             Using oForm As frmMain = pOpen(New cSurvey.cSurvey)
-                Dim oSurvey As cSurvey.cSurvey = pSurvey(oForm)
+                Dim oSurvey As cSurvey.cSurvey = pField(oForm, "oSurvey")
                 Dim sFilename As String = Path.Combine(Path.GetTempPath, Path.GetRandomFileName & ".txt")
                 File.WriteAllText(sFilename, String.Join(vbCrLf, {"TRIP", "DATE 2012-03-04", "DECLINATION 2.50", "DATA",
                     "1.0|1.1|123.45|-12.30|5.678|>", "1.1|1.2|200.00|5.00|3.210|<", "1.1||90.00|0.00|1.000|>",
@@ -175,41 +165,38 @@ Namespace cSurveyPC.Tests
                 Assert.Equal(Color.Blue.ToArgb, oPlanBorder.Pen.Color.ToArgb)
                 Assert.Equal(2, oPlanBorder.Points.Count)
                 Assert.Equal(Color.Red.ToArgb, oSurvey.Profile.Layers(cLayers.LayerTypeEnum.Borders).Items.Single.Pen.Color.ToArgb)
-                oForm.Close()
             End Using
         End Sub
 
         <Fact>
         Public Sub FlippingABranchDirectionChangesTheProfile()
             Using oForm As frmMain = pOpen()
-                Dim oSurvey As cSurvey.cSurvey = pSurvey(oForm)
+                Dim oSurvey As cSurvey.cSurvey = pField(oForm, "oSurvey")
                 Assert.Equal(10.0F, oSurvey.TrigPoints("B").GetPoint(cIDesign.cDesignTypeEnum.Profile).X, 3)
                 pDesignTools(oForm).SelectItem(New cItemSegment(oSurvey, oSurvey.Profile, oSurvey.Segments(0)))
                 oForm.mnuDesignItemSegmentDirection4.PerformClick()
                 Assert.Equal(-10.0F, oSurvey.TrigPoints("B").GetPoint(cIDesign.cDesignTypeEnum.Profile).X, 3)
                 Assert.Equal(cSurvey.cSurvey.DirectionEnum.Right, oSurvey.Segments(1).Direction)
-                oForm.Close()
             End Using
         End Sub
 
         <Fact>
         Public Sub TextAlignmentReachesTheItem()
             Using oForm As frmMain = pOpen()
-                Dim oSurvey As cSurvey.cSurvey = pSurvey(oForm)
+                Dim oSurvey As cSurvey.cSurvey = pField(oForm, "oSurvey")
                 Dim oText As New cItemText(oSurvey, oSurvey.Plan, oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Signs)) With {.Text = "T"}
                 pDesignTools(oForm).SelectItem(oText)
                 oForm.optPropTextAlignRight.Checked = True
                 Assert.Equal(cIItemLineableText.TextAlignmentEnum.Right, oText.TextAlignment)
                 oForm.optPropTextVAlignBottom.Checked = True
                 Assert.Equal(cIItemVerticalLineableText.TextVerticalAlignmentEnum.Bottom, oText.TextVerticalAlignment)
-                oForm.Close()
             End Using
         End Sub
 
         <Fact>
         Public Sub SelectAllSelectsTheVisibleItemsOfTheLayer()
             Using oForm As frmMain = pOpen()
-                Dim oSurvey As cSurvey.cSurvey = pSurvey(oForm)
+                Dim oSurvey As cSurvey.cSurvey = pField(oForm, "oSurvey")
                 Dim oLayer As cLayerBorders = oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Borders)
                 Dim oItems As cItem() = {oLayer.CreateBorder("", ""), oLayer.CreateBorder("", ""), oLayer.CreateBorder("", "")}
                 oItems(1).HiddenInDesign = True
@@ -217,7 +204,6 @@ Namespace cSurveyPC.Tests
                 pFocus(oForm.picMap, pField(oForm, "oDockDesigner"))
                 oForm.mnuEditSelectAll.PerformClick()
                 Assert.Equal({oItems(0), oItems(2)}, CType(pDesignTools(oForm).CurrentItem, cItemItems).ToArray)
-                oForm.Close()
             End Using
         End Sub
     End Class
