@@ -151,6 +151,12 @@ Partial Public Class frmMain
 
     Private Sub pSurveyLoad(Filename As String, Append As Boolean)
         Try
+            ' A PocketTopo text export is imported, into a new survey unless appended.
+            If IO.Path.GetExtension(Filename).ToLower = ".txt" Then
+                If Not Append Then pSurveyNew(Nothing)
+                pSurveyImportPocketTopo(Filename, Append)
+                Exit Sub
+            End If
             pSurveySet(cSurvey.cSurvey.Load(Filename), Filename)
             pSurveyRecentsAdd(Filename)
         Catch ex As Exception

@@ -157,8 +157,9 @@ Namespace cSurveyPC.Tests
                                                 Next
                                             End Sub
                     oTimer.Start()
-                    GetType(frmMain).GetMethod("pSurveyImportPocketTopo", iFlags).Invoke(oForm, {sFilename, False})
+                    GetType(frmMain).GetMethod("pSurveyLoad", iFlags).Invoke(oForm, {sFilename, False})
                 End Using
+                oSurvey = pField(oForm, "oSurvey")
                 Assert.Equal({"1.0-1.1", "1.1-1.2", "1.1-"}, oSurvey.Segments.Select(Function(s) s.From & "-" & s.To).ToArray)
                 Assert.Equal(cSurvey.cSurvey.DirectionEnum.Left, oSurvey.Segments(1).Direction)
                 Assert.Equal(New Date(2012, 3, 4), oSurvey.Segments.Select(Function(s) s.Session).Distinct.Single.Date)
