@@ -4,12 +4,12 @@ Namespace cSurveyPC.cSurvey.Design.Items
     ''' on the shot and is never stored in a layer.
     ''' </summary>
     Public Class cItemSegment
-        Inherits cItem
+        Inherits cItemHandle
 
         Private oSegment As cSegment
 
         Public Sub New(Survey As cSurvey, Design As cDesign, Segment As cSegment)
-            MyBase.New(Survey, Design, Design.Layers(cLayers.LayerTypeEnum.Base), cIItem.cItemTypeEnum.Segment, cIItem.cItemCategoryEnum.None)
+            MyBase.New(Survey, Design, cIItem.cItemTypeEnum.Segment)
             Pen.Color = Color.Red
             Pen.Width = 0.1
             Me.Segment = Segment
@@ -33,55 +33,5 @@ Namespace cSurveyPC.cSurvey.Design.Items
                 Points.AddFromPaintPoint(oSegment.GetToPoint(oDesign.Type))
             End If
         End Sub
-
-#Region "What the item allows"
-        Public Overrides ReadOnly Property CanBeResized As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeRotated As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeBinded As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeMoved As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeLocked As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeHiddenInDesign As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeSendedToOtherDesign As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeDeleted As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-#End Region
     End Class
 End Namespace

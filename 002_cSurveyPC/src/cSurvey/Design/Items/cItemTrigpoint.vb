@@ -4,12 +4,12 @@ Namespace cSurveyPC.cSurvey.Design.Items
     ''' on the station and is never stored in a layer.
     ''' </summary>
     Public Class cItemTrigpoint
-        Inherits cItem
+        Inherits cItemHandle
 
         Private oTrigpoint As cTrigPoint
 
         Public Sub New(Survey As cSurvey, Design As cDesign, Trigpoint As cTrigPoint)
-            MyBase.New(Survey, Design, Design.Layers(cLayers.LayerTypeEnum.Base), cIItem.cItemTypeEnum.Trigpoint, cIItem.cItemCategoryEnum.None)
+            MyBase.New(Survey, Design, cIItem.cItemTypeEnum.Trigpoint)
             Pen.Color = Color.Red
             Pen.Width = 0.1
             Me.Trigpoint = Trigpoint
@@ -37,55 +37,5 @@ Namespace cSurveyPC.cSurvey.Design.Items
                 Graphics.DrawEllipse(oPen, Points.First.X - 0.3F, Points.First.Y - 0.3F, 0.6F, 0.6F)
             End Using
         End Sub
-
-#Region "What the item allows"
-        Public Overrides ReadOnly Property CanBeResized As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeRotated As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeBinded As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeMoved As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeLocked As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeHiddenInDesign As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeSendedToOtherDesign As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property CanBeDeleted As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-#End Region
     End Class
 End Namespace
