@@ -4,5 +4,9 @@ Namespace cSurveyPC
     ''' </summary>
     Public Class cItemNamePropertyControl
         Inherits UserControl
+
+        Public Sub New()
+            AutoSizeMode = AutoSizeMode.GrowAndShrink
+        End Sub
     End Class
 End Namespace

@@ -938,6 +938,7 @@ Partial Class frmMain
         tabObjectProp.TabPages.AddRange({tabObjectPropMain, tabObjectPropDesign})
         tabObjectProp.Dock = DockStyle.Fill
         pPlace(pnlPropPopup, picPropPopupWarning, lblPropPopupWarning, btnPropWarningClose)
+        pnlPropPopup.Visible = False
         pPlace(pnlPropInfo, cPropName, chkPropLock, optPropObjectSequence, cmdPropBringAhead, cmdPropBringOnTop, cmdPropSendBehind, cmdPropSendToBottom, cmdPropFlipH, cmdPropFlipV, txtPropRotate, cmdPropRotateLeft, cmdPropRotateRight, chkPropRotateCenterOnOrigin, txtPropScaleWidth, txtPropScaleHeight, cmdPropItemsHAlignLeft, cmdPropItemsHAlignCenter, cmdPropItemsHAlignRight, cmdPropItemsHSpace, cmdPropItemsVAlignTop, cmdPropItemsVAlignMiddle, cmdPropItemsVAlignBottom, cmdPropItemsVSpace, cmdPropPointsSequencesCombine, cmdPropPointsSequencesDelete, cmdPropPointsSequencesClose, cmdPropPointsSequencesRevert, cmdPropImageBrowse, cboPropImageResizeMode, cmdPropImageScale100, cmdPropImageScale250, cmdPropImageScale500, txtPropImageScaleFree, lblPropImageRotateAngle, txtPropImageRotateAngle, chkPropCrossSectionMarkerArrowSizeEnabled, lblPropCrossSectionMarkerArrowSize, cboPropCrossSectionMarkerArrowSize)
         pPlace(pnlPropPosition, lblPropPosition, txtPropLeft, lblPropLeftUM, txtPropTop, lblPropTopUM, cmdPropMoveLeft, cmdPropMoveTop, cmdPropMoveBottom, cmdPropMoveRight)
         pPlace(pnlPropSize, Label14, txtPropWidth, lblPropWidthUM, txtPropHeight, lblPropHeightUM)
@@ -1010,7 +1011,7 @@ Partial Class frmMain
         Dim iRowHeight As Integer = 0
         Parent.Width = 250
         For Each oControl As Control In Controls
-            If TypeOf oControl Is Label OrElse TypeOf oControl Is CheckBox OrElse TypeOf oControl Is RadioButton OrElse TypeOf oControl Is TableLayoutPanel Then oControl.AutoSize = True
+            If TypeOf oControl Is Label OrElse TypeOf oControl Is ButtonBase OrElse TypeOf oControl Is TableLayoutPanel OrElse TypeOf oControl Is UserControl Then oControl.AutoSize = True
             If iX > 3 AndAlso iX + oControl.Width > Parent.Width Then
                 iX = 3
                 iY += iRowHeight + 3
