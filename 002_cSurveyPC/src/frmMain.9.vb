@@ -428,7 +428,7 @@ Partial Public Class frmMain
    End Sub
 #End Region
 
-   Private Sub frmMain_ImeModeChanged(sender As Object, e As EventArgs)
+   Private Sub frmMain_ImeModeChanged(sender As Object, e As EventArgs) Handles Me.ImeModeChanged
 
    End Sub
 
