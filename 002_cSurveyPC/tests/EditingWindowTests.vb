@@ -95,7 +95,7 @@ Namespace cSurveyPC.Tests
                 oForm.grdSegments.CurrentCell = oForm.grdSegments.Rows(1).Cells(0)
                 Application.DoEvents()
                 Assert.Equal("1 - 2", oForm.lvSegmentInfo.Items(0).SubItems(1).Text)
-                Assert.Equal("1", oForm.lvTrigPoints.SelectedItems(0).Text)
+                Assert.Equal("1", oForm.lvTrigPoints.Items.Cast(Of ListViewItem).Single(Function(oItem) oItem.Selected).Text)
                 oForm.Close()
             End Using
         End Sub
