@@ -176,6 +176,7 @@ Partial Public Class frmMain
                                                 Case Else
                                                     Try
                                                         pColor = Color.FromName(sColor)
+                                                        If Not pColor.IsKnownColor Then pColor = Color.DimGray
                                                     Catch
                                                         pColor = Color.DimGray
                                                     End Try
