@@ -345,7 +345,7 @@ Partial Public Class frmMain
                         ' An existing origin is kept. With no STATIONS line, sStartPointName is
                         ' still "" and the origin stays empty.
                         If oSurvey.Properties.Origin = "" Then
-                            oSurvey.Properties.Origin = sStartPointName
+                            oSurvey.Properties.Origin = If(sStartPointName = "", "", sPrefix & sStartPointName.Trim.ToUpper)
                         End If
                     End If
                 Catch ex As Exception
