@@ -58,8 +58,12 @@ Namespace cSurveyPC.Tests
         <Fact>
         Public Sub OriginMovesTheZero()
             Dim oSurvey As cSurvey.cSurvey = NewSurvey()
+            oSurvey.Calculate()
+            Dim oStationC As cTrigPoint = oSurvey.TrigPoints("C")
             oSurvey.Properties.Origin = "C"
             oSurvey.Calculate()
+            ' A recalculation keeps the station objects that the editor may hold.
+            Assert.Same(oStationC, oSurvey.TrigPoints("C"))
 
             Dim dH As Double = 10 * Math.Cos(Math.PI / 6)
             pAssertPoint(0, 0, oSurvey.TrigPoints("C").GetPoint(cIDesign.cDesignTypeEnum.Plan))

@@ -180,7 +180,8 @@ Namespace cSurveyPC.cSurvey
                 If oSegment.From <> "" AndAlso oSegment.To <> "" Then
                     For Each sName As String In {oSegment.From, oSegment.To}
                         If Not oStations.ContainsKey(sName) Then
-                            oStations.Add(sName, New cTrigPoint(sName))
+                            ' A station that was there keeps its object (the editor may hold it), uncalculated.
+                            oStations.Add(sName, If(oTrigPoints.Contains(sName), oTrigPoints(sName).Reset(), New cTrigPoint(sName)))
                             oLinks.Add(sName, New List(Of cSegment))
                         End If
                         oLinks(sName).Add(oSegment)

@@ -60,6 +60,11 @@ Namespace cSurveyPC.cSurvey
             End Get
         End Property
 
+        Friend Function Reset() As cTrigPoint
+            bCalculated = False
+            Return Me
+        End Function
+
         Friend Sub SetPosition(East As Double, North As Double, Elevation As Double, Extended As Double)
             dEast = East
             dNorth = North
