@@ -310,6 +310,10 @@ Partial Public Class frmMain
         oVSB.Value = Math.Max(oVSB.Minimum, Math.Min(oVSB.Maximum, CInt(-oPaintTranslation.Y)))
     End Sub
 
+    Private Sub picMap_Resize(sender As Object, e As EventArgs) Handles picMap.Resize
+        pMapScrollBarsRefresh()
+    End Sub
+
     Private Sub oScrollBar_Scroll(sender As Object, e As ScrollEventArgs) Handles oHSB.Scroll, oVSB.Scroll
         oPaintTranslation = New PointF(-oHSB.Value, -oVSB.Value)
         pMapInvalidate()
