@@ -172,7 +172,7 @@ Namespace cSurveyPC.cSurvey.Helper.Editor
         ' and a current shot that is gone is deselected.
         Private Sub pEndChange()
             oSurvey.Calculate()
-            oUndo.TakeSnapshot()
+            TakeUndoSnapshot()
             pCheckCurrentSegment()
         End Sub
 
