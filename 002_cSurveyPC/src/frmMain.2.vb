@@ -255,7 +255,7 @@ Partial Public Class frmMain
 
   Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles Me.Load
     pDockStateLoad()
-    pToolbarStateLoad()
+    pToolbarStateLoad(bFirstRun)
 
     pWorkspacesMenuAndToolbarUpdate()
 
@@ -326,6 +326,7 @@ Partial Public Class frmMain
         tbDesign.Visible = oRegistry.GetValue("user.viewtoolsbar", 1)
         tbPens.Visible = oRegistry.GetValue("user.viewpensbar", 0)
         tbWorkspaces.Visible = oRegistry.GetValue("user.viewworkspacesbar", 0)
+        bShowPenBar = oRegistry.GetValue("user.viewpenbar", 0)
 
         ' A missing position yields an empty string for LoadToolbarPosition.
         LoadToolbarPosition(tsMain, tbMain, oRegistry.GetValue("user.viewmainbar.position", ""))

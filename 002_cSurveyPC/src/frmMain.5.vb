@@ -810,8 +810,15 @@ Partial Public Class frmMain
     Private Sub mnuViewBarsTools_Click(sender As Object, e As EventArgs) Handles mnuViewBarsTools.Click
         tbDesign.Visible = Not tbDesign.Visible
     End Sub
+    Private Sub mnuViewBarsPens_Click(sender As Object, e As EventArgs) Handles mnuViewBarsPens.Click
+        tbPens.Visible = Not tbPens.Visible
+    End Sub
+    Private Sub mnuViewBarsWorkspaces_Click(sender As Object, e As EventArgs) Handles mnuViewBarsWorkspaces.Click
+        tbWorkspaces.Visible = Not tbWorkspaces.Visible
+    End Sub
     Private Sub mnuViewBarsPen_Click(sender As Object, e As EventArgs) Handles mnuViewBarsPen.Click
         bShowPenBar = Not bShowPenBar
+        If bShowPenBar Then pFloatingToolbarShow() Else pFloatingToolbarHide()
     End Sub
 
     Private Sub btnProperty_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProperty.Click

@@ -213,6 +213,13 @@ Partial Public Class frmMain
 
     End Sub
 
+    ' The current shot's from / to station becomes the selected one in the stations list.
+    Private Sub mnuSegmentsTrigPointsFrom_Click(sender As Object, e As EventArgs) Handles mnuSegmentsTrigPointsFrom.Click, mnuSegmentsTrigPointsTo.Click
+        Dim oSegment As cSurvey.cSegment = pGetCurrentTools().CurrentSegment
+        pTrigpointsShow(True)
+        lvTrigPoints.SelectedObject = oSurvey.TrigPoints(If(sender Is mnuSegmentsTrigPointsFrom, oSegment.From, oSegment.To))
+    End Sub
+
     ' The data fields of the current shot go to the other selected shots.
     Private Sub mnuSegmentsReplicateData_Click(sender As Object, e As EventArgs) Handles mnuSegmentsReplicateData.Click
         Dim oSource As cSurvey.cSegment = pGetCurrentTools().CurrentSegment
@@ -320,6 +327,16 @@ Partial Public Class frmMain
         oDt.CurrentItem.SegmentsLocked = chkPropSegmentsLocked.Checked
         oDt.TakeUndoSnapshot()
         pObjectPropertyLoad()
+        pMapInvalidate()
+    End Sub
+
+    ' Locks the item as the item menu's Lock does.
+    Private Sub chkPropLock_CheckedChanged(sender As Object, e As EventArgs) Handles chkPropLock.CheckedChanged
+        If bDisabledObjectPropertyEvent Then Exit Sub
+        Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+        oDt.CurrentItem.Locked = chkPropLock.Checked
+        frmMFT.btnPenLock.Checked = chkPropLock.Checked
+        oDt.TakeUndoSnapshot()
         pMapInvalidate()
     End Sub
 
@@ -465,6 +482,26 @@ Partial Public Class frmMain
         ElseIf Not optPropTextVAlignTop.Checked AndAlso Not optPropTextVAlignCenter.Checked Then
             optPropTextVAlignBottom.Checked = True
         End If
+    End Sub
+
+    ' The last style, Custom, keeps the text's own font.
+    Private Sub cboPropTextStyle_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropTextStyle.SelectedIndexChanged
+        If bDisabledObjectPropertyEvent Then Return
+        Dim oDesignTools As cEditDesignTools = pGetCurrentDesignTools()
+        Dim oFont As cFont = CType(oDesignTools.CurrentItem, cItemText).Font
+        If cboPropTextStyle.SelectedItem.Type = cFont.FontTypeEnum.Custom Then oFont.Type = cFont.FontTypeEnum.Custom Else oFont.CopyFrom(cboPropTextStyle.SelectedItem)
+        oDesignTools.TakeUndoSnapshot()
+        pObjectPropertyLoad()
+        pMapInvalidate()
+    End Sub
+
+    ' The first entry, "(Default font)", is no font name.
+    Private Sub cboPropTextFontChar_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropTextFontChar.SelectedIndexChanged
+        If bDisabledObjectPropertyEvent Then Return
+        Dim oDesignTools As cEditDesignTools = pGetCurrentDesignTools()
+        CType(oDesignTools.CurrentItem, cItemText).Font.FontName = If(cboPropTextFontChar.SelectedIndex > 0, cboPropTextFontChar.SelectedItem, "")
+        oDesignTools.TakeUndoSnapshot()
+        pMapInvalidate()
     End Sub
 #End Region
 

@@ -178,6 +178,52 @@ Partial Public Class frmMain
       btnExportTrack.Enabled = oSurvey.Properties.GPS.Enabled AndAlso oGPSBaseEntity IsNot Nothing AndAlso Not oGPSBaseEntity.Coordinate(False)
 
    End Sub
+
+   ' The Therion pad's 3D export.
+   Private Sub mnuFileExport3D_Click(sender As Object, e As EventArgs) Handles mnuFileExport3D.Click, btnExport3D.Click
+      Dim oArgs As New frmTherionPad.cOnTherionPadEventArgs
+      frmThP_OnExport3D(Nothing, oArgs)
+      If oArgs.Error Then MsgBox(oArgs.Output, MsgBoxStyle.Exclamation)
+   End Sub
+
+   Private Sub mnuFileExportTrack_Click(sender As Object, e As EventArgs) Handles mnuFileExportTrack.Click, btnExportTrack.Click
+      Using SaveMap As New SaveFileDialog
+         SaveMap.Filter = GetLocalizedString("main.filetypeKML") & " (*.KML)|*.KML"
+         SaveMap.FileName = Path.GetFileNameWithoutExtension(Me.sFilename) & ".kml"
+         If SaveMap.ShowDialog(Me) = DialogResult.OK Then pSurveyExportTrack(SaveMap.FileName)
+      End Using
+   End Sub
+
+   ' The calculated stations and legs as a KML track.
+   Private Sub pSurveyExportTrack(Filename As String)
+      Dim oKml As New Text.StringBuilder("<?xml version=""1.0"" encoding=""UTF-8""?><kml xmlns=""http://www.opengis.net/kml/2.2""><Document>")
+      For Each oTrigPoint As cTrigPoint In oSurvey.TrigPoints.Where(Function(oItem) oItem.IsCalculated)
+         oKml.Append("<Placemark><name>" & Security.SecurityElement.Escape(oTrigPoint.Name) & "</name><Point><coordinates>" & pKmlCoordinates(oTrigPoint) & "</coordinates></Point></Placemark>")
+      Next
+      For Each oSegment As cSegment In oSurvey.Segments.Where(Function(oItem) oSurvey.TrigPoints.Contains(oItem.From) AndAlso oSurvey.TrigPoints.Contains(oItem.To))
+         If oSurvey.TrigPoints(oSegment.From).IsCalculated AndAlso oSurvey.TrigPoints(oSegment.To).IsCalculated Then
+            oKml.Append("<Placemark><name>" & Security.SecurityElement.Escape(oSegment.From & " - " & oSegment.To) & "</name><LineString><coordinates>" & pKmlCoordinates(oSurvey.TrigPoints(oSegment.From)) & " " & pKmlCoordinates(oSurvey.TrigPoints(oSegment.To)) & "</coordinates></LineString></Placemark>")
+         End If
+      Next
+      File.WriteAllText(Filename, oKml.Append("</Document></kml>").ToString)
+   End Sub
+
+   ' KML's "longitude,latitude,altitude" of a station.
+   Private Function pKmlCoordinates(TrigPoint As cTrigPoint) As String
+      Dim dValues() As Double = pGPSCoordinate(TrigPoint.East, TrigPoint.North, TrigPoint.Elevation)
+      Return String.Join(",", {dValues(1), dValues(0), dValues(2)}.Select(Function(dValue) dValue.ToString("R", Globalization.CultureInfo.InvariantCulture)))
+   End Function
+
+   ' Latitude, longitude and altitude of a point East, North and Elevation metres from the origin, worked
+   ' out from the base station's GPS coordinate on a local flat earth.
+   Private Function pGPSCoordinate(East As Double, North As Double, Elevation As Double) As Double()
+      Dim oBase As cTrigPoint = oSurvey.TrigPoints.GetGPSBaseReferencePoint()
+      Dim dBase() As Double = oBase.GPSCoordinate
+      Dim dRadius As Double = 6371000
+      Return {dBase(0) + (North - oBase.North) / dRadius * 180 / Math.PI,
+              dBase(1) + (East - oBase.East) / (dRadius * Math.Cos(dBase(0) * Math.PI / 180)) * 180 / Math.PI,
+              dBase(2) + Elevation - oBase.Elevation}
+   End Function
 #End Region
 
 #Region "Filters --------------------------------------------------------------------------------"
@@ -343,6 +389,17 @@ Partial Public Class frmMain
          Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
          Dim oItem As cSurvey.Design.Items.cIItemSign = oDesignTools.CurrentItem
          oItem.SignRotateMode = cboPropSignRotateMode.SelectedIndex
+         oDesignTools.TakeUndoSnapshot()
+         pMapInvalidate()
+      End If
+   End Sub
+
+   ' The combo follows the order of the sign values (pObjectPropertyLoad).
+   Private Sub cboPropSign_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropSign.SelectedIndexChanged
+      If Not bDisabledObjectPropertyEvent Then
+         Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+         Dim oItem As cSurvey.Design.Items.cIItemSign = oDesignTools.CurrentItem
+         oItem.Sign = [Enum].GetValues(GetType(cSurvey.Design.Items.cIItemSign.SignEnum))(cboPropSign.SelectedIndex)
          oDesignTools.TakeUndoSnapshot()
          pMapInvalidate()
       End If

@@ -910,6 +910,7 @@ Partial Class frmMain
         lvSegmentInfo.ContextMenuStrip = mnuSegmentInfo
         lvTrigpointInfo.ContextMenuStrip = mnuTrigpointInfo
         cboSessionList.DrawMode = DrawMode.OwnerDrawFixed
+        cboSessionList.DropDownStyle = ComboBoxStyle.DropDownList
         Dim pnlSegmentEdit As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
         pnlSegmentEdit.Controls.AddRange({lblSegmentCave, cboSegmentCaveList, cboSessionList, chkSegmentZSurvey, chkSegmentCutSplay, chkTrigpointZTurn})
         Dim pnlDataInfo As New FlowLayoutPanel With {.Dock = DockStyle.Right, .Width = 220, .FlowDirection = FlowDirection.TopDown}

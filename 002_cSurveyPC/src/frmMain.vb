@@ -88,6 +88,14 @@ Partial Public Class frmMain
         frmU = New frmUndoManager
         frmMFT = New frmMainFloatingToolbar
         pTemplatesEnumerate()
+        ' An error that a handler of the window leaves unhandled goes to the exception manager, and the program goes on.
+        AddHandler Application.ThreadException, AddressOf pExceptionManage
+    End Sub
+
+    Private Sub pExceptionManage(sender As Object, e As Threading.ThreadExceptionEventArgs)
+        Using frmEM As New frmExceptionManager(oSurvey, "", e.Exception)
+            frmEM.ShowDialog(Me)
+        End Using
     End Sub
 
     ' The dock and toolbar layout is stored as pWorkspaceApply stores a workspace, so the next start restores it.
@@ -96,6 +104,7 @@ Partial Public Class frmMain
         oDocument.AppendChild(oDocument.CreateElement("workspace"))
         frmManagekWorkspaces_OnGetWorkspaceState(Me, New frmManageWorkspaces.cManageWorkspacesStateEventArgs(oDocument))
         pWorkspaceApply(oDocument)
+        RemoveHandler Application.ThreadException, AddressOf pExceptionManage
     End Sub
 
     Private Sub pAutoSettings()
@@ -228,12 +237,22 @@ Partial Public Class frmMain
             Case cSurvey.cSurvey.OnProgressEventArgs.ProgressActionEnum.Begin
                 pnlStatusProgress.Visible = True
                 pnlStatusProgress.Value = 0
+                If (Options And cSurvey.cSurvey.OnProgressEventArgs.ProgressOptionsEnum.PercentageVisible) <> 0 Then
+                    frmProg = New frmProgress
+                    frmProg.Show(Me)
+                End If
             Case cSurvey.cSurvey.OnProgressEventArgs.ProgressActionEnum.Progress
                 pnlStatusProgress.Value = Math.Max(0, Math.Min(100, CInt(Progress * 100)))
             Case cSurvey.cSurvey.OnProgressEventArgs.ProgressActionEnum.End
                 pnlStatusProgress.Visible = False
+                If frmProg IsNot Nothing Then frmProg.Close()
         End Select
         pStatusSet(Text)
+        If frmProg IsNot Nothing Then
+            frmProg.lblText.Text = Text
+            frmProg.pbProgress.Value = pnlStatusProgress.Value
+            frmProg.lblPercentage.Text = pnlStatusProgress.Value & "%"
+        End If
         Application.DoEvents()
     End Sub
 #End Region
@@ -734,6 +753,26 @@ Partial Public Class frmMain
         pSurveyTrigpointsRefresh(False)
     End Sub
 
+    ' A GPS coordinate typed for the current station; a wrong value changes nothing.
+    Private Sub mnuDesignItemSegmentSetCoordinate_Click(sender As Object, e As EventArgs) Handles mnuDesignItemSegmentSetCoordinate.Click
+        Dim oTrigpoint As cSurvey.cTrigPoint = oTools.CurrentTrigpoint
+        Dim sText As String = InputBox("Latitude; longitude; altitude", mnuDesignItemSegmentSetCoordinate.Text, If(oTrigpoint.Coordinate(False), "", String.Join("; ", oTrigpoint.GPSCoordinate)))
+        Try
+            Dim dValues() As Double = sText.Split(";"c).Select(Function(sPart) Double.Parse(sPart, Globalization.CultureInfo.InvariantCulture)).ToArray
+            If dValues.Length = 3 AndAlso Math.Abs(dValues(0)) <= 90 AndAlso Math.Abs(dValues(1)) <= 180 Then oTrigpoint.GPSCoordinate = dValues
+        Catch
+        End Try
+    End Sub
+
+    ' The marked point of the plan, placed from the base station's coordinate as Track... places the stations.
+    Private Sub mnuDesignItemSegmentSetCoordinateCP_Click(sender As Object, e As EventArgs) Handles mnuDesignItemSegmentSetCoordinateCP.Click
+        Dim oPoint As PointF = pGetCurrentDesignTools().CurrentMarkedDesktopPoint.Point
+        Try
+            oTools.CurrentTrigpoint.GPSCoordinate = pGPSCoordinate(oPoint.X, -oPoint.Y, oTools.CurrentTrigpoint.Elevation)
+        Catch
+        End Try
+    End Sub
+
     ' A station is rebuilt by every calculation and keeps no edits of its own: nothing to store.
     Private Sub pTrigPointSave(Trigpoint As cSurvey.cTrigPoint)
     End Sub
@@ -825,6 +864,11 @@ Partial Public Class frmMain
                     cboPropSignFlip.SelectedIndex = .SignFlip
                 End With
             End If
+            If TypeOf oItem Is cSurvey.Design.Items.cItemText Then
+                Dim oFont As cSurvey.Design.cFont = DirectCast(oItem, cSurvey.Design.Items.cItemText).Font
+                cboPropTextStyle.SelectedIndex = pComboIndexOfType(cboPropTextStyle, oFont.Type)
+                cboPropTextFontChar.SelectedIndex = Math.Max(0, cboPropTextFontChar.Items.IndexOf(oFont.FontName))
+            End If
             If TypeOf oItem Is cSurvey.Design.Items.cItemMarker Then
                 chkPropCrossSectionMarkerArrowSizeEnabled.Checked = DirectCast(oItem, cSurvey.Design.Items.cItemMarker).ArrowSizeEnabled
                 cboPropCrossSectionMarkerArrowSize.SelectedIndex = DirectCast(oItem, cSurvey.Design.Items.cItemMarker).ArrowSize
@@ -904,10 +948,10 @@ Partial Public Class frmMain
         frmMFT.Hide()
     End Sub
 
-    ' The floating toolbar follows a selected item that can be edited, over the map's top-left corner.
+    ' The floating toolbar follows a selected item that can be edited, over the map's top-left corner, while View > Bars > Pen is on.
     Private Sub pFloatingToolbarShow()
         Dim oItem As cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
-        If oItem Is Nothing OrElse Not picMap.Visible OrElse Not Visible Then
+        If oItem Is Nothing OrElse Not bShowPenBar OrElse Not picMap.Visible OrElse Not Visible Then
             pFloatingToolbarHide()
             Exit Sub
         End If

@@ -29,7 +29,17 @@ Namespace cSurveyPC
             Application.EnableVisualStyles()
             Application.SetCompatibleTextRenderingDefault(False)
             Application.AddMessageFilter(New cKeyStateFilter)
-            Application.Run(New frmMain(New cCommandLineParameters(Args)))
+            Dim oMain As New frmMain(New cCommandLineParameters(Args))
+            ' An error that escapes the message loop goes where the window's handler errors go (frmMain's
+            ' Application.ThreadException handler, the exception manager), and the window runs on.
+            Do
+                Try
+                    Application.Run(oMain)
+                    Exit Do
+                Catch ex As Exception
+                    Application.OnThreadException(ex)
+                End Try
+            Loop
         End Sub
 
         Public Function GetReleaseVersion() As String

@@ -181,7 +181,7 @@ Namespace cSurveyPC.cSurvey
                     For Each sName As String In {oSegment.From, oSegment.To}
                         If Not oStations.ContainsKey(sName) Then
                             ' A station that was there keeps its object (the editor may hold it), uncalculated.
-                            oStations.Add(sName, If(oTrigPoints.Contains(sName), oTrigPoints(sName).Reset(), New cTrigPoint(sName)))
+                            oStations.Add(sName, If(oTrigPoints.Contains(sName), oTrigPoints(sName).Reset(), New cTrigPoint(Me, sName)))
                             oLinks.Add(sName, New List(Of cSegment))
                         End If
                         oLinks(sName).Add(oSegment)
@@ -215,7 +215,7 @@ Namespace cSurveyPC.cSurvey
                         If oSegment.To <> "" Then
                             oTo = oStations(oSegment.To)
                         ElseIf oSegment.Splay Then
-                            oTo = New cTrigPoint("")
+                            oTo = New cTrigPoint(Me, "")
                             pMove(oFrom, oTo, oSegment, 1)
                         Else
                             oTo = Nothing

@@ -9,8 +9,10 @@ Namespace cSurveyPC.cSurvey
         Private dNorth As Double
         Private dElevation As Double
         Private dExtended As Double
+        Private oSurvey As cSurvey
 
-        Friend Sub New(Name As String)
+        Friend Sub New(Survey As cSurvey, Name As String)
+            oSurvey = Survey
             sName = Name
         End Sub
 
@@ -24,10 +26,23 @@ Namespace cSurveyPC.cSurvey
         Public ReadOnly Property IsSystem As Boolean
 
         ' True when the station has no coordinate: with Calculated, no calculated position; without,
-        ' no GPS coordinate of its own (none can be given to a station yet).
+        ' no GPS coordinate of its own.
         Public Function Coordinate(Calculated As Boolean) As Boolean
-            Return Not (Calculated AndAlso bCalculated)
+            Return If(Calculated, Not bCalculated, GPSCoordinate Is Nothing)
         End Function
+
+        ' The station's own GPS coordinate {latitude, longitude, altitude}, or Nothing; the survey file
+        ' keeps it among the design properties.
+        Public Property GPSCoordinate As Double()
+            Get
+                Dim sValue As String = oSurvey.Properties.DesignProperties.GetValue("coordinate." & sName, "")
+                If sValue = "" Then Return Nothing
+                Return sValue.Split(";"c).Select(Function(sPart) Double.Parse(sPart, Globalization.CultureInfo.InvariantCulture)).ToArray
+            End Get
+            Set(Value As Double())
+                oSurvey.Properties.DesignProperties.SetValue("coordinate." & sName, String.Join(";", Value.Select(Function(dValue) dValue.ToString("R", Globalization.CultureInfo.InvariantCulture))))
+            End Set
+        End Property
 
         Friend ReadOnly Property IsCalculated As Boolean
             Get
