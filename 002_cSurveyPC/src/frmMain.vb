@@ -98,13 +98,16 @@ Partial Public Class frmMain
         End Using
     End Sub
 
+    Private Sub frmMain_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        RemoveHandler Application.ThreadException, AddressOf pExceptionManage
+    End Sub
+
     ' The dock and toolbar layout is stored as pWorkspaceApply stores a workspace, so the next start restores it.
     Private Sub frmMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Dim oDocument As New Xml.XmlDocument
         oDocument.AppendChild(oDocument.CreateElement("workspace"))
         frmManagekWorkspaces_OnGetWorkspaceState(Me, New frmManageWorkspaces.cManageWorkspacesStateEventArgs(oDocument))
         pWorkspaceApply(oDocument)
-        RemoveHandler Application.ThreadException, AddressOf pExceptionManage
     End Sub
 
     Private Sub pAutoSettings()
