@@ -14,7 +14,6 @@ Namespace cSurveyPC
             FormBorderStyle = FormBorderStyle.FixedDialog
             ControlBox = False
             ShowInTaskbar = False
-            StartPosition = FormStartPosition.CenterParent
             ClientSize = New Size(360, 80)
             Text = "Progress"
         End Sub

@@ -39,7 +39,7 @@ Namespace cSurveyPC
                 Catch ex As Exception
                     Application.OnThreadException(ex)
                 End Try
-            Loop
+            Loop Until oMain.IsDisposed
         End Sub
 
         Public Function GetReleaseVersion() As String
