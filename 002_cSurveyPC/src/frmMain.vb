@@ -1121,7 +1121,7 @@ Partial Public Class frmMain
         If oDesignTools.CurrentItem Is Nothing Then Exit Sub
         e.Graphics.ScaleTransform(sPaintZoom, sPaintZoom)
         e.Graphics.TranslateTransform(oPaintTranslation.X, oPaintTranslation.Y)
-        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        e.Graphics.SmoothingMode = If(iDesignQuality = DesignQualityLevelEnum.Base, Drawing2D.SmoothingMode.None, Drawing2D.SmoothingMode.AntiAlias)
         If pMapIsDrawing() AndAlso oDrawItem.Points.Count > 1 Then oDrawItem.Paint(e.Graphics, oCurrentOptions, Nothing)
         oDesignTools.CurrentItem.PaintSelection(e.Graphics, oCurrentOptions, oDesignTools.CurrentItemPoint)
         e.Graphics.ResetTransform()

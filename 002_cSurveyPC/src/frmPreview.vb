@@ -31,6 +31,7 @@ Namespace cSurveyPC
                 e.Graphics.TranslateTransform(e.MarginBounds.Left + (e.MarginBounds.Width - oBounds.Width * sScale) / 2, e.MarginBounds.Top + (e.MarginBounds.Height - oBounds.Height * sScale) / 2)
                 e.Graphics.ScaleTransform(sScale, sScale)
                 e.Graphics.TranslateTransform(-oBounds.Left, -oBounds.Top)
+                e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 oDesign.Paint(e.Graphics, oOptions)
             End If
         End Sub

@@ -66,7 +66,6 @@ Namespace cSurveyPC.cSurvey.Design
         ' than Cave/Branch follow the options' UnselectedLevelDrawingMode. Items that Filter
         ' rejects are hidden or, on a WhiteBoard, drawn greyed.
         Public Sub Paint(Graphics As Graphics, Options As cOptions, Optional Cave As String = "", Optional Branch As String = "", Optional SelectedItem As cItem = Nothing, Optional SelectedPoint As cPoint = Nothing, Optional Filter As Func(Of cItem, Boolean) = Nothing, Optional WhiteBoard As Boolean = False)
-            Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             If Options.DrawSegments Then oPlot.Paint(Graphics, Options)
             Dim oOptionsDesign As cOptionsDesign = TryCast(Options, cOptionsDesign)
             For Each oLayer As cLayer In oLayers
