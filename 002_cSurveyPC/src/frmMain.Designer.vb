@@ -585,8 +585,8 @@ Partial Class frmMain
         Me.mnuViewObjectProp = New ToolStripMenuItem("Object properties")
         Me.mnuViewPlotSegments = New ToolStripMenuItem("Show shots")
         Me.mnuViewPlotShowAlso = New ToolStripMenuItem("Show also")
-        Me.mnuViewPlotShowAlso1 = New ToolStripMenuItem("Plan")
-        Me.mnuViewPlotShowAlso2 = New ToolStripMenuItem("Profile")
+        Me.mnuViewPlotShowAlso1 = New ToolStripMenuItem("Surface")
+        Me.mnuViewPlotShowAlso2 = New ToolStripMenuItem("Duplicate")
         Me.mnuViewWorkspacesRestore = New System.Windows.Forms.ToolStripMenuItem("Restore default")
         Me.mnuViewWorkspacesSep2 = New System.Windows.Forms.ToolStripSeparator
         Me.mnuZoom = New ToolStripMenuItem("Zoom")

@@ -248,6 +248,7 @@ Partial Public Class frmMain
         btnDesignPlan.Checked = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.Plan
         btnDesignProfile.Checked = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.Profile
         btnDesign3D.Checked = b3D
+        mnuViewPlotSegments.Checked = oCurrentOptions.DrawSegments
         frmU.Undo = pGetCurrentDesignTools.Undo
         pSurveyLoadTreeLayers()
         pObjectPropertyLoad()
