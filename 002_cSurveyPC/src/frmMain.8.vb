@@ -496,6 +496,12 @@ Partial Public Class frmMain
     Private Sub txtDesignSnapToGrid_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDesignSnapToGrid.ValueChanged
         sGridSnap = CType(txtDesignSnapToGrid.Value, Single)
     End Sub
+
+    ' With snap to grid on, a point drawn on the map goes to the nearest grid node.
+    Private Function pMapSnapToGrid(Point As PointF) As PointF
+        If Not bSnapToGrid OrElse sGridSnap <= 0 Then Return Point
+        Return New PointF(CSng(Math.Round(Point.X / sGridSnap) * sGridSnap), CSng(Math.Round(Point.Y / sGridSnap) * sGridSnap))
+    End Function
 #End Region
 
 #Region "ALLINEA ITEMS"

@@ -978,6 +978,7 @@ Partial Class frmMain
         txtPropBrushClipartAngle.Maximum = 360
         txtPropBrushClipartDensity.DecimalPlaces = 1 : txtPropBrushClipartDensity.Minimum = 0.1D : txtPropBrushClipartDensity.Increment = 0.5D
         txtPropBrushClipartZoomFactor.DecimalPlaces = 1 : txtPropBrushClipartZoomFactor.Minimum = 0.1D : txtPropBrushClipartZoomFactor.Maximum = 10 : txtPropBrushClipartZoomFactor.Increment = 0.1D
+        txtDesignSnapToGrid.DecimalPlaces = 1 : txtDesignSnapToGrid.Minimum = 0.1D : txtDesignSnapToGrid.Increment = 0.5D : txtDesignSnapToGrid.Value = 1
         txtPropPlanSplayInclinationRangeMin.Minimum = -90 : txtPropPlanSplayInclinationRangeMin.Maximum = 90 : txtPropPlanSplayInclinationRangeMin.Value = -90
         pFillEnum(cboPropCrossSectionMarkerArrowSize, GetType(cSurvey.Design.Items.cItemMarker.ArrowSizeEnum))
         pFillEnum(cbo3dPlotModelMode, GetType(cSurvey.Design.cOptions.DrawModelModeEnum))

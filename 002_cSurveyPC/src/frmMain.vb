@@ -1055,6 +1055,7 @@ Partial Public Class frmMain
         oMapMousePoint = oPoint
         If pMapIsDrawing() Then
             If e.Button = MouseButtons.Left Then
+                oPoint = pMapSnapToGrid(oPoint)
                 oDesignTools.CurrentItem.Points.Last.MoveTo(oPoint.X, oPoint.Y)
                 pMapDrawPoint(oPoint)
             End If
@@ -1086,6 +1087,7 @@ Partial Public Class frmMain
                 oLine.Pen.Type = iDrawPenType
                 oDrawItem = oLine
                 oDesignTools.SelectItem(oLine)
+                oPoint = pMapSnapToGrid(oPoint)
                 pMapDrawPoint(oPoint)
                 pMapDrawPoint(oPoint)
                 frmMFT.btnPenEndEdit.Enabled = True
@@ -1107,7 +1109,7 @@ Partial Public Class frmMain
         If oCurrentDesign Is Nothing Then Exit Sub
         With pGetCurrentDesignTools()
             If pMapIsDrawing() AndAlso .CurrentItem.Points.Count > 1 Then
-                Dim oPoint As PointF = FromPaintPoint(e.Location, sPaintZoom, oPaintTranslation)
+                Dim oPoint As PointF = pMapSnapToGrid(FromPaintPoint(e.Location, sPaintZoom, oPaintTranslation))
                 .CurrentItem.Points.Last.MoveTo(oPoint.X, oPoint.Y)
                 picMap.Invalidate()
             End If
