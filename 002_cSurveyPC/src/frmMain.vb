@@ -241,6 +241,9 @@ Partial Public Class frmMain
 #Region "Map"
     ' Shows Design in the designer dock: the map for plan and profile, the 3D view for the 3D model.
     Private Sub pDesignSet(Design As cSurvey.Design.cDesign)
+        ' The design left ends its edit; its frozen picture is not the new design's.
+        If oCurrentDesign IsNot Nothing AndAlso pGetCurrentDesignTools.IsInEdit Then pGetCurrentDesignTools.EndItem(False)
+        oFrozenDesktop = Nothing
         oCurrentDesign = Design
         Dim b3D As Boolean = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.ThreeDModel
         oHolos.Visible = b3D
