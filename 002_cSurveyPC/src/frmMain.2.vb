@@ -177,7 +177,7 @@ Partial Public Class frmMain
     Me.bDisableZoomEvent = bZoomEventDisabled
   End Sub
 
-  ' An item in edit shows the map as a frozen image: it is taken again at the new zoom.
+  ' An item in edit shows the map as a frozen image: it is taken again at the new zoom or after a redraw.
   Private Sub pZoomFrozenDesktopRefresh()
     If oFrozenDesktop IsNot Nothing Then pFrozeDesktopImage()
     pMapInvalidate()

@@ -277,7 +277,7 @@ Partial Public Class frmMain
         Next
 
         bDisableSegmentsChangeEvent = False
-        pSurveyCalculate(False)
+        pSurveyCalculate(True)
         pPropertyItemSegment()
 
         oMousePointer.Pop()

@@ -274,7 +274,7 @@ Partial Public Class frmMain
     Private Sub pSurveyRedraw()
         oCurrentDesign.Plot.Redraw(oCurrentOptions)
         pMapScrollBarsRefresh()
-        pMapInvalidate()
+        pZoomFrozenDesktopRefresh()
     End Sub
 
     Private Sub frmU_OnUndo(Sender As Object, e As EventArgs) Handles frmU.OnUndo
