@@ -22,7 +22,7 @@ Namespace cSurveyPC.cSurvey.Design
                 If oSegment.IsValid AndAlso Not bHidden Then oShots.Add({oSegment.GetFromPoint(oDesign.Type), oSegment.GetToPoint(oDesign.Type)})
             Next
             For Each oTrigPoint As cTrigPoint In oSurvey.TrigPoints
-                oStations.Add(oTrigPoint.GetPoint(oDesign.Type))
+                If oTrigPoint.IsCalculated Then oStations.Add(oTrigPoint.GetPoint(oDesign.Type))
             Next
         End Sub
 
