@@ -97,7 +97,13 @@ Namespace cSurveyPC.cSurvey.Design.Items
             If oImage IsNot Nothing AndAlso Wireframe Is Nothing Then
                 Dim oFrame As PointF() = {Points(0).Point, Points(1).Point, Points(2).Point}
                 If ImageResizeMode = cIItemImage.ImageResizeModeEnum.Scaled Then oFrame = pFit(oFrame)
-                Graphics.DrawImage(oImage, oFrame)
+                ' The frame goes into the transform: Mono's DrawImage to points ignores the transform.
+                Dim oState As Drawing2D.GraphicsState = Graphics.Save
+                Using oMatrix As New Drawing2D.Matrix(New RectangleF(0, 0, oImage.Width, oImage.Height), oFrame)
+                    Graphics.MultiplyTransform(oMatrix)
+                End Using
+                Graphics.DrawImage(oImage, New RectangleF(0, 0, oImage.Width, oImage.Height))
+                Graphics.Restore(oState)
             Else
                 Using oPen As New Pen(If(Wireframe, Pen.Color), Pen.Width)
                     Graphics.DrawPolygon(oPen, pCorners())
