@@ -348,6 +348,17 @@ Partial Public Class frmMain
       End If
    End Sub
 
+   ' The entries follow [Enum].GetValues order (frmMain.3.vb); the picture follows the sign.
+   Private Sub cboPropSign_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropSign.SelectedIndexChanged
+      If Not bDisabledObjectPropertyEvent Then
+         Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+         Dim oItem As cSurvey.Design.Items.cIItemSign = oDesignTools.CurrentItem
+         oItem.Sign = [Enum].GetValues(GetType(cSurvey.Design.Items.cIItemSign.SignEnum))(cboPropSign.SelectedIndex)
+         oDesignTools.TakeUndoSnapshot()
+         pMapInvalidate()
+      End If
+   End Sub
+
    ' The size changes the sign's bounds, so the panel is reloaded.
    Private Sub cboPropSignSize_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPropSignSize.SelectedIndexChanged
       If Not bDisabledObjectPropertyEvent Then

@@ -14,6 +14,9 @@ Namespace cSurveyPC.cSurvey.Design.Items
         ' Degrees clockwise; ignored when SignRotateMode is Fixed.
         Public Property Angle As Single
 
+        Private sPictureFilename As String = ""
+        Private oPicture As Image
+
         Public Sub New(Survey As cSurvey, Design As cDesign, Layer As cLayer)
             MyBase.New(Survey, Design, Layer, cIItem.cItemTypeEnum.Sign, cIItem.cItemCategoryEnum.Sign)
             SignSize = cIItemSign.SignSizeEnum.Medium
@@ -45,6 +48,12 @@ Namespace cSurveyPC.cSurvey.Design.Items
             Graphics.TranslateTransform(Points.First.X, Points.First.Y)
             If SignRotateMode = cIItemSign.SignRotateModeEnum.Rotable Then Graphics.RotateTransform(Angle)
             Graphics.ScaleTransform(If((SignFlip And cIItemSign.SignFlipEnum.Horizontal) <> 0, -1, 1), If((SignFlip And cIItemSign.SignFlipEnum.Vertical) <> 0, -1, 1))
+            Dim oGalleryPicture As Image = pGetGalleryPicture()
+            If oGalleryPicture IsNot Nothing AndAlso Wireframe Is Nothing Then
+                Graphics.DrawImage(oGalleryPicture, New RectangleF(-s, -s, 2 * s, 2 * s))
+                Graphics.Restore(oState)
+                Exit Sub
+            End If
             Using oPen As New Pen(If(Wireframe, Pen.Color), s / 8), oBrush As New SolidBrush(If(Wireframe, Pen.Color))
                 Select Case Sign
                     Case cIItemSign.SignEnum.Entrance
@@ -68,6 +77,23 @@ Namespace cSurveyPC.cSurvey.Design.Items
             End Using
             Graphics.Restore(oState)
         End Sub
+
+        ' A sign has no picture of its own: the survey asks the gallery for its sign's default, an SVG
+        ' file holding a PNG as the gallery saves them; with none, the sign draws its symbol.
+        Private Function pGetGalleryPicture() As Image
+            Dim oArgs As cSurvey.OnGetDefaultSignFromGalleryEventArgs = oSurvey.GetDefaultSignFromGallery(Sign)
+            If oArgs.Filename <> sPictureFilename Then
+                sPictureFilename = oArgs.Filename
+                oPicture = Nothing
+                Try
+                    Dim sText As String = IO.File.ReadAllText(sPictureFilename)
+                    Dim iStart As Integer = sText.IndexOf("base64,") + 7
+                    oPicture = modDesignXml.StringToImage(sText.Substring(iStart, sText.IndexOf("""", iStart) - iStart))
+                Catch
+                End Try
+            End If
+            Return oPicture
+        End Function
 
         Friend Overrides Sub SaveTo(Element As Xml.XmlElement)
             MyBase.SaveTo(Element)
