@@ -23,6 +23,7 @@ Namespace cSurveyPC.Tests
             Dim oImage As New Bitmap(200, 200)
             Using oGraphics As Graphics = Graphics.FromImage(oImage)
                 oGraphics.Clear(Color.White)
+                oGraphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 oGraphics.ScaleTransform(10, 10)
                 oDesign.Paint(oGraphics, oOptions, Cave, "", Selected)
             End Using
