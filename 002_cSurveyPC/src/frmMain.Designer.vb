@@ -585,8 +585,8 @@ Partial Class frmMain
         Me.mnuViewObjectProp = New ToolStripMenuItem("Object properties")
         Me.mnuViewPlotSegments = New ToolStripMenuItem("Show shots")
         Me.mnuViewPlotShowAlso = New ToolStripMenuItem("Show also")
-        Me.mnuViewPlotShowAlso1 = New ToolStripMenuItem("Plan")
-        Me.mnuViewPlotShowAlso2 = New ToolStripMenuItem("Profile")
+        Me.mnuViewPlotShowAlso1 = New ToolStripMenuItem("Surface")
+        Me.mnuViewPlotShowAlso2 = New ToolStripMenuItem("Duplicate")
         Me.mnuViewWorkspacesRestore = New System.Windows.Forms.ToolStripMenuItem("Restore default")
         Me.mnuViewWorkspacesSep2 = New System.Windows.Forms.ToolStripSeparator
         Me.mnuZoom = New ToolStripMenuItem("Zoom")
@@ -979,6 +979,7 @@ Partial Class frmMain
         txtPropBrushClipartAngle.Maximum = 360
         txtPropBrushClipartDensity.DecimalPlaces = 1 : txtPropBrushClipartDensity.Minimum = 0.1D : txtPropBrushClipartDensity.Increment = 0.5D
         txtPropBrushClipartZoomFactor.DecimalPlaces = 1 : txtPropBrushClipartZoomFactor.Minimum = 0.1D : txtPropBrushClipartZoomFactor.Maximum = 10 : txtPropBrushClipartZoomFactor.Increment = 0.1D
+        txtDesignSnapToGrid.DecimalPlaces = 1 : txtDesignSnapToGrid.Minimum = 0.1D : txtDesignSnapToGrid.Increment = 0.5D : txtDesignSnapToGrid.Value = 1
         txtPropPlanSplayInclinationRangeMin.Minimum = -90 : txtPropPlanSplayInclinationRangeMin.Maximum = 90 : txtPropPlanSplayInclinationRangeMin.Value = -90
         pFillEnum(cboPropCrossSectionMarkerArrowSize, GetType(cSurvey.Design.Items.cItemMarker.ArrowSizeEnum))
         pFillEnum(cbo3dPlotModelMode, GetType(cSurvey.Design.cOptions.DrawModelModeEnum))

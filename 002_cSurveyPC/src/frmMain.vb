@@ -263,6 +263,9 @@ Partial Public Class frmMain
 #Region "Map"
     ' Shows Design in the designer dock: the map for plan and profile, the 3D view for the 3D model.
     Private Sub pDesignSet(Design As cSurvey.Design.cDesign)
+        ' The design left ends its edit; its frozen picture is not the new design's.
+        If oCurrentDesign IsNot Nothing AndAlso pGetCurrentDesignTools.IsInEdit Then pGetCurrentDesignTools.EndItem(False)
+        oFrozenDesktop = Nothing
         oCurrentDesign = Design
         Dim b3D As Boolean = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.ThreeDModel
         oHolos.Visible = b3D
@@ -270,6 +273,7 @@ Partial Public Class frmMain
         btnDesignPlan.Checked = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.Plan
         btnDesignProfile.Checked = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.Profile
         btnDesign3D.Checked = b3D
+        mnuViewPlotSegments.Checked = oCurrentOptions.DrawSegments
         frmU.Undo = pGetCurrentDesignTools.Undo
         pSurveyLoadTreeLayers()
         pObjectPropertyLoad()
@@ -292,7 +296,7 @@ Partial Public Class frmMain
     Private Sub pSurveyRedraw()
         oCurrentDesign.Plot.Redraw(oCurrentOptions)
         pMapScrollBarsRefresh()
-        pMapInvalidate()
+        pZoomFrozenDesktopRefresh()
     End Sub
 
     Private Sub frmU_OnUndo(Sender As Object, e As EventArgs) Handles frmU.OnUndo
@@ -1101,6 +1105,7 @@ Partial Public Class frmMain
         oMapMousePoint = oPoint
         If pMapIsDrawing() Then
             If e.Button = MouseButtons.Left Then
+                oPoint = pMapSnapToGrid(oPoint)
                 oDesignTools.CurrentItem.Points.Last.MoveTo(oPoint.X, oPoint.Y)
                 pMapDrawPoint(oPoint)
             End If
@@ -1132,6 +1137,7 @@ Partial Public Class frmMain
                 oLine.Pen.Type = iDrawPenType
                 oDrawItem = oLine
                 oDesignTools.SelectItem(oLine)
+                oPoint = pMapSnapToGrid(oPoint)
                 pMapDrawPoint(oPoint)
                 pMapDrawPoint(oPoint)
                 frmMFT.btnPenEndEdit.Enabled = True
@@ -1153,7 +1159,7 @@ Partial Public Class frmMain
         If oCurrentDesign Is Nothing Then Exit Sub
         With pGetCurrentDesignTools()
             If pMapIsDrawing() AndAlso .CurrentItem.Points.Count > 1 Then
-                Dim oPoint As PointF = FromPaintPoint(e.Location, sPaintZoom, oPaintTranslation)
+                Dim oPoint As PointF = pMapSnapToGrid(FromPaintPoint(e.Location, sPaintZoom, oPaintTranslation))
                 .CurrentItem.Points.Last.MoveTo(oPoint.X, oPoint.Y)
                 picMap.Invalidate()
             End If
@@ -1168,7 +1174,7 @@ Partial Public Class frmMain
         If oDesignTools.CurrentItem Is Nothing Then Exit Sub
         e.Graphics.ScaleTransform(sPaintZoom, sPaintZoom)
         e.Graphics.TranslateTransform(oPaintTranslation.X, oPaintTranslation.Y)
-        e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        e.Graphics.SmoothingMode = If(iDesignQuality = DesignQualityLevelEnum.Base, Drawing2D.SmoothingMode.None, Drawing2D.SmoothingMode.AntiAlias)
         If pMapIsDrawing() AndAlso oDrawItem.Points.Count > 1 Then oDrawItem.Paint(e.Graphics, oCurrentOptions, Nothing)
         oDesignTools.CurrentItem.PaintSelection(e.Graphics, oCurrentOptions, oDesignTools.CurrentItemPoint)
         e.Graphics.ResetTransform()
