@@ -33,6 +33,17 @@ Namespace cSurveyPC.Tests
         End Function
 
         <Fact>
+        Public Sub AClickOnAProfileWithAOnePointLineSelectsTheShotBeneath()
+            Using oForm As frmMain = NewWindow()
+                ' The sample's profile border has one point.
+                ImportPocketTopo(oForm)
+                oForm.btnDesignProfile.PerformClick()
+                MouseDown(oForm, MouseButtons.Left, New PointF(0, 0), True)
+                Assert.IsType(Of cItemSegment)(DesignTools(oForm).CurrentItem)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub BaseQualityPaintsWithoutAntiAliasing()
             Using oForm As frmMain = NewWindow()
                 Dim oLine As cItemFreeHandLine = CType(SurveyOf(oForm).Plan.Layers(cLayers.LayerTypeEnum.Borders), cLayerBorders).CreateBorder("", "")
