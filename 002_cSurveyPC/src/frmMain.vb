@@ -242,7 +242,7 @@ Partial Public Class frmMain
                 pnlStatusProgress.Value = 0
                 If (Options And cSurvey.cSurvey.OnProgressEventArgs.ProgressOptionsEnum.PercentageVisible) <> 0 Then
                     frmProg = New frmProgress
-                    frmProg.Show(Me)
+                    frmProg.Show()
                 End If
             Case cSurvey.cSurvey.OnProgressEventArgs.ProgressActionEnum.Progress
                 pnlStatusProgress.Value = Math.Max(0, Math.Min(100, CInt(Progress * 100)))
