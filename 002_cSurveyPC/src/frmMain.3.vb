@@ -54,6 +54,48 @@ Partial Public Class frmMain
         pMapInvalidate()
     End Sub
 
+    Private Sub mnuDesignItemHiddenInDesign_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemHiddenInDesign.Click
+        Dim tool As cSurveyPC.cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+        mnuDesignItemHiddenInDesign.Checked = Not mnuDesignItemHiddenInDesign.Checked
+        tool.CurrentItem.HiddenInDesign = mnuDesignItemHiddenInDesign.Checked
+        tool.TakeUndoSnapshot()
+        pObjectPropertyLoad()
+        pMapInvalidate()
+    End Sub
+
+    Private Sub mnuDesignItemImageResizeMode_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemImageResizeMode0.Click, mnuDesignItemImageResizeMode1.Click
+        Dim tool As cSurveyPC.cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+        Dim item As cSurveyPC.cSurvey.Design.Items.cIItemImage = tool.CurrentItem
+        item.ImageResizeMode = If(sender Is mnuDesignItemImageResizeMode0, cIItemImage.ImageResizeModeEnum.Scaled, cIItemImage.ImageResizeModeEnum.Stretched)
+        tool.TakeUndoSnapshot()
+        pObjectPropertyLoad()
+        pMapInvalidate()
+    End Sub
+
+    ' The item (a group: its members) is copied into the same layer of the other design, as an undo step of that design.
+    Private Sub mnuDesignItemSendCopyTo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemSendCopyTo.Click
+        Dim item As cSurveyPC.cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
+        Dim design As cSurveyPC.cSurvey.Design.cDesign = If(oCurrentDesign Is oSurvey.Plan, oSurvey.Profile, oSurvey.Plan)
+        For Each item1 As cSurveyPC.cSurvey.Design.cItem In If(TypeOf item Is cItemItems, DirectCast(item, cItemItems).ToList, New List(Of cSurveyPC.cSurvey.Design.cItem) From {item})
+            Dim layer As cSurveyPC.cSurvey.Design.cLayer = design.Layers(item1.Layer.Type)
+            Dim element As Xml.XmlElement = New Xml.XmlDocument().CreateElement("item")
+            item1.SaveTo(element)
+            Dim copy As cSurveyPC.cSurvey.Design.cItem = cSurveyPC.cSurvey.Design.cLayer.CreateItem(oSurvey, design, layer, element)
+            copy.LoadFrom(element)
+            layer.Items.Add(copy)
+        Next
+        If design Is oSurvey.Plan Then oPlanTools.TakeUndoSnapshot() Else oProfileTools.TakeUndoSnapshot()
+    End Sub
+
+    ' The item's lines take the pen picked in the pens bar.
+    Private Sub mnuDesignItemChangeTo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemChangeTo.Click
+        Dim tool As cSurveyPC.cSurvey.Helper.Editor.cEditDesignTools = pGetCurrentDesignTools()
+        tool.CurrentItem.Pen.Type = iDrawPenType
+        tool.TakeUndoSnapshot()
+        pObjectPropertyLoad()
+        pMapInvalidate()
+    End Sub
+
     Private Sub mnuDesignItem_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles mnuDesignItem.Opening
         '  0. leggi stato
         Try
@@ -292,7 +334,7 @@ Partial Public Class frmMain
         pSurvey3DRedraw(cHolosViewer.InvalidateType.All)
     End Sub
 
-    Private Sub mnuDesignItemGenericDivide_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemGenericDivide.Click
+    Private Sub mnuDesignItemGenericDivide_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDesignItemGenericDivide.Click, mnuDesignItemPointNewFromSequence1.Click
         Try
             Dim item As cSurveyPC.cSurvey.Design.cItem = pGetCurrentDesignTools().CurrentItem
             If item.CanBeDivided Then

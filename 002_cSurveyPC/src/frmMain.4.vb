@@ -689,28 +689,28 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Z-order changes are made only within the current layer's item list.
     ''' </summary>
-    Private Sub cmdPropSendToBottom_Click(sender As Object, e As EventArgs) Handles cmdPropSendToBottom.Click
+    Private Sub cmdPropSendToBottom_Click(sender As Object, e As EventArgs) Handles cmdPropSendToBottom.Click, mnuDesignItemSendToBottom.Click
         Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
         oDt.CurrentLayer.Items.SendToBottom(oDt.CurrentItem)
         oDt.TakeUndoSnapshot()
         oDt = Nothing
         pMapInvalidate()
     End Sub
-    Private Sub cmdPropSendBehind_Click(sender As Object, e As EventArgs) Handles cmdPropSendBehind.Click
+    Private Sub cmdPropSendBehind_Click(sender As Object, e As EventArgs) Handles cmdPropSendBehind.Click, mnuDesignItemSendBehind.Click
         Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
         oDt.CurrentLayer.Items.SendBehind(oDt.CurrentItem)
         oDt.TakeUndoSnapshot()
         oDt = Nothing
         pMapInvalidate()
     End Sub
-    Private Sub cmdPropBringAhead_Click(sender As Object, e As EventArgs) Handles cmdPropBringAhead.Click
+    Private Sub cmdPropBringAhead_Click(sender As Object, e As EventArgs) Handles cmdPropBringAhead.Click, mnuDesignItemBringAhead.Click
         Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
         oDt.CurrentLayer.Items.BringAhead(oDt.CurrentItem)
         oDt.TakeUndoSnapshot()
         oDt = Nothing
         pMapInvalidate()
     End Sub
-    Private Sub cmdPropBringOnTop_Click(sender As Object, e As EventArgs) Handles cmdPropBringOnTop.Click
+    Private Sub cmdPropBringOnTop_Click(sender As Object, e As EventArgs) Handles cmdPropBringOnTop.Click, mnuDesignItemBringOnTop.Click
         Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
         oDt.CurrentLayer.Items.BringToTop(oDt.CurrentItem)
         oDt.TakeUndoSnapshot()

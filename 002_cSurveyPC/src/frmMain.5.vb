@@ -129,7 +129,7 @@ Partial Public Class frmMain
     Private Sub mnuDesignItemCopy_Click(sender As Object, e As EventArgs) Handles mnuDesignItemCopy.Click
         pClipboardCopy()
     End Sub
-    Private Sub mnuDesignNonePaste_Click(sender As Object, e As EventArgs) Handles mnuDesignNonePaste.Click
+    Private Sub mnuDesignNonePaste_Click(sender As Object, e As EventArgs) Handles mnuDesignNonePaste.Click, mnuDesignItemPaste.Click, mnuDesignItemPasteSpecial.Click
         ' The cursor position is turned into picMap client coordinates and then into design
         ' coordinates through the current zoom and translation. The paste lands under the mouse.
         pClipboardPaste(String.Empty, FromPaintPoint(picMap.PointToClient(Windows.Forms.Cursor.Position), sPaintZoom, oPaintTranslation))
@@ -231,7 +231,7 @@ Partial Public Class frmMain
         pGetCurrentDesignTools().LastCenterPoint = New PointF(0, 0)
         pMapInvalidate()
     End Sub
-    Private Sub cmdPropFlipH_Click(sender As Object, e As EventArgs) Handles cmdPropFlipH.Click
+    Private Sub cmdPropFlipH_Click(sender As Object, e As EventArgs) Handles cmdPropFlipH.Click, mnuDesignItemFlip.Click
         pObjectFlipH()
     End Sub
 #End Region

@@ -12,11 +12,11 @@ Namespace cSurveyPC
 Partial Public Class frmMain
     Inherits cForm
 
-    Private Sub cmdPropPointsSequencesCombine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPropPointsSequencesCombine.Click
+    Private Sub cmdPropPointsSequencesCombine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPropPointsSequencesCombine.Click, mnuDesignItemPointSegmentCombine.Click
         pSequenceCombine()
     End Sub
 
-    Private Sub cmdPropPointsSequencesDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPropPointsSequencesDelete.Click
+    Private Sub cmdPropPointsSequencesDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPropPointsSequencesDelete.Click, mnuDesignItemPointDeleteSegment.Click
         pSequenceDelete()
     End Sub
 
@@ -24,7 +24,7 @@ Partial Public Class frmMain
         pSequenceClose()
     End Sub
 
-    Private Sub cmdPropPointsSequencesInvert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPropPointsSequencesRevert.Click
+    Private Sub cmdPropPointsSequencesInvert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPropPointsSequencesRevert.Click, mnuDesignItemPointRevertSegment.Click
         pSequenceRevert()
     End Sub
 
@@ -98,6 +98,107 @@ Partial Public Class frmMain
             mnuDesignItemPointPlotBar.Visible = True
             mnuDesignItemPointPlot.Visible = True
         End If
+    End Sub
+
+    ' A point not yet added is added; else a new point goes halfway to the next point of the
+    ' sequence (at its end, halfway from the previous one) and becomes the current point.
+    Private Sub mnuDesignItemPointAdd_Click(sender As Object, e As EventArgs) Handles mnuDesignItemPointAdd.Click
+        Dim oDesignTools As cEditDesignTools = pGetCurrentDesignTools()
+        If oDesignTools.IsNewPoint Then
+            oDesignTools.EndItemPoint()
+            pMapInvalidate()
+            Exit Sub
+        End If
+        Dim iIndex As Integer
+        Dim oLists As List(Of List(Of cPoint)) = pSequencesGet(iIndex)
+        If oLists Is Nothing Then Exit Sub
+        Dim oList As List(Of cPoint) = oLists(iIndex)
+        Dim iPoint As Integer = Math.Min(oList.IndexOf(oDesignTools.CurrentItemPoint), oList.Count - 2)
+        If iPoint < 0 Then Exit Sub
+        Dim oPoint As New cPoint((oList(iPoint).X + oList(iPoint + 1).X) / 2, (oList(iPoint).Y + oList(iPoint + 1).Y) / 2)
+        oList.Insert(iPoint + 1, oPoint)
+        pSequencesSet(oLists)
+        oDesignTools.EditItemPoint(oPoint)
+    End Sub
+
+    Private Sub mnuDesignItemPointDelete_Click(sender As Object, e As EventArgs) Handles mnuDesignItemPointDelete.Click
+        pDesignItemDelete()
+    End Sub
+
+    ' The sequence ends at the point; a copy of the point, with the sequence's pen, starts the rest.
+    Private Sub mnuDesignItemPointSegmentDivide_Click(sender As Object, e As EventArgs) Handles mnuDesignItemPointSegmentDivide.Click
+        Dim iIndex As Integer
+        Dim oLists As List(Of List(Of cPoint)) = pSequencesGet(iIndex)
+        If oLists Is Nothing Then Exit Sub
+        Dim oList As List(Of cPoint) = oLists(iIndex)
+        Dim iPoint As Integer = oList.IndexOf(pGetCurrentDesignTools().CurrentItemPoint)
+        If iPoint <= 0 OrElse iPoint >= oList.Count - 1 Then Exit Sub
+        Dim oRest As New List(Of cPoint) From {pPointCopy(oList(iPoint), oList(0).Pen)}
+        oRest.AddRange(oList.Skip(iPoint + 1))
+        oList.RemoveRange(iPoint + 1, oList.Count - iPoint - 1)
+        oLists.Insert(iIndex + 1, oRest)
+        pSequencesSet(oLists)
+    End Sub
+
+    ' The sequence is divided at the point and its two parts joined the other way round, so that it
+    ' starts and ends at the point (a closed sequence stays closed, now opened at the point).
+    Private Sub mnuDesignItemPointSegmentDivideAndJoin_Click(sender As Object, e As EventArgs) Handles mnuDesignItemPointSegmentDivideAndJoin.Click
+        Dim iIndex As Integer
+        Dim oLists As List(Of List(Of cPoint)) = pSequencesGet(iIndex)
+        If oLists Is Nothing Then Exit Sub
+        Dim oList As List(Of cPoint) = oLists(iIndex)
+        Dim iPoint As Integer = oList.IndexOf(pGetCurrentDesignTools().CurrentItemPoint)
+        If iPoint <= 0 OrElse iPoint >= oList.Count - 1 Then Exit Sub
+        Dim oPen As cPen = oList(0).Pen
+        oList(0).Pen = Nothing
+        Dim oJoined As List(Of cPoint) = oList.Skip(iPoint).ToList
+        oJoined.AddRange(oList.Take(iPoint).Skip(If(oList.Last.Point = oList.First.Point, 1, 0)))
+        oJoined.Add(pPointCopy(oList(iPoint), Nothing))
+        oJoined(0).Pen = oPen
+        oLists(iIndex) = oJoined
+        pSequencesSet(oLists)
+    End Sub
+
+    Private Function pPointCopy(Point As cPoint, Pen As cPen) As cPoint
+        Dim oPoint As New cPoint(Point.X, Point.Y)
+        If Pen IsNot Nothing Then
+            oPoint.Pen = New cPen(oSurvey)
+            oPoint.Pen.CopyFrom(Pen)
+        End If
+        Return oPoint
+    End Function
+
+    ' A closed copy of the point's sequence becomes a new item of the same kind, just above the item.
+    Private Sub mnuDesignItemAreaFromSequence_Click(sender As Object, e As EventArgs) Handles mnuDesignItemAreaFromSequence.Click
+        Dim iIndex As Integer
+        Dim oLists As List(Of List(Of cPoint)) = pSequencesGet(iIndex)
+        If oLists Is Nothing Then Exit Sub
+        Dim oList As List(Of cPoint) = oLists(iIndex).Select(Function(oPoint) pPointCopy(oPoint, oPoint.Pen)).ToList
+        If oList.Last.Point <> oList.First.Point Then oList.Add(pPointCopy(oList(0), Nothing))
+        pItemNewFromSequences(oList)
+    End Sub
+
+    ' The point's sequence leaves the item for a new item of the same kind, just above the item.
+    Private Sub mnuDesignItemPointNewFromSequence0_Click(sender As Object, e As EventArgs) Handles mnuDesignItemPointNewFromSequence0.Click
+        Dim iIndex As Integer
+        Dim oLists As List(Of List(Of cPoint)) = pSequencesGet(iIndex)
+        If oLists Is Nothing OrElse oLists.Count < 2 Then Exit Sub
+        Dim oList As List(Of cPoint) = oLists(iIndex)
+        oLists.RemoveAt(iIndex)
+        pGetCurrentDesignTools().CurrentItem.Points.SetSequences(oLists)
+        pItemNewFromSequences(oList)
+    End Sub
+
+    Private Sub pItemNewFromSequences(ParamArray Lists() As List(Of cPoint))
+        Dim oDesignTools As cEditDesignTools = pGetCurrentDesignTools()
+        Dim oItem As cItem = oDesignTools.CurrentItem
+        Dim oNewItem As cItem = oItem.Clone()
+        oNewItem.Points.SetSequences(Lists)
+        oItem.Layer.Items.Insert(oItem.Layer.Items.IndexOf(oItem) + 1, oNewItem)
+        oDesignTools.SelectItem(oNewItem)
+        oDesignTools.TakeUndoSnapshot()
+        pSurveyLoadTreeLayers()
+        pMapInvalidate()
     End Sub
 
     Private Sub mnuDesignItemGenericWiden_Click(sender As System.Object, e As System.EventArgs) Handles mnuDesignItemGenericWiden.Click
@@ -288,6 +389,34 @@ Partial Public Class frmMain
         End If
     End Sub
 
+    ' The shot's direction in the profile turns between left and right, as the shots grid's Inverted cell does.
+    Private Sub mnuDesignItemSegmentInvert_Click(sender As System.Object, e As System.EventArgs) Handles mnuDesignItemSegmentInvert.Click
+        Dim oSegment As cSurvey.cSegment = CType(pGetCurrentDesignTools().CurrentItem, cItemSegment).Segment
+        If oSegment.IsProfileBinded() Then Return
+        pSegmentsDirectionSet({oSegment}, If(oSegment.Direction = cSurvey.cSurvey.DirectionEnum.Left, cSurvey.cSurvey.DirectionEnum.Right, cSurvey.cSurvey.DirectionEnum.Left))
+    End Sub
+
+    ' The shots of the branch that are not bound to the profile take the direction of the clicked one.
+    Private Sub mnuDesignItemSegmentDirection3_Click(sender As System.Object, e As System.EventArgs) Handles mnuDesignItemSegmentDirection3.Click
+        Dim oSegment As cSurvey.cSegment = CType(pGetCurrentDesignTools().CurrentItem, cItemSegment).Segment
+        If oSegment.IsProfileBinded() Then Return
+        pSegmentsDirectionSet(oSurvey.Segments.GetCaveSegments(oSegment.Cave, oSegment.Branch).Where(Function(oItem) Not oItem.IsProfileBinded()), oSegment.Direction)
+    End Sub
+
+    Private Sub pSegmentsDirectionSet(Segments As IEnumerable(Of cSurvey.cSegment), Direction As cSurvey.cSurvey.DirectionEnum)
+        oMousePointer.Push(Cursors.WaitCursor)
+        bDisableSegmentsChangeEvent = True
+        For Each oSegment As cSurvey.cSegment In Segments.ToList
+            oSegment.Direction = Direction
+            oSegment.Save(False, cSurvey.cSegment.SaveOptionsEnum.None)
+        Next
+        bDisableSegmentsChangeEvent = False
+        oTools.TakeUndoSnapshot()
+        pSurveyCalculate(True)
+        pPropertyItemSegment()
+        oMousePointer.Pop()
+    End Sub
+
     Private Sub mnuDesignItemSegmentDirection_DropDownOpening(sender As Object, e As EventArgs) Handles mnuDesignItemSegmentDirection.DropDownOpening
         oMousePointer.Push(Cursors.WaitCursor)
         Dim oSegment As cSurvey.cSegment = CType(pGetCurrentDesignTools().CurrentItem, cItemSegment).Segment
@@ -314,6 +443,25 @@ Partial Public Class frmMain
         oMousePointer.Pop()
     End Sub
 
+    ' A closed border of the cave and branch through the ends of their splays, taken in turn around their centre.
+    Private Sub mnuDesignItemSegmentSplayCreateBorderPanel_Click(sender As Object, e As EventArgs) Handles mnuDesignItemSegmentSplayCreateBorderPanel.Click
+        Dim oDesignTools As cEditDesignTools = pGetCurrentDesignTools()
+        Dim oSegment As cSurvey.cSegment = CType(oDesignTools.CurrentItem, cItemSegment).Segment
+        Dim oEnds As List(Of PointF) = oSurvey.Segments.GetCaveSegments(oSegment.Cave, oSegment.Branch).Where(Function(oItem) oItem.Splay AndAlso oItem.IsValid).Select(Function(oItem) oItem.GetToPoint(oCurrentDesign.Type)).ToList
+        If oEnds.Count < 2 Then Exit Sub
+        Dim oCenter As New PointF(oEnds.Average(Function(oPoint) oPoint.X), oEnds.Average(Function(oPoint) oPoint.Y))
+        oEnds = oEnds.OrderBy(Function(oPoint) Math.Atan2(oPoint.Y - oCenter.Y, oPoint.X - oCenter.X)).ToList
+        oEnds.Add(oEnds(0))
+        Dim oBorder As cItemFreeHandLine = CType(oCurrentDesign.Layers(cLayers.LayerTypeEnum.Borders), Layers.cLayerBorders).CreateBorder(oSegment.Cave, oSegment.Branch)
+        For Each oPoint As PointF In oEnds
+            oBorder.Points.AddFromPaintPoint(oPoint)
+        Next
+        oDesignTools.SelectItem(oBorder)
+        oDesignTools.TakeUndoSnapshot()
+        pSurveyLoadTreeLayers()
+        pMapInvalidate()
+    End Sub
+
     Private Sub chkPropSegmentsLocked_CheckedChanged(sender As Object, e As EventArgs) Handles chkPropSegmentsLocked.CheckedChanged
         If bDisabledObjectPropertyEvent Then Exit Sub
         Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
@@ -323,7 +471,7 @@ Partial Public Class frmMain
         pMapInvalidate()
     End Sub
 
-    Private Sub cmdPropSegmentsRebind_Click(sender As Object, e As EventArgs) Handles cmdPropSegmentsRebind.Click
+    Private Sub cmdPropSegmentsRebind_Click(sender As Object, e As EventArgs) Handles cmdPropSegmentsRebind.Click, mnuDesignItemPlot.Click, mnuDesignItemPointPlot.Click
         Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
         oMousePointer.Push(Cursors.WaitCursor)
         Try

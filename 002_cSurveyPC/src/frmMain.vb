@@ -1006,7 +1006,7 @@ Partial Public Class frmMain
         For Each oItem As cSurvey.Design.cItem In Enumerable.Reverse(oCurrentDesign.GetAllItems)
             If oItem.HiddenInDesign OrElse Not oDesignTools.Filter.IsVisible(oItem) OrElse oItem.Points.Count = 0 Then Continue For
             If oItem.HaveEditablePoints Then
-                For Each oSequence As cSurvey.Design.cSequence In oItem.Points.GetSequences
+                For Each oSequence As cSurvey.Design.cSequence In oItem.Points.GetSequences.Where(Function(oItemSequence) oItemSequence.Count > 1)
                     Using oPath As Drawing2D.GraphicsPath = cSurvey.Design.cPen.GetPath(oSequence.ToPoints, oItem.PaintLineType, oSequence.IsClosed), oPen As New Pen(Color.Black, Tolerance * 2)
                         If oSequence.IsClosed AndAlso oItem.Brush.Type <> cSurvey.Design.cBrush.BrushTypeEnum.None AndAlso oPath.IsVisible(Point) Then Return oItem
                         If oPath.IsOutlineVisible(Point, oPen) Then Return oItem
