@@ -1007,9 +1007,11 @@ Partial Public Class frmMain
             If oItem.HiddenInDesign OrElse Not oDesignTools.Filter.IsVisible(oItem) OrElse oItem.Points.Count = 0 Then Continue For
             If oItem.HaveEditablePoints Then
                 For Each oSequence As cSurvey.Design.cSequence In oItem.Points.GetSequences.Where(Function(oItemSequence) oItemSequence.Count > 1)
-                    Using oPath As Drawing2D.GraphicsPath = cSurvey.Design.cPen.GetPath(oSequence.ToPoints, oItem.PaintLineType, oSequence.IsClosed), oPen As New Pen(Color.Black, Tolerance * 2)
-                        If oSequence.IsClosed AndAlso oItem.Brush.Type <> cSurvey.Design.cBrush.BrushTypeEnum.None AndAlso oPath.IsVisible(Point) Then Return oItem
-                        If oPath.IsOutlineVisible(Point, oPen) Then Return oItem
+                    ' Tested in units of the tolerance: libgdiplus misses outlines thinner than about one unit.
+                    Using oPath As Drawing2D.GraphicsPath = cSurvey.Design.cPen.GetPath(oSequence.ToPoints.Select(Function(oPoint) New PointF(oPoint.X / Tolerance, oPoint.Y / Tolerance)).ToArray, oItem.PaintLineType, oSequence.IsClosed), oPen As New Pen(Color.Black, 2)
+                        Dim oScaled As New PointF(Point.X / Tolerance, Point.Y / Tolerance)
+                        If oSequence.IsClosed AndAlso oItem.Brush.Type <> cSurvey.Design.cBrush.BrushTypeEnum.None AndAlso oPath.IsVisible(oScaled) Then Return oItem
+                        If oPath.IsOutlineVisible(oScaled, oPen) Then Return oItem
                     End Using
                 Next
             Else
