@@ -168,11 +168,11 @@ Partial Public Class frmMain
         Return oPoint
     End Function
 
-    ' A closed copy of the point's sequence becomes a new item of the same kind, just above the item.
+    ' A closed copy of the point's sequence (of three points at least) becomes a new item of the same kind, just above the item.
     Private Sub mnuDesignItemAreaFromSequence_Click(sender As Object, e As EventArgs) Handles mnuDesignItemAreaFromSequence.Click
         Dim iIndex As Integer
         Dim oLists As List(Of List(Of cPoint)) = pSequencesGet(iIndex)
-        If oLists Is Nothing Then Exit Sub
+        If oLists Is Nothing OrElse oLists(iIndex).Count < 3 Then Exit Sub
         Dim oList As List(Of cPoint) = oLists(iIndex).Select(Function(oPoint) pPointCopy(oPoint, oPoint.Pen)).ToList
         If oList.Last.Point <> oList.First.Point Then oList.Add(pPointCopy(oList(0), Nothing))
         pItemNewFromSequences(oList)
@@ -451,7 +451,8 @@ Partial Public Class frmMain
         If oEnds.Count < 2 Then Exit Sub
         Dim oCenter As New PointF(oEnds.Average(Function(oPoint) oPoint.X), oEnds.Average(Function(oPoint) oPoint.Y))
         oEnds = oEnds.OrderBy(Function(oPoint) Math.Atan2(oPoint.Y - oCenter.Y, oPoint.X - oCenter.X)).ToList
-        oEnds.Add(oEnds(0))
+        ' Two ends make a line: a closed line needs three.
+        If oEnds.Count > 2 Then oEnds.Add(oEnds(0))
         Dim oBorder As cItemFreeHandLine = CType(oCurrentDesign.Layers(cLayers.LayerTypeEnum.Borders), Layers.cLayerBorders).CreateBorder(oSegment.Cave, oSegment.Branch)
         For Each oPoint As PointF In oEnds
             oBorder.Points.AddFromPaintPoint(oPoint)
