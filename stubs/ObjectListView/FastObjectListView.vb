@@ -47,7 +47,10 @@ Namespace BrightIdeasSoftware
       Set(value As Object)
         BeginUpdate()
         Try
-          SelectedItems.Clear()
+          ' Mono's SelectedItems.Clear leaves the items selected while the list has no handle.
+          For Each oItem As System.Windows.Forms.ListViewItem In Items
+            oItem.Selected = False
+          Next
           If value IsNot Nothing Then
             For Each oItem As System.Windows.Forms.ListViewItem In Items
               Dim oOLVItem As OLVListItem = TryCast(oItem, OLVListItem)
