@@ -926,6 +926,12 @@ Partial Public Class frmMain
             bFloatingToolbarWired = True
         End If
         If Not frmMFT.Visible Then frmMFT.Show(Me)
+        picMap.Focus()
+    End Sub
+
+    ' Mono gives the keyboard focus to the toolbar when it shows or activates it: the map takes it back.
+    Private Sub frmMFT_Activated(sender As Object, e As EventArgs) Handles frmMFT.Activated
+        picMap.Focus()
     End Sub
 
     Private Sub frmMFT_btnPenLock_Click(sender As Object, e As EventArgs)
