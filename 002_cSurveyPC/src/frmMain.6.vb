@@ -538,16 +538,14 @@ Partial Public Class frmMain
         pTrigpointItemSelect()
     End Sub
 
-    Private Function pGetCurrentControlInsidePanels(ParentPanel As ContainerControl) As Control
-        ' Nested container controls report only their direct child as ActiveControl. The recursion
-        ' descends until the active control is not a container, which gives the control that
-        ' really has focus.
-        Dim oContainer As ContainerControl = TryCast(ParentPanel.ActiveControl, ContainerControl)
-        If oContainer Is Nothing Then
-            Return ParentPanel.ActiveControl
-        Else
-            Return pGetCurrentControlInsidePanels(oContainer)
-        End If
+    Private Function pGetCurrentControlInsidePanels(ParentPanel As Control) As Control
+        ' The recursion descends through the child that contains the focus until no child does,
+        ' which gives the control that really has focus (under Mono the ActiveControl chain of the
+        ' docks stops at the last dock shown).
+        For Each oControl As Control In ParentPanel.Controls
+            If oControl.ContainsFocus Then Return If(pGetCurrentControlInsidePanels(oControl), oControl)
+        Next
+        Return Nothing
     End Function
 
     Private Sub pClipboardAlign()
