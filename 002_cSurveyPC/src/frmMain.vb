@@ -458,7 +458,7 @@ Partial Public Class frmMain
         If TypeOf grdSegments.CurrentCell Is DataGridViewCheckBoxCell AndAlso grdSegments.IsCurrentCellDirty Then grdSegments.CommitEdit(DataGridViewDataErrorContexts.Commit)
     End Sub
 
-    Private Sub grdSegments_CurrentCellChanged(sender As Object, e As EventArgs) Handles grdSegments.CurrentCellChanged
+    Private Sub grdSegments_CurrentCellChanged(sender As Object, e As EventArgs) Handles grdSegments.CurrentCellChanged, grdSegments.SelectionChanged
         If bDisableSegmentsChangeEvent OrElse oSurvey Is Nothing OrElse grdSegments.CurrentCell Is Nothing Then Exit Sub
         Dim iRow As Integer = grdSegments.CurrentCell.RowIndex
         If iRow >= 0 AndAlso iRow < oSurvey.Segments.Count AndAlso oSurvey.Segments(iRow) IsNot oTools.CurrentSegment Then oTools.SelectSegment(oSurvey.Segments(iRow))
