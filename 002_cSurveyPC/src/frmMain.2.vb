@@ -198,6 +198,9 @@ Partial Public Class frmMain
   End Sub
 
   Private Sub frmMain_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
+    ' Mono's grid starts editing its cell when a letter is released: after a shortcut (a typed
+    ' letter has already started the edit) the release is kept from it.
+    If grdSegments.Focused AndAlso e.KeyCode >= Keys.A AndAlso e.KeyCode <= Keys.Z Then e.Handled = True
     Select Case e.KeyCode
       Case Keys.ControlKey, Keys.Menu, Keys.Shift, Keys.Alt
         If picMap.Focused Then

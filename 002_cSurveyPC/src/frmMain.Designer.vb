@@ -534,13 +534,13 @@ Partial Class frmMain
         Me.mnuDesignItemSketch = New ToolStripMenuItem("Sketch")
         Me.mnuDesignNonePaste = New ToolStripMenuItem("Paste")
         Me.mnuDesignObjectProp = New ToolStripMenuItem("Properties")
-        Me.mnuEditCopy = New ToolStripMenuItem("Copy")
-        Me.mnuEditCut = New ToolStripMenuItem("Cut")
-        Me.mnuEditDelete = New ToolStripMenuItem("Delete")
-        Me.mnuEditFind = New ToolStripMenuItem("Find...")
-        Me.mnuEditPaste = New ToolStripMenuItem("Paste")
-        Me.mnuEditSelectAll = New ToolStripMenuItem("Select all")
-        Me.mnuEditUndo = New ToolStripMenuItem("Undo")
+        Me.mnuEditCopy = New ToolStripMenuItem("Copy") With {.ShortcutKeys = Keys.Control Or Keys.C}
+        Me.mnuEditCut = New ToolStripMenuItem("Cut") With {.ShortcutKeys = Keys.Control Or Keys.X}
+        Me.mnuEditDelete = New ToolStripMenuItem("Delete") With {.ShortcutKeys = Keys.Delete}
+        Me.mnuEditFind = New ToolStripMenuItem("Find...") With {.ShortcutKeys = Keys.Control Or Keys.F}
+        Me.mnuEditPaste = New ToolStripMenuItem("Paste") With {.ShortcutKeys = Keys.Control Or Keys.V}
+        Me.mnuEditSelectAll = New ToolStripMenuItem("Select all") With {.ShortcutKeys = Keys.Control Or Keys.A}
+        Me.mnuEditUndo = New ToolStripMenuItem("Undo") With {.ShortcutKeys = Keys.Control Or Keys.Z}
         Me.mnuFileCleanUp = New ToolStripMenuItem("Clean up")
         Me.mnuFileImportPocketTopo = New ToolStripMenuItem("Import PocketTopo...")
         Me.mnuFileExport = New ToolStripMenuItem("Export")
