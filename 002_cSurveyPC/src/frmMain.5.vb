@@ -568,6 +568,7 @@ Partial Public Class frmMain
                 ' Errors from cutting shots are discarded without a log. Errors from the map are
                 ' logged.
                 If grdSegments.SelectedCells.Count > 0 Then pGetCurrentTools().CutSegments(pSegmentsFromGridSelection)
+                pSurveyCalculate(True)
             Catch
             End Try
         ElseIf picMap.Focused Then
