@@ -683,6 +683,7 @@ Partial Public Class frmMain
             End If
             oDesignTools = Nothing
         End If
+        pClipboardAlign()
 
         pStatusSet(GetLocalizedString("main.textpart9")) 'Ready
         oMousePointer.Pop()
