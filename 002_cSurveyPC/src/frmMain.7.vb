@@ -365,6 +365,8 @@ Partial Public Class frmMain
                 ' The survey is recalculated only after all segments and borders have been added.
                 pSurveyCalculate(True)
                 pMapInvalidate()
+                ' The undo histories start from the survey as imported.
+                pSurveySet(oSurvey, sFilename)
             End If
         Finally
             ' The dialog is disposed whether it was confirmed or cancelled.

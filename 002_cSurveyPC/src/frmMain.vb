@@ -249,6 +249,7 @@ Partial Public Class frmMain
         btnDesignProfile.Checked = Design.Type = cSurvey.Design.cIDesign.cDesignTypeEnum.Profile
         btnDesign3D.Checked = b3D
         frmU.Undo = pGetCurrentDesignTools.Undo
+        pUndoRefresh()
         pSurveyLoadTreeLayers()
         pObjectPropertyLoad()
         pMapInvalidate()
