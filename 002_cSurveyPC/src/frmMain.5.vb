@@ -568,6 +568,7 @@ Partial Public Class frmMain
                 ' Errors from cutting shots are discarded without a log. Errors from the map are
                 ' logged.
                 If grdSegments.SelectedCells.Count > 0 Then pGetCurrentTools().CutSegments(pSegmentsFromGridSelection)
+                pSurveyCalculate(True)
             Catch
             End Try
         ElseIf picMap.Focused Then
@@ -682,6 +683,7 @@ Partial Public Class frmMain
             End If
             oDesignTools = Nothing
         End If
+        pClipboardAlign()
 
         pStatusSet(GetLocalizedString("main.textpart9")) 'Ready
         oMousePointer.Pop()

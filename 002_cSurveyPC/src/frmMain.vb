@@ -275,6 +275,7 @@ Partial Public Class frmMain
         btnDesign3D.Checked = b3D
         mnuViewPlotSegments.Checked = oCurrentOptions.DrawSegments
         frmU.Undo = pGetCurrentDesignTools.Undo
+        pUndoRefresh()
         pSurveyLoadTreeLayers()
         pObjectPropertyLoad()
         pMapInvalidate()
@@ -484,7 +485,7 @@ Partial Public Class frmMain
         If TypeOf grdSegments.CurrentCell Is DataGridViewCheckBoxCell AndAlso grdSegments.IsCurrentCellDirty Then grdSegments.CommitEdit(DataGridViewDataErrorContexts.Commit)
     End Sub
 
-    Private Sub grdSegments_CurrentCellChanged(sender As Object, e As EventArgs) Handles grdSegments.CurrentCellChanged
+    Private Sub grdSegments_CurrentCellChanged(sender As Object, e As EventArgs) Handles grdSegments.CurrentCellChanged, grdSegments.SelectionChanged
         If bDisableSegmentsChangeEvent OrElse oSurvey Is Nothing OrElse grdSegments.CurrentCell Is Nothing Then Exit Sub
         Dim iRow As Integer = grdSegments.CurrentCell.RowIndex
         If iRow >= 0 AndAlso iRow < oSurvey.Segments.Count AndAlso oSurvey.Segments(iRow) IsNot oTools.CurrentSegment Then oTools.SelectSegment(oSurvey.Segments(iRow))
@@ -977,6 +978,12 @@ Partial Public Class frmMain
             bFloatingToolbarWired = True
         End If
         If Not frmMFT.Visible Then frmMFT.Show(Me)
+        picMap.Focus()
+    End Sub
+
+    ' Mono gives the keyboard focus to the toolbar when it shows or activates it: the map takes it back.
+    Private Sub frmMFT_Activated(sender As Object, e As EventArgs) Handles frmMFT.Activated
+        picMap.Focus()
     End Sub
 
     Private Sub frmMFT_btnPenLock_Click(sender As Object, e As EventArgs)
