@@ -30,8 +30,6 @@ Namespace cSurveyPC.Tests
         <Fact>
         Public Sub AMapItemClickedIsCopiedAndPastedByTheKeys()
             Using oForm As frmMain = NewWindow(SurveyCalculateTests.NewSurvey())
-                ' The map in front (an earlier window may have left the data dock in front).
-                CType(Field(oForm, "oDockDesigner"), cDockContent).Activate()
                 Dim oBorder As cItemFreeHandLine = NewBorder(oForm)
                 Assert.True(oForm.picMap.Focused)
                 pKey(oForm.picMap, Keys.Control Or Keys.C)

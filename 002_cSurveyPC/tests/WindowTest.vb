@@ -8,8 +8,9 @@ Namespace cSurveyPC.Tests
     Friend Module WindowTest
         Friend Const iFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
 
-        ' The window as the command line starts it; a survey given is saved and opened.
+        ' The window as the command line starts it on a first run (no layout left by an earlier window); a survey given is saved and opened.
         Friend Function NewWindow(Optional Survey As cSurvey.cSurvey = Nothing) As frmMain
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Tordebex\cSurvey", False)
             Dim sArgs() As String = {}
             If Survey IsNot Nothing Then
                 Dim sFilename As String = Path.Combine(Path.GetTempPath, Path.GetRandomFileName & ".csz")
