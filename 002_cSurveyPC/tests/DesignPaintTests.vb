@@ -52,6 +52,14 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
+        Public Sub AClosedTwoPointSequencePaintsAsItsLine()
+            Dim oLine As cItemFreeHandLine = pLine(2, 10, 18, 10)
+            oLine.Pen.Width = 0.5
+            oLine.Points.CloseSequences()
+            Assert.Equal(Color.Black.ToArgb, pPaint().GetPixel(100, 100).ToArgb)
+        End Sub
+
+        <Fact>
         Public Sub PlanPaintsTheShotsBetweenTheirStations()
             For Each oShot As Decimal() In {New Decimal() {90, 5}, New Decimal() {180, 5}}
                 Dim oSegment As cSegment = oSurvey.Segments.Append()

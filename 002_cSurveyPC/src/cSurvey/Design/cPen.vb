@@ -138,8 +138,9 @@ Namespace cSurveyPC.cSurvey.Design
         Friend Shared Function GetPath(Points As PointF(), LineType As Items.cIItemLine.LineTypeEnum, Closed As Boolean) As Drawing2D.GraphicsPath
             Dim oPath As New Drawing2D.GraphicsPath
             If Closed Then Points = Points.Take(Points.Length - 1).ToArray
-            ' A single point makes no line (a one-point polyline of an import).
+            ' A single point makes no line (a one-point polyline of an import), two make no area (a closed two-point sequence).
             If Points.Length < 2 Then Return oPath
+            If Points.Length < 3 Then Closed = False
             Select Case LineType
                 Case Items.cIItemLine.LineTypeEnum.Splines
                     If Closed Then oPath.AddClosedCurve(Points) Else oPath.AddCurve(Points)
