@@ -417,6 +417,8 @@ Partial Public Class frmMain
         For Each oSegment As cSurvey.cSegment In oSurvey.Segments
             pSegmentRowSet(grdSegments.Rows(grdSegments.Rows.Add()), oSegment)
         Next
+        ' The current shot keeps its row current.
+        If oTools.CurrentSegment IsNot Nothing Then pSegmentSelect(oTools.CurrentSegment, False, False)
         bDisableSegmentsChangeEvent = bDisabled
     End Sub
 

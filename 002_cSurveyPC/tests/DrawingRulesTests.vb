@@ -102,6 +102,16 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
+        Public Sub ARecalculationKeepsTheCurrentShotsRowCurrent()
+            Using oForm As frmMain = NewWindow(SurveyCalculateTests.NewSurvey())
+                oForm.grdSegments.CurrentCell = oForm.grdSegments.Rows(2).Cells(0)
+                GetType(Control).GetMethod("OnKeyDown", iFlags).Invoke(oForm, {New KeyEventArgs(Keys.Control Or Keys.F5)})
+                Assert.Equal(2, oForm.grdSegments.CurrentCell.RowIndex)
+                Assert.Same(SurveyOf(oForm).Segments(2), CType(Field(oForm, "oTools"), cSurvey.Helper.Editor.cEditTools).CurrentSegment)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub UncalculatedStationIsNotDrawn()
             Using oForm As frmMain = NewWindow(SurveyCalculateTests.NewSurvey())
                 SurveyOf(oForm).Properties.Origin = "Z"
