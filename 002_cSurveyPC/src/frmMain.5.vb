@@ -273,9 +273,9 @@ Partial Public Class frmMain
         btnUndo.Enabled = bUndo
         mnuEditUndo.Enabled = bUndo
     End Sub
-    ' The data's history while the data dock has the focus, the current design's otherwise.
+    ' The data's history while the data dock has the focus or a shot is selected on the map, the current design's otherwise.
     Private Function pGetCurrentUndo() As Editor.cUndo
-        If pnlDockData.ContainsFocus OrElse oCurrentDesign Is Nothing Then Return pGetCurrentTools().Undo
+        If pnlDockData.ContainsFocus OrElse oCurrentDesign Is Nothing OrElse TypeOf pGetCurrentDesignTools.CurrentItem Is cSurvey.Design.Items.cItemSegment Then Return pGetCurrentTools().Undo
         Return pGetCurrentDesignTools().Undo
     End Function
     Private Sub oTools_OnUndoChange(Sender As Object, e As EventArgs) Handles oTools.OnUndoChange, oPlanTools.OnUndoChange, oProfileTools.OnUndoChange, o3DTools.OnUndoChange
@@ -448,6 +448,7 @@ Partial Public Class frmMain
         pObjectPropertyDelayedLoad()
 
         pClipboardAlign()
+        pUndoRefresh()
     End Sub
     Private Sub oPlanTools_OnLayerSelect(ByVal Sender As Object, ByVal ToolEventArgs As Editor.cEditDesignTools.cEditDesignToolsEventArgs) Handles oProfileTools.OnLayerSelect, oPlanTools.OnLayerSelect
         ' Layer types not listed here leave the layer buttons as they are. A button already

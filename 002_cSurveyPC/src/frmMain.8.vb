@@ -385,6 +385,7 @@ Partial Public Class frmMain
         Next
 
         bDisableSegmentsChangeEvent = False
+        oTools.TakeUndoSnapshot()
         pSurveyCalculate(True)
         pPropertyItemSegment()
 

@@ -296,6 +296,8 @@ Partial Public Class frmMain
 
     Private Sub pSurveyRedraw()
         oCurrentDesign.Plot.Redraw(oCurrentOptions)
+        ' A selected shot or station takes its new place.
+        If pGetCurrentDesignTools.CurrentItem IsNot Nothing Then pGetCurrentDesignTools.CurrentItem.Invalidate(oCurrentOptions)
         pMapScrollBarsRefresh()
         pZoomFrozenDesktopRefresh()
     End Sub

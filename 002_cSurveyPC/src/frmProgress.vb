@@ -14,7 +14,7 @@ Namespace cSurveyPC
             FormBorderStyle = FormBorderStyle.FixedDialog
             ControlBox = False
             ShowInTaskbar = False
-            ClientSize = New Size(360, 80)
+            ClientSize = New Size(360, 110)
             Text = "Progress"
         End Sub
     End Class

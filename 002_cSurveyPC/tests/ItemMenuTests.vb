@@ -85,7 +85,7 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
-        Public Sub InvertTurnsTheShotInTheProfile()
+        Public Sub InvertTurnsTheShotInTheProfileAndUndoTurnsItBack()
             Using oForm As frmMain = NewWindow()
                 ImportPocketTopo(oForm)
                 Dim oSurvey As cSurvey.cSurvey = SurveyOf(oForm)
@@ -100,6 +100,10 @@ Namespace cSurveyPC.Tests
                 Assert.Equal(cSurvey.cSurvey.DirectionEnum.Left, oSegment.Direction)
                 Assert.Equal(-sX, oSurvey.TrigPoints("1.1").GetPoint(cIDesign.cDesignTypeEnum.Profile).X, 3)
                 Assert.True(CBool(oForm.grdSegments.Rows(0).Cells(oForm.colInverted.Index).Value))
+                ' With the shot selected on the map, Undo takes the shot's change back.
+                Assert.True(oForm.btnUndo.Enabled)
+                oForm.btnUndo.PerformClick()
+                Assert.Equal(sX, SurveyOf(oForm).TrigPoints("1.1").GetPoint(cIDesign.cDesignTypeEnum.Profile).X, 3)
                 oForm.Close()
             End Using
         End Sub
