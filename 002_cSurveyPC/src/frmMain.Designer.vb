@@ -875,6 +875,7 @@ Partial Class frmMain
         cboPensSmooting.Items.AddRange({"0.5", "1", "2", "5"})
         cboPensSmooting.DropDownStyle = ComboBoxStyle.DropDownList
         tbWorkspaces.Items.AddRange({btnWorkspaceSep1, btnWorkspacesManage, btnWorkspaceSep2})
+        tbPens.Items.Add(New ToolStripSeparator) ' pPenToolbarFill inserts its buttons after the first item
         For Each oToolbar As ToolStrip In {tbMain, tbView, tbLayers, tbDesign, tbPens, tbWorkspaces}
             oToolbar.Dock = DockStyle.None
             oToolbar.Width = oToolbar.PreferredSize.Width

@@ -80,6 +80,16 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
+        Public Sub APensBarButtonGivesTheItemItsPen()
+            Using oForm As frmMain = NewWindow()
+                Dim oBorder As cSurvey.Design.Items.cItemFreeHandLine = NewBorder(oForm)
+                Dim oButton As ToolStripItem = oForm.tbPens.Items.Cast(Of ToolStripItem).First(Function(oItem) TypeOf oItem Is ToolStripButton AndAlso CInt(oItem.Tag) <> CInt(oBorder.Pen.Type))
+                oButton.PerformClick()
+                Assert.Equal(CInt(oButton.Tag), CInt(oBorder.Pen.Type))
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub TheLockBoxLocksTheItem()
             Using oForm As frmMain = NewWindow()
                 Dim oBorder As cSurvey.Design.cItem = NewBorder(oForm)
