@@ -88,6 +88,8 @@ Partial Public Class frmMain
             End Try
             i += 1
         Next
+        ' Mono does not size a toolbar to buttons added after its layout.
+        tbPens.Width = tbPens.PreferredSize.Width
     End Sub
 
     ''' <summary>
