@@ -43,17 +43,6 @@ Namespace cSurveyPC.Tests
             Return oBorder
         End Function
 
-        Private Shared Sub pShot(Form As frmMain, Row As Integer, ParamArray Values() As String)
-            Dim oColumns() As DataGridViewColumn = {Form.colFrom, Form.colTo, Form.colDist, Form.colDirezione, Form.colInclinazione}
-            For i As Integer = 0 To Values.Length - 1
-                Form.grdSegments.CurrentCell = Form.grdSegments.Rows(Row).Cells(oColumns(i).Index)
-                Form.grdSegments.BeginEdit(True)
-                Form.grdSegments.EditingControl.Text = Values(i)
-                Form.grdSegments.EndEdit()
-                Application.DoEvents()
-            Next
-        End Sub
-
         <Fact>
         Public Sub UndoAfterARotateRestoresTheItem()
             Using oForm As frmMain = pForm()
@@ -108,8 +97,8 @@ Namespace cSurveyPC.Tests
         <Fact>
         Public Sub GotoSelectsTheShotAndTheStationInTheDataDock()
             Using oForm As frmMain = pForm()
-                pShot(oForm, 0, "0", "1", "10", "30", "0")
-                pShot(oForm, 1, "1", "2", "5", "180", "30")
+                TypeShot(oForm, 0, "0", "1", "10", "30", "0")
+                TypeShot(oForm, 1, "1", "2", "5", "180", "30")
                 Dim oSurvey As cSurvey.cSurvey = pSurvey(oForm)
                 Dim oFirst As cSurvey.cSegment = oSurvey.Segments.ToList(0)
                 pDesignTools(oForm).SelectItem(New cItemSegment(oSurvey, oSurvey.Plan, oFirst))
@@ -128,8 +117,8 @@ Namespace cSurveyPC.Tests
         <Fact>
         Public Sub CopyValuePutsTheInfoListOnTheClipboard()
             Using oForm As frmMain = pForm()
-                pShot(oForm, 0, "0", "1", "10", "30", "0")
-                pShot(oForm, 1, "1", "2")
+                TypeShot(oForm, 0, "0", "1", "10", "30", "0")
+                TypeShot(oForm, 1, "1", "2")
                 pField(oForm, "oTools").SelectSegment(pSurvey(oForm).Segments.ToList(0))
                 Dim oRows As List(Of ListViewItem) = oForm.lvSegmentInfo.Items.Cast(Of ListViewItem).ToList
                 Assert.Equal("Distance", oRows(1).Text)

@@ -30,19 +30,6 @@ Namespace cSurveyPC.Tests
             GetType(Control).GetMethod("OnKeyDown", iFlags).Invoke(Form, {New KeyEventArgs(Key)})
         End Sub
 
-        ' Runs Action on the modal dialog of type T once it is open, then closes it.
-        Private Shared Sub pOnDialog(Of T As Form)(Action As Action(Of T))
-            Dim oTimer As New Timer With {.Interval = 50}
-            AddHandler oTimer.Tick, Sub()
-                                        Dim oDialog As T = Application.OpenForms.OfType(Of T).FirstOrDefault
-                                        If oDialog Is Nothing OrElse Not oDialog.Visible Then Exit Sub
-                                        oTimer.Stop()
-                                        Action(oDialog)
-                                        If oDialog.Visible Then oDialog.Close()
-                                    End Sub
-            oTimer.Start()
-        End Sub
-
         <Fact>
         Public Sub StartWithoutArgumentMakesNewSurveyAndPlacesDocks()
             Using oForm As frmMain = pShow()
@@ -93,7 +80,7 @@ Namespace cSurveyPC.Tests
         Public Sub SavedWorkspaceRestoresHiddenToolbar()
             Dim sName As String = "ws" & Guid.NewGuid.ToString("N")
             Using oForm As frmMain = pShow()
-                pOnDialog(Of frmManageWorkspaces)(Sub(oDialog)
+                OnDialog(Of frmManageWorkspaces)(Sub(oDialog)
                                                       oDialog.txtName.Text = sName
                                                       oDialog.cmdSave.PerformClick()
                                                   End Sub)
@@ -112,13 +99,13 @@ Namespace cSurveyPC.Tests
             Dim sName As String = "t" & Guid.NewGuid.ToString("N")
             Using oForm As frmMain = pShow()
                 Dim sCaption As String = oForm.Text
-                pOnDialog(Of frmTemplates)(Sub(oDialog)
+                OnDialog(Of frmTemplates)(Sub(oDialog)
                                                oDialog.txtName.Text = sName
                                                oDialog.cmdOk.PerformClick()
                                            End Sub)
                 oForm.mnuFileSaveAsTemplate.PerformClick()
                 Dim oNames As New List(Of String)
-                pOnDialog(Of frmTemplates)(Sub(oDialog) oNames.AddRange(oDialog.lstTemplates.Items.Cast(Of Object).Select(Function(o) CStr(o.Name))))
+                OnDialog(Of frmTemplates)(Sub(oDialog) oNames.AddRange(oDialog.lstTemplates.Items.Cast(Of Object).Select(Function(o) CStr(o.Name))))
                 oForm.mnuFileManageTemplates.PerformClick()
                 Assert.Contains(sName, oNames)
                 Assert.Equal(sCaption, oForm.Text)
