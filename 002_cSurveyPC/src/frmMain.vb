@@ -428,13 +428,13 @@ Partial Public Class frmMain
         With Segment
             Row.Cells(colFrom.Index).Value = .From
             Row.Cells(colTo.Index).Value = .To
-            Row.Cells(colDist.Index).Value = .Distance
-            Row.Cells(colDirezione.Index).Value = .Bearing
-            Row.Cells(colInclinazione.Index).Value = .Inclination
-            Row.Cells(colSinistra.Index).Value = .Left
-            Row.Cells(colDestra.Index).Value = .Right
-            Row.Cells(colAlto.Index).Value = .Up
-            Row.Cells(colBasso.Index).Value = .Down
+            Row.Cells(colDist.Index).Value = .Distance.ToString
+            Row.Cells(colDirezione.Index).Value = .Bearing.ToString
+            Row.Cells(colInclinazione.Index).Value = .Inclination.ToString
+            Row.Cells(colSinistra.Index).Value = .Left.ToString
+            Row.Cells(colDestra.Index).Value = .Right.ToString
+            Row.Cells(colAlto.Index).Value = .Up.ToString
+            Row.Cells(colBasso.Index).Value = .Down.ToString
             Row.Cells(colInverted.Index).Value = (.Direction = cSurvey.cSurvey.DirectionEnum.Left)
             Row.Cells(colExclude.Index).Value = CBool(.DataProperties.GetValue("exclude", False))
             Row.Cells(colSegmentNote.Index).ToolTipText = .Note

@@ -101,6 +101,18 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
+        Public Sub LettersTypedOverANumberAreReadAsZero()
+            Using oForm As frmMain = NewWindow()
+                ImportPocketTopo(oForm)
+                pType(oForm, 0, oForm.colDirezione, "abc")
+                Assert.False(oForm.grdSegments.IsCurrentCellInEditMode)
+                Assert.Equal(0D, SurveyOf(oForm).Segments(0).Bearing)
+                ' Due north of 1.0: station 1.1 is recalculated onto X = 0.
+                Assert.Equal("0.00", oForm.lvTrigPoints.Items.Cast(Of ListViewItem).Single(Function(o) o.Text = "1.1").SubItems(1).Text)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub RightClickOpensTheMenuOfWhatIsUnderTheMouse()
             Using oForm As frmMain = pForm()
                 Dim oBorder As cItemFreeHandLine = pBorder(oForm)
