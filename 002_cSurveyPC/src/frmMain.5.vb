@@ -288,7 +288,7 @@ Partial Public Class frmMain
     Private Sub mnuEditUndo_Click(sender As Object, e As EventArgs) Handles mnuEditUndo.Click, btnUndo.Click
         pUndo()
     End Sub
-    ' One step back; a design step brings back new item objects, so the layers tree and panel are refilled.
+    ' One step back; after a data step the current shot is reloaded; a design step brings back new item objects, so the layers tree and panel are refilled.
     Private Sub pUndo()
         Dim oUndo As Editor.cUndo = pGetCurrentUndo()
         If oUndo.IsUndoable Then
@@ -301,6 +301,7 @@ Partial Public Class frmMain
             oMousePointer.Pop()
             If oUndo Is pGetCurrentTools().Undo Then
                 pSurveyCalculate(True)
+                pSegmentLoad(pGetCurrentTools().CurrentSegment)
             Else
                 pSurveyLoadTreeLayers()
                 pObjectPropertyLoad()

@@ -523,6 +523,8 @@ Partial Public Class frmMain
             Next
         Next
         If oTools.CurrentTrigpoint IsNot Nothing Then lvTrigPoints.SelectedObject = oTools.CurrentTrigpoint
+        ' The info list shows the current station as recalculated.
+        pTrigpointLoad(oTools.CurrentTrigpoint)
         bDisableTrigpointsChangeEvent = bDisabled
     End Sub
 

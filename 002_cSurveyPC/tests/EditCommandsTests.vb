@@ -77,5 +77,18 @@ Namespace cSurveyPC.Tests
                 Assert.False(oForm.btnUndo.Enabled)
             End Using
         End Sub
+
+        <Fact>
+        Public Sub AfterAnUndoTheStationInfoShowsTheRestoredStation()
+            Using oForm As frmMain = NewWindow()
+                ImportPocketTopo(oForm)
+                pFocusGrid(oForm)
+                TypeShot(oForm, 0, "1.0", "1.1", "9")
+                oForm.lvTrigPoints.SelectedObject = SurveyOf(oForm).TrigPoints("1.1")
+                oForm.mnuEditUndo.PerformClick()
+                Dim sX As String = SurveyOf(oForm).TrigPoints("1.1").East.ToString("0.00")
+                Assert.Equal(sX, oForm.lvTrigpointInfo.Items.Cast(Of ListViewItem).Single(Function(o) o.Text = "X").SubItems(1).Text)
+            End Using
+        End Sub
     End Class
 End Namespace
