@@ -495,6 +495,12 @@ Partial Public Class frmMain
         If iRow >= 0 AndAlso iRow < oSurvey.Segments.Count AndAlso oSurvey.Segments(iRow) IsNot oTools.CurrentSegment Then oTools.SelectSegment(oSurvey.Segments(iRow))
     End Sub
 
+    ' A row picked by its header becomes the current row, as on Windows, before the grid selects it.
+    Private Sub grdSegments_MouseDown(sender As Object, e As MouseEventArgs) Handles grdSegments.MouseDown
+        Dim oHit As DataGridView.HitTestInfo = grdSegments.HitTest(e.X, e.Y)
+        If oHit.Type = DataGridViewHitTestType.RowHeader Then grdSegments.CurrentCell = grdSegments.Rows(oHit.RowIndex).Cells(colFrom.Index)
+    End Sub
+
     ' The calculated stations, with their plan and profile coordinates (X east, Y north, Z up).
     Private Sub pSurveyTrigpointsRefresh(Flag As Boolean)
         Dim oTrigPoints As List(Of cSurvey.cTrigPoint) = oSurvey.TrigPoints.OrderBy(Function(oTrigPoint) oTrigPoint.Name).ToList

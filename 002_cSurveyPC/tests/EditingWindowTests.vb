@@ -113,6 +113,19 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
+        Public Sub ARowPickedByItsHeaderIsTheCurrentShot()
+            Using oForm As frmMain = NewWindow()
+                ImportPocketTopo(oForm)
+                Dim oCell As Rectangle = oForm.grdSegments.GetCellDisplayRectangle(-1, 1, False)
+                Dim oArgs As New MouseEventArgs(MouseButtons.Left, 1, oCell.X + oCell.Width \ 2, oCell.Y + oCell.Height \ 2, 0)
+                GetType(Control).GetMethod("OnMouseDown", iFlags).Invoke(oForm.grdSegments, {oArgs})
+                GetType(Control).GetMethod("OnMouseUp", iFlags).Invoke(oForm.grdSegments, {oArgs})
+                Assert.True(oForm.grdSegments.Rows(1).Selected)
+                Assert.Same(SurveyOf(oForm).Segments(1), Run(oForm, "pGetCurrentTools").CurrentSegment)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub RightClickOpensTheMenuOfWhatIsUnderTheMouse()
             Using oForm As frmMain = pForm()
                 Dim oBorder As cItemFreeHandLine = pBorder(oForm)
