@@ -550,7 +550,7 @@ Partial Public Class frmMain
 
     ' Sessions are drawn by cboSessionList_DrawItem: date and description on two lines.
     Private Sub pSurveyFillSessionList(Flag As Boolean)
-        cboSessionList.ItemHeight = cboSessionList.Font.Height * 2
+        cboSessionList.ItemHeight = TextRenderer.MeasureText("0" & vbCrLf & "0", cboSessionList.Font).Height
         cboSessionList.Items.Clear()
         For Each oSession As cSurvey.cSession In oSurvey.Properties.Sessions
             cboSessionList.Items.Add(oSession)
