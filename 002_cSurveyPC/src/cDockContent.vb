@@ -40,5 +40,12 @@ Namespace cSurveyPC
         Protected Overrides Function GetPersistString() As String
             Return Name
         End Function
+
+        ' The main form's Edit keys act on the grid and the map: in a text box or a combo box they edit its text.
+        Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
+            Dim oControl As Control = FromHandle(msg.HWnd)
+            If (TypeOf oControl Is TextBoxBase OrElse TypeOf oControl Is ComboBox) AndAlso {Keys.Control Or Keys.X, Keys.Control Or Keys.C, Keys.Control Or Keys.V, Keys.Control Or Keys.A, Keys.Delete}.Contains(keyData) Then Return False
+            Return MyBase.ProcessCmdKey(msg, keyData)
+        End Function
     End Class
 End Namespace

@@ -41,6 +41,38 @@ Namespace cSurveyPC.Tests
             End Using
         End Sub
 
+        ' Ctrl+Key typed while Control has the focus, as Mono's loop passes it: the shortcuts first, then the control.
+        Private Shared Sub pCtrlKey(Control As Control, Key As Keys)
+            Dim tDriver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+            Dim oKeyboard As Object = tDriver.GetField("Keyboard", iFlags Or Reflection.BindingFlags.Static).GetValue(tDriver.GetMethod("GetInstance").Invoke(Nothing, Nothing))
+            Dim oKeys() As Byte = oKeyboard.GetType.GetField("key_state_table", iFlags).GetValue(oKeyboard)
+            Dim oMessage As Message = Message.Create(Control.Handle, &H100, New IntPtr(Key), IntPtr.Zero)
+            oKeys(Keys.ControlKey) = &H80
+            If Control.PreProcessControlMessage(oMessage) <> PreProcessControlState.MessageProcessed Then GetType(Control).GetMethod("WndProc", iFlags).Invoke(Control, {oMessage})
+            oKeys(Keys.ControlKey) = 0
+            Wait()
+        End Sub
+
+        <Fact>
+        Public Sub CtrlCAndCtrlVEditATextBoxWhileOnTheMapTheyCopyTheItem()
+            Using oForm As frmMain = NewWindow(SurveyCalculateTests.NewSurvey())
+                NewBorder(oForm)
+                Wait()
+                Dim oBox As TextBox = oForm.txtPropLeft
+                oBox.Focus()
+                oBox.Text = "12.5"
+                oBox.SelectAll()
+                pCtrlKey(oBox, Keys.C)
+                Assert.Equal("12.5", Clipboard.GetText)
+                oBox.Select(4, 0)
+                pCtrlKey(oBox, Keys.V)
+                Assert.Equal("12.512.5", oBox.Text)
+                oForm.picMap.Focus()
+                pCtrlKey(oForm.picMap, Keys.C)
+                Assert.True(Clipboard.ContainsData(GetType(cItem).FullName))
+            End Using
+        End Sub
+
         <Fact>
         Public Sub ShotsSelectedInTheGridAreCopiedByEditCopy()
             Using oForm As frmMain = NewWindow(SurveyCalculateTests.NewSurvey())
