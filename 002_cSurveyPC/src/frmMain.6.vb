@@ -107,7 +107,13 @@ Partial Public Class frmMain
 
         End If
 
-        Dim sClipboard As String = Clipboard.GetText
+        ' Under Mono the read fails once a copy of ours left a format serializable and another program
+        ' (xclip) answers every format with its text: Find then opens without the clipboard's text.
+        Dim sClipboard As String = ""
+        Try
+            sClipboard = Clipboard.GetText
+        Catch
+        End Try
 
         'prepare find data
         If sClipboard <> "" And sClipboard <> frmF.cboFind.Text Then frmF.cboFind.Text = sClipboard
