@@ -304,6 +304,7 @@ Partial Public Class frmMain
 
     Private Sub frmU_OnUndo(Sender As Object, e As EventArgs) Handles frmU.OnUndo
         pMapInvalidate()
+        pUndoRefresh()
     End Sub
 
     Private Sub pSurvey3DRedraw(Type As cHolosViewer.InvalidateType)

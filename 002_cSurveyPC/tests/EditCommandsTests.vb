@@ -74,6 +74,20 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
+        Public Sub TheUndoWindowTakingBackTheLastStepDisablesUndo()
+            Using oForm As frmMain = NewWindow()
+                NewBorder(oForm)
+                MouseDown(oForm, MouseButtons.Left, New PointF(30, 30), True)
+                Assert.True(oForm.btnUndo.Enabled)
+                Run(oForm, "pUndoManager")
+                Dim oUndoWindow As frmUndoManager = Field(oForm, "frmU")
+                CType(GetType(frmUndoManager).GetField("cmdUndo", iFlags).GetValue(oUndoWindow), Button).PerformClick()
+                Assert.Empty(SurveyOf(oForm).Plan.GetAllItems.OfType(Of cItemFreeHandLine))
+                Assert.False(oForm.btnUndo.Enabled)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ShotsSelectedInTheGridAreCopiedByEditCopy()
             Using oForm As frmMain = NewWindow(SurveyCalculateTests.NewSurvey())
                 pFocusGrid(oForm)
