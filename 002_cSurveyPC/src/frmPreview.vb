@@ -38,7 +38,11 @@ Namespace cSurveyPC
 
         Private Sub btnPrint_Click(sender As Object, e As EventArgs) Handles btnPrint.Click
             Using oDialog As New PrintDialog With {.Document = oDocument, .UseEXDialog = True}
-                If oDialog.ShowDialog(Me) = DialogResult.OK Then oDocument.Print()
+                If oDialog.ShowDialog(Me) = DialogResult.OK Then
+                    ' The preview leaves its own controller on the document.
+                    oDocument.PrintController = New StandardPrintController
+                    oDocument.Print()
+                End If
             End Using
         End Sub
     End Class
