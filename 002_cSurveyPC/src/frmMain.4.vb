@@ -88,8 +88,12 @@ Partial Public Class frmMain
             End Try
             i += 1
         Next
-        ' Mono does not size a toolbar to buttons added after its layout.
-        tbPens.Width = tbPens.PreferredSize.Width
+        tbPens_VisibleChanged(tbPens, EventArgs.Empty)
+    End Sub
+
+    ' Mono does not size a toolbar to buttons added after its layout; a hidden one is left at its first width, which its row keeps.
+    Private Sub tbPens_VisibleChanged(sender As Object, e As EventArgs) Handles tbPens.VisibleChanged
+        If tbPens.Visible Then tbPens.Width = tbPens.PreferredSize.Width
     End Sub
 
     ''' <summary>

@@ -156,5 +156,16 @@ Namespace cSurveyPC.Tests
                 oForm.Close()
             End Using
         End Sub
+
+        <Fact>
+        Public Sub FirstRunShowsTheWorkspacesBarAndBarsPensAllThePens()
+            Using oForm As frmMain = NewWindow()
+                Assert.InRange(oForm.tbWorkspaces.Right, 1, oForm.tsMain.TopToolStripPanel.Width)
+                oForm.mnuViewBarsPens.PerformClick()
+                Application.DoEvents()
+                Assert.All(oForm.tbPens.Items.Cast(Of ToolStripItem), Sub(oItem) Assert.Equal(ToolStripItemPlacement.Main, oItem.Placement))
+                oForm.Close()
+            End Using
+        End Sub
     End Class
 End Namespace
