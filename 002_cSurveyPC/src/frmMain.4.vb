@@ -477,6 +477,8 @@ Partial Public Class frmMain
                     Using oImage As Image = Image.FromFile(oDlg.FileName)
                         oDt.CurrentItem.Brush.ClipartImage = New Bitmap(oImage)
                     End Using
+                    ' A generic brush (None draws nothing) becomes a custom one that draws the clipart.
+                    oDt.CurrentItem.Brush.Type = cBrush.BrushTypeEnum.Custom
                     oDt.CurrentItem.Brush.PatternType = cBrush.PatternTypeEnum.Clipart
                     picPropBrushClipartImage.Image = oDt.CurrentItem.Brush.ClipartImage
                     oDt.TakeUndoSnapshot()

@@ -147,5 +147,23 @@ Namespace cSurveyPC.Tests
                 oForm.Close()
             End Using
         End Sub
+
+        <Fact>
+        Public Sub AClipartPickedOnANoneBrushIsDrawn()
+            Using oForm As frmMain = NewWindow()
+                NewBorder(oForm)
+                oForm.mnuDesignItemGenericCloseAllSequences.PerformClick()
+                Dim iColours As Integer = pColours(pPaintMap(oForm))
+                Dim sFilename As String = Path.Combine(Path.GetTempPath, Path.GetRandomFileName & ".png")
+                Using oRed As New Bitmap(8, 8)
+                    Graphics.FromImage(oRed).Clear(Color.Red)
+                    oRed.Save(sFilename, Imaging.ImageFormat.Png)
+                End Using
+                OnFileDialog(sFilename)
+                oForm.cmdPropBrushBrowseClipart.PerformClick()
+                Assert.True(pColours(pPaintMap(oForm)) > iColours)
+                oForm.Close()
+            End Using
+        End Sub
     End Class
 End Namespace

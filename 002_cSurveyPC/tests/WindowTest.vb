@@ -96,6 +96,19 @@ Namespace cSurveyPC.Tests
             oTimer.Start()
         End Sub
 
+        ' Answers the next file dialog (a form of Mono's own, its file name box focused) with Filename.
+        Friend Sub OnFileDialog(Filename As String)
+            Dim oTimer As New Timer With {.Interval = 50}
+            AddHandler oTimer.Tick, Sub()
+                                        Dim oDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.Visible AndAlso o.GetType.Name = "DialogForm")
+                                        If oDialog Is Nothing Then Exit Sub
+                                        oTimer.Stop()
+                                        oDialog.ActiveControl.Text = Filename
+                                        oDialog.AcceptButton.PerformClick()
+                                    End Sub
+            oTimer.Start()
+        End Sub
+
         ' Imports a PocketTopo text export (1.0-1.1-1.2, a splay, a plan and a profile border) through the import dialog.
         Friend Sub ImportPocketTopo(Form As frmMain)
             Dim sFilename As String = Path.Combine(Path.GetTempPath, Path.GetRandomFileName & ".txt")
