@@ -107,5 +107,24 @@ Namespace cSurveyPC.Tests
                 oForm.Close()
             End Using
         End Sub
+
+        <Fact>
+        Public Sub AnExportedLargeSignHoldsTheWholeSign()
+            Dim oSurvey As New cSurvey.cSurvey
+            Dim oLayer As cLayer = oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Signs)
+            Dim oSign As New cItemSign(oSurvey, oSurvey.Plan, oLayer) With {.Sign = cIItemSign.SignEnum.Sump, .SignSize = cIItemSign.SignSizeEnum.Large}
+            oSign.Points.AddFromPaintPoint(New PointF(3, 3))
+            oLayer.Items.Add(oSign)
+            Using oForm As frmMain = NewWindow(oSurvey)
+                Assert.Same(oForm.mnuDesignItem, pRightClick(oForm, New PointF(3, 3)))
+                oForm.mnuDesignItem.Close()
+                Dim sFilename As String = IO.Path.Combine(IO.Path.GetTempPath, IO.Path.GetRandomFileName & ".svg")
+                OnFileDialog(sFilename)
+                oForm.mnuDesignItemSignExport.PerformClick()
+                ' 2 m and half a metre about it, at 100 pixels a metre.
+                Assert.Contains("width=""300"" height=""300""", IO.File.ReadAllText(sFilename))
+                oForm.Close()
+            End Using
+        End Sub
     End Class
 End Namespace

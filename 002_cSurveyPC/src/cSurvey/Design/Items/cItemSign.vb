@@ -29,6 +29,13 @@ Namespace cSurveyPC.cSurvey.Design.Items
             End Get
         End Property
 
+        ' The square the symbol is drawn in, around its point.
+        Public Overrides Function GetBounds() As RectangleF
+            Dim oBounds As RectangleF = MyBase.GetBounds
+            oBounds.Inflate(SignWidth / 2, SignWidth / 2)
+            Return oBounds
+        End Function
+
         ' A rotation turns the symbol; a mirroring transform flips it.
         Friend Overrides Sub Transform(Matrix As Drawing2D.Matrix)
             Dim e As Single() = Matrix.Elements
