@@ -342,6 +342,7 @@ Partial Public Class frmMain
         pMapInvalidate()
     End Sub
     Private Sub oPlanTools_OnItemPointDelete(ByVal Sender As Object, ByVal ToolEventArgs As Editor.cEditDesignTools.cEditDesignToolsEventArgs) Handles oProfileTools.OnItemPointDelete, oPlanTools.OnItemPointDelete
+        pObjectPropertyLoad()
         pMapInvalidate()
     End Sub
     Private Sub oPlanTools_OnItemEdit(ByVal Sender As Object, ByVal ToolEventArgs As Editor.cEditDesignTools.cEditDesignToolsEventArgs) Handles oProfileTools.OnItemEdit, oPlanTools.OnItemEdit

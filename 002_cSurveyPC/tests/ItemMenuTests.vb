@@ -126,5 +126,17 @@ Namespace cSurveyPC.Tests
                 oForm.Close()
             End Using
         End Sub
+
+        <Fact>
+        Public Sub AfterDeletePointThePanelShowsTheItem()
+            Using oForm As frmMain = NewWindow()
+                NewBorder(oForm)
+                Assert.Same(oForm.mnuDesignItemPoint, pRightClick(oForm, New PointF(5, 15)))
+                oForm.mnuDesignItemPoint.Close()
+                oForm.mnuDesignItemPointDelete.PerformClick()
+                Assert.Equal(-5.0, CDbl(oForm.txtPropTop.Text))
+                oForm.Close()
+            End Using
+        End Sub
     End Class
 End Namespace
