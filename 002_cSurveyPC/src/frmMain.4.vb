@@ -88,8 +88,12 @@ Partial Public Class frmMain
             End Try
             i += 1
         Next
-        ' Mono does not size a toolbar to buttons added after its layout.
-        tbPens.Width = tbPens.PreferredSize.Width
+        tbPens_VisibleChanged(tbPens, EventArgs.Empty)
+    End Sub
+
+    ' Mono does not size a toolbar to buttons added after its layout; a hidden one is left at its first width, which its row keeps.
+    Private Sub tbPens_VisibleChanged(sender As Object, e As EventArgs) Handles tbPens.VisibleChanged
+        If tbPens.Visible Then tbPens.Width = tbPens.PreferredSize.Width
     End Sub
 
     ''' <summary>
@@ -473,6 +477,8 @@ Partial Public Class frmMain
                     Using oImage As Image = Image.FromFile(oDlg.FileName)
                         oDt.CurrentItem.Brush.ClipartImage = New Bitmap(oImage)
                     End Using
+                    ' A generic brush (None draws nothing) becomes a custom one that draws the clipart.
+                    oDt.CurrentItem.Brush.Type = cBrush.BrushTypeEnum.Custom
                     oDt.CurrentItem.Brush.PatternType = cBrush.PatternTypeEnum.Clipart
                     picPropBrushClipartImage.Image = oDt.CurrentItem.Brush.ClipartImage
                     oDt.TakeUndoSnapshot()
