@@ -43,13 +43,10 @@ Namespace cSurveyPC.Tests
 
         ' Ctrl+Key typed while Control has the focus, as Mono's loop passes it: the shortcuts first, then the control.
         Private Shared Sub pCtrlKey(Control As Control, Key As Keys)
-            Dim tDriver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-            Dim oKeyboard As Object = tDriver.GetField("Keyboard", iFlags Or Reflection.BindingFlags.Static).GetValue(tDriver.GetMethod("GetInstance").Invoke(Nothing, Nothing))
-            Dim oKeys() As Byte = oKeyboard.GetType.GetField("key_state_table", iFlags).GetValue(oKeyboard)
             Dim oMessage As Message = Message.Create(Control.Handle, &H100, New IntPtr(Key), IntPtr.Zero)
-            oKeys(Keys.ControlKey) = &H80
+            HoldKey(Keys.ControlKey, True)
             If Control.PreProcessControlMessage(oMessage) <> PreProcessControlState.MessageProcessed Then GetType(Control).GetMethod("WndProc", iFlags).Invoke(Control, {oMessage})
-            oKeys(Keys.ControlKey) = 0
+            HoldKey(Keys.ControlKey, False)
             Wait()
         End Sub
 

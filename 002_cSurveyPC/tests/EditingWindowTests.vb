@@ -45,14 +45,6 @@ Namespace cSurveyPC.Tests
             Application.DoEvents()
         End Sub
 
-        ' Mono keeps the keyboard state that Control.ModifierKeys reads in its X11 driver.
-        Private Shared Sub pShift(Down As Boolean)
-            Dim tDriver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-            Dim oKeyboard As Object = tDriver.GetField("Keyboard", iFlags Or BindingFlags.Static).GetValue(tDriver.GetMethod("GetInstance", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Nothing, Nothing))
-            Dim oKeys() As Byte = oKeyboard.GetType.GetField("key_state_table", iFlags).GetValue(oKeyboard)
-            oKeys(Keys.ShiftKey) = If(Down, &H80, 0)
-        End Sub
-
         ' A square border (5,5)-(15,15) in the plan of the window's survey.
         Private Shared Function pBorder(Form As frmMain) As cItemFreeHandLine
             Dim oSurvey As cSurvey.cSurvey = pField(Form, "oSurvey")
@@ -182,11 +174,11 @@ Namespace cSurveyPC.Tests
                 Dim sLeft As Single = oItem.Location.X
                 oForm.cmdPropMoveRight.PerformClick()
                 Assert.Equal(sLeft + 0.01, oItem.Location.X, 3)
-                pShift(True)
+                HoldKey(Keys.ShiftKey, True)
                 Try
                     oForm.cmdPropMoveRight.PerformClick()
                 Finally
-                    pShift(False)
+                    HoldKey(Keys.ShiftKey, False)
                 End Try
                 Assert.Equal(sLeft + 1.01, oItem.Location.X, 3)
                 oForm.Close()

@@ -42,6 +42,14 @@ Namespace cSurveyPC.Tests
             Return Run(Form, "pGetCurrentDesignTools")
         End Function
 
+        ' A key held down (or let go) in the keyboard state that Mono's X11 driver keeps and Control.ModifierKeys reads.
+        Friend Sub HoldKey(Key As Keys, Down As Boolean)
+            Dim tDriver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+            Dim oKeyboard As Object = tDriver.GetField("Keyboard", iFlags Or BindingFlags.Static).GetValue(tDriver.GetMethod("GetInstance").Invoke(Nothing, Nothing))
+            Dim oKeys() As Byte = oKeyboard.GetType.GetField("key_state_table", iFlags).GetValue(oKeyboard)
+            oKeys(Key) = If(Down, &H80, 0)
+        End Sub
+
         ' Lets timers and posted messages run.
         Friend Sub Wait()
             For i As Integer = 1 To 30
