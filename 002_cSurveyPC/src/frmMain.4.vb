@@ -88,12 +88,15 @@ Partial Public Class frmMain
             End Try
             i += 1
         Next
-        tbPens_VisibleChanged(tbPens, EventArgs.Empty)
+        tbPensWorkspaces_VisibleChanged(tbPens, EventArgs.Empty)
     End Sub
 
-    ' Mono does not size a toolbar to buttons added after its layout; a hidden one is left at its first width, which its row keeps.
-    Private Sub tbPens_VisibleChanged(sender As Object, e As EventArgs) Handles tbPens.VisibleChanged
-        If tbPens.Visible Then tbPens.Width = tbPens.PreferredSize.Width
+    ' Mono does not size a toolbar to buttons added after its layout, and its row gives a hidden one its preferred width. A hidden bar is
+    ' kept one pixel wide and laid out as a flow, so that its buttons stay off its overflow, from which Mono does not put them back in a row.
+    Private Sub tbPensWorkspaces_VisibleChanged(sender As Object, e As EventArgs) Handles tbPens.VisibleChanged, tbWorkspaces.VisibleChanged
+        sender.LayoutStyle = If(sender.Visible, ToolStripLayoutStyle.HorizontalStackWithOverflow, ToolStripLayoutStyle.Flow)
+        sender.MaximumSize = If(sender.Visible, Size.Empty, New Size(1, sender.Height))
+        sender.Width = sender.PreferredSize.Width
     End Sub
 
     ''' <summary>

@@ -147,6 +147,7 @@ Partial Public Class frmMain
          mnuViewWorkspacesRestore.Owner.Items.Add(New ToolStripMenuItem(Path.GetFileNameWithoutExtension(sFile), Nothing, AddressOf pWorkspaceItem_Click) With {.Tag = sFile})
          tbWorkspaces.Items.Insert(tbWorkspaces.Items.IndexOf(btnWorkspaceSep2), New ToolStripButton(Path.GetFileNameWithoutExtension(sFile), Nothing, AddressOf pWorkspaceItem_Click) With {.Tag = sFile})
       Next
+      tbPensWorkspaces_VisibleChanged(tbWorkspaces, EventArgs.Empty)
 
    End Sub
    Private Sub pWorkspaceItem_Click(sender As Object, e As EventArgs)

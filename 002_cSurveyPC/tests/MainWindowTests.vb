@@ -84,11 +84,16 @@ Namespace cSurveyPC.Tests
                                                       oDialog.txtName.Text = sName
                                                       oDialog.cmdSave.PerformClick()
                                                   End Sub)
+                oForm.mnuViewBarsPens.PerformClick()
                 oForm.btnWorkspacesManage.PerformClick()
+                Assert.All(oForm.tbWorkspaces.Items.Cast(Of ToolStripItem), Sub(oButton) Assert.Equal(ToolStripItemPlacement.Main, oButton.Placement))
                 oForm.tbMain.Visible = False
+                oForm.mnuViewBarsPens.PerformClick()
                 Dim oItem As ToolStripItem = oForm.mnuViewWorkspacesRestore.Owner.Items.Cast(Of ToolStripItem).Single(Function(o) o.Text = sName)
                 oItem.PerformClick()
                 Assert.True(oForm.tbMain.Visible)
+                ' The pens bar, shown again, lays its buttons out in one row.
+                Assert.All(oForm.tbPens.Items.Cast(Of ToolStripItem), Sub(oButton) Assert.True(oButton.Placement = ToolStripItemPlacement.Main AndAlso oForm.tbPens.ClientRectangle.Contains(oButton.Bounds)))
                 File.Delete(oItem.Tag)
                 oForm.Close()
             End Using
@@ -158,12 +163,17 @@ Namespace cSurveyPC.Tests
         End Sub
 
         <Fact>
-        Public Sub FirstRunShowsTheWorkspacesBarAndBarsPensAllThePens()
+        Public Sub FirstRunShowsTheWorkspacesBarAndBarsPensAllThePensThenHidesThem()
             Using oForm As frmMain = NewWindow()
                 Assert.InRange(oForm.tbWorkspaces.Right, 1, oForm.tsMain.TopToolStripPanel.Width)
+                Dim oPlace As Point = oForm.tbWorkspaces.Location
                 oForm.mnuViewBarsPens.PerformClick()
                 Application.DoEvents()
                 Assert.All(oForm.tbPens.Items.Cast(Of ToolStripItem), Sub(oItem) Assert.Equal(ToolStripItemPlacement.Main, oItem.Placement))
+                ' Hidden again, the pens bar leaves the workspaces bar where it was.
+                oForm.mnuViewBarsPens.PerformClick()
+                Application.DoEvents()
+                Assert.Equal(oPlace, oForm.tbWorkspaces.Location)
                 oForm.Close()
             End Using
         End Sub
