@@ -881,6 +881,9 @@ Partial Class frmMain
             oToolbar.Width = oToolbar.PreferredSize.Width
             tsMain.TopToolStripPanel.Controls.Add(oToolbar)
         Next
+        ' Mono sizes an auto-sized toolbar panel as a flow of its bars, which in a wider window puts two rows in one and cuts off the
+        ' last row. Not auto-sized, the panel takes the height of its rows.
+        tsMain.TopToolStripPanel.AutoSize = False
         For Each oItem As ToolStripItem In tbMain.Items
             oItem.DisplayStyle = ToolStripItemDisplayStyle.Text
         Next

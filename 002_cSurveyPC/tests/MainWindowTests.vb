@@ -177,5 +177,19 @@ Namespace cSurveyPC.Tests
                 oForm.Close()
             End Using
         End Sub
+
+        <Fact>
+        Public Sub WiderWindowKeepsTheToolsAndWorkspacesBarsInTheTopPanel()
+            Using oForm As frmMain = NewWindow()
+                For Each iWidth As Integer In {1600, 1024}
+                    oForm.Width = iWidth
+                    Application.DoEvents()
+                    For Each oToolbar As ToolStrip In {oForm.tbDesign, oForm.tbWorkspaces}
+                        Assert.True(oToolbar.Visible AndAlso oForm.tsMain.TopToolStripPanel.ClientRectangle.Contains(oToolbar.Bounds), oToolbar.Name & " at " & iWidth)
+                    Next
+                Next
+                oForm.Close()
+            End Using
+        End Sub
     End Class
 End Namespace
