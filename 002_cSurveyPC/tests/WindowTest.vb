@@ -91,30 +91,32 @@ Namespace cSurveyPC.Tests
             Next
         End Sub
 
-        ' Runs Action on the modal dialog of type T once it is open, then closes it.
-        Friend Sub OnDialog(Of T As Form)(Action As Action(Of T))
+        ' Runs Action on the first shown form that Match picks, once it is open.
+        Private Sub pOnForm(Match As Func(Of Form, Boolean), Action As Action(Of Form))
             Dim oTimer As New Timer With {.Interval = 50}
             AddHandler oTimer.Tick, Sub()
-                                        Dim oDialog As T = Application.OpenForms.OfType(Of T).FirstOrDefault
-                                        If oDialog Is Nothing OrElse Not oDialog.Visible Then Exit Sub
+                                        Dim oDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.Visible AndAlso Match(o))
+                                        If oDialog Is Nothing Then Exit Sub
                                         oTimer.Stop()
                                         Action(oDialog)
-                                        If oDialog.Visible Then oDialog.Close()
                                     End Sub
             oTimer.Start()
         End Sub
 
+        ' Runs Action on the modal dialog of type T once it is open, then closes it.
+        Friend Sub OnDialog(Of T As Form)(Action As Action(Of T))
+            pOnForm(Function(o) TypeOf o Is T, Sub(oDialog)
+                                                   Action(DirectCast(oDialog, T))
+                                                   If oDialog.Visible Then oDialog.Close()
+                                               End Sub)
+        End Sub
+
         ' Answers the next file dialog (a form of Mono's own, its file name box focused) with Filename.
         Friend Sub OnFileDialog(Filename As String)
-            Dim oTimer As New Timer With {.Interval = 50}
-            AddHandler oTimer.Tick, Sub()
-                                        Dim oDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.Visible AndAlso o.GetType.Name = "DialogForm")
-                                        If oDialog Is Nothing Then Exit Sub
-                                        oTimer.Stop()
-                                        oDialog.ActiveControl.Text = Filename
-                                        oDialog.AcceptButton.PerformClick()
-                                    End Sub
-            oTimer.Start()
+            pOnForm(Function(o) o.GetType.Name = "DialogForm", Sub(oDialog)
+                                                                  oDialog.ActiveControl.Text = Filename
+                                                                  oDialog.AcceptButton.PerformClick()
+                                                              End Sub)
         End Sub
 
         ' Imports a PocketTopo text export (1.0-1.1-1.2, a splay, a plan and a profile border) through the import dialog.
