@@ -357,7 +357,7 @@ internal partial class Module1
     /// <summary>
     /// Backward counterpart of mfd, with the same rule for which span crosses the list end. In a
     /// non-crossing span, stepping below start wraps to finish, so start 2, finish 5 and idx 2 give
-    /// 5. In a crossing span (start &gt;= finish), a decremented index of 0 or less is replaced by
+    /// 5. In a crossing span (start &gt;= finish), a decremented index below 0 is replaced by
     /// polySize - 1; polySize 8 and idx 0 give 7.
     /// </summary>
     internal static int mfe(int idx, int polySize, int start, int finish)
@@ -373,7 +373,7 @@ internal partial class Module1
             }
         }
         // B
-        else if (idx <= 0)
+        else if (idx < 0)
         {
             //  going around vertical polysize border
             idx = (polySize - 1);
