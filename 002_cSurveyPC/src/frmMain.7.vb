@@ -81,6 +81,7 @@ Partial Public Class frmMain
                 Dim dSegmentUp As Decimal
                 Dim dSegmentDown As Decimal
                 Dim sVal() As String
+                Dim oStream As StreamReader = Nothing
                 Try
                     ' An empty cave name in the dialog falls back to the file name without its
                     ' extension.
@@ -93,7 +94,7 @@ Partial Public Class frmMain
                     pSurveyProgress("import", cSurveyPC.cSurvey.cSurvey.OnProgressEventArgs.ProgressActionEnum.Begin, 0, GetLocalizedString("main.progressbegin6"), cSurveyPC.cSurvey.cSurvey.OnProgressEventArgs.ProgressOptionsEnum.CancelEnabled Or cSurveyPC.cSurvey.cSurvey.OnProgressEventArgs.ProgressOptionsEnum.PercentageVisible)
                     Dim f As New FileInfo(Filename)
                     ' With ASCII decoding, any byte above 127 is read as "?".
-                    Dim oStream As New StreamReader(f.FullName, System.Text.Encoding.ASCII)
+                    oStream = New StreamReader(f.FullName, System.Text.Encoding.ASCII)
                     ' An empty file adds nothing, but the survey is still restored, refreshed and
                     ' recalculated.
                     If oStream.EndOfStream = False Then
@@ -350,6 +351,9 @@ Partial Public Class frmMain
                     End If
                 Catch ex As Exception
                     pLogAdd(ex)
+                Finally
+                    ' The file is closed whether the read ended or failed.
+                    If oStream IsNot Nothing Then oStream.Close()
                 End Try
                 oSurvey.Properties.SplayMode = eSplay
                 bDisableSegmentsChangeEvent = False

@@ -149,10 +149,11 @@ Namespace cSurveyPC.Tests
                     "1.0|1.1|123.45|-12.30|5.678|>", "1.1|1.2|200.00|5.00|3.210|<", "1.1||90.00|0.00|1.000|>",
                     "PLAN", "STATIONS", "12.5|-3.0|1.0", "0.0|0.0|1.1", "SHOTS", "1.0|1.1|ignored", "POLYLINE BLUE", "1.0|2.0", "3.0|4.0",
                     "ELEVATION", "STATIONS", "0.0|0.0|1.0", "POLYLINE RED", "0.0|0.0"}).Replace("|", vbTab))
-                ' Confirms the import dialog once it is up.
+                ' Confirms the import dialog once it is up, with a prefix for the stations.
                 Using oTimer As New Timer With {.Interval = 50}
                     AddHandler oTimer.Tick, Sub()
                                                 For Each oDialog As frmImportPocketTopo In Application.OpenForms.OfType(Of frmImportPocketTopo).ToList
+                                                    oDialog.txtPrefix.Text = "p"
                                                     oDialog.DialogResult = DialogResult.OK
                                                 Next
                                             End Sub
@@ -160,15 +161,17 @@ Namespace cSurveyPC.Tests
                     GetType(frmMain).GetMethod("pSurveyLoad", iFlags).Invoke(oForm, {sFilename, False})
                 End Using
                 oSurvey = pField(oForm, "oSurvey")
-                Assert.Equal({"1.0-1.1", "1.1-1.2", "1.1-"}, oSurvey.Segments.Select(Function(s) s.From & "-" & s.To).ToArray)
+                Assert.Equal({"P1.0-P1.1", "P1.1-P1.2", "P1.1-"}, oSurvey.Segments.Select(Function(s) s.From & "-" & s.To).ToArray)
                 Assert.Equal(cSurvey.cSurvey.DirectionEnum.Left, oSurvey.Segments(1).Direction)
                 Assert.Equal(New Date(2012, 3, 4), oSurvey.Segments.Select(Function(s) s.Session).Distinct.Single.Date)
                 Assert.Equal(Path.GetFileNameWithoutExtension(sFilename), oSurvey.Properties.CaveInfos.Single.Name)
-                Assert.Equal("1.0", oSurvey.Properties.Origin)
+                Assert.Equal("P1.0", oSurvey.Properties.Origin)
                 Dim oPlanBorder As cItem = oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Borders).Items.Single
                 Assert.Equal(Color.Blue.ToArgb, oPlanBorder.Pen.Color.ToArgb)
                 Assert.Equal(2, oPlanBorder.Points.Count)
                 Assert.Equal(Color.Red.ToArgb, oSurvey.Profile.Layers(cLayers.LayerTypeEnum.Borders).Items.Single.Pen.Color.ToArgb)
+                ' The file is closed once it is read.
+                File.Open(sFilename, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
             End Using
         End Sub
 
