@@ -568,11 +568,10 @@ Partial Public Class frmMain
         If grdSegments.Focused Then
             'Cut the selected segments
             Try
-                ' Errors from cutting shots are discarded without a log. Errors from the map are
-                ' logged.
                 If grdSegments.SelectedCells.Count > 0 Then pGetCurrentTools().CutSegments(pSegmentsFromGridSelection)
                 pSurveyCalculate(True)
-            Catch
+            Catch ex As Exception
+                pLogAdd(ex)
             End Try
         ElseIf picMap.Focused Then
             'Graphical design
@@ -612,7 +611,9 @@ Partial Public Class frmMain
 
                 'Select the row
                 pSegmentSelect(oSurvey.Segments(iPasteIndex + oSegments.Count - 1), False, False)
-            Catch
+            Catch ex As Exception
+                bDisableSegmentsChangeEvent = False
+                pLogAdd(ex)
             End Try
             'Graphical design
         ElseIf picMap.Focused Then

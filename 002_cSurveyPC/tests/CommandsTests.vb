@@ -69,6 +69,14 @@ Namespace cSurveyPC.Tests
                 Assert.Equal({"A-B", "B-C", "C-D", "A-B", "B-C", "B-"}, oSurvey.Segments.Select(Function(s) s.From & "-" & s.To).ToArray)
                 Assert.Equal(10D, oSurvey.Segments(4).Distance)
                 Assert.Equal("Ready", oForm.pnlStatusText.Text)
+
+                ' With no cell selected nothing is pasted, and the log says why.
+                Dim oLog As TextBox = pField(oForm, "txtLog")
+                Dim sLog As String = oLog.Text
+                oForm.grdSegments.ClearSelection()
+                oForm.mnuEditPaste.PerformClick()
+                Assert.Equal(6, oSurvey.Segments.Count)
+                Assert.NotEqual(sLog, oLog.Text)
             End Using
         End Sub
 
