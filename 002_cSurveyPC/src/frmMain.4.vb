@@ -511,26 +511,34 @@ Partial Public Class frmMain
     Private Sub txtPropWidth_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles txtPropWidth.PreviewKeyDown
         If e.KeyCode = Keys.Return Then
             If bDisabledObjectPropertyEvent = False Then
-                Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
-                oDt.CurrentItem.ResizeTo(txtPropWidth.Text, oDt.CurrentItem.Size.Height)
-                ' The bounds fields are refreshed before the snapshot, because resizing may change
-                ' the item's location as well.
-                pPropertyItemBounds()
-                oDt.TakeUndoSnapshot()
-                oDt = Nothing
-                pMapInvalidate()
+                Try
+                    Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                    oDt.CurrentItem.ResizeTo(txtPropWidth.Text, oDt.CurrentItem.Size.Height)
+                    ' The bounds fields are refreshed before the snapshot, because resizing may change
+                    ' the item's location as well.
+                    pPropertyItemBounds()
+                    oDt.TakeUndoSnapshot()
+                    oDt = Nothing
+                    pMapInvalidate()
+                Catch
+
+                End Try
             End If
         End If
     End Sub
     Private Sub txtPropHeight_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles txtPropHeight.PreviewKeyDown
         If e.KeyCode = Keys.Return Then
             If bDisabledObjectPropertyEvent = False Then
-                Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
-                oDt.CurrentItem.ResizeTo(oDt.CurrentItem.Size.Width, txtPropHeight.Text)
-                pPropertyItemBounds()
-                oDt.TakeUndoSnapshot()
-                oDt = Nothing
-                pMapInvalidate()
+                Try
+                    Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                    oDt.CurrentItem.ResizeTo(oDt.CurrentItem.Size.Width, txtPropHeight.Text)
+                    pPropertyItemBounds()
+                    oDt.TakeUndoSnapshot()
+                    oDt = Nothing
+                    pMapInvalidate()
+                Catch
+
+                End Try
             End If
         End If
     End Sub
@@ -541,18 +549,22 @@ Partial Public Class frmMain
     Private Sub txtDesignLeft_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles txtDesignLeft.PreviewKeyDown
         If e.KeyCode = Keys.Return Then
             If bDisabledObjectPropertyEvent = False Then
-                Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
-                Dim oBounds As RectangleF = oCurrentDesign.GetBounds(oCurrentOptions)
-                Dim fMove As Single = txtDesignLeft.Text - oBounds.Left
-                Dim oItems As New cItemItems(oSurvey, oCurrentDesign, pGetCurrentDesignTools().CurrentLayer, cIItem.cItemCategoryEnum.None)
-                oItems.AddRange(oCurrentDesign.GetAllItems)
-                ' With no items there is nothing to move, and the panel is left unchanged.
-                If oItems.Count > 0 Then
-                    oItems.MoveBy(fMove, 0)
-                    oDt.TakeUndoSnapshot()
-                    pObjectPropertyLoad()
-                    pMapInvalidate()
-                End If
+                Try
+                    Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                    Dim oBounds As RectangleF = oCurrentDesign.GetBounds(oCurrentOptions)
+                    Dim fMove As Single = txtDesignLeft.Text - oBounds.Left
+                    Dim oItems As New cItemItems(oSurvey, oCurrentDesign, pGetCurrentDesignTools().CurrentLayer, cIItem.cItemCategoryEnum.None)
+                    oItems.AddRange(oCurrentDesign.GetAllItems)
+                    ' With no items there is nothing to move, and the panel is left unchanged.
+                    If oItems.Count > 0 Then
+                        oItems.MoveBy(fMove, 0)
+                        oDt.TakeUndoSnapshot()
+                        pObjectPropertyLoad()
+                        pMapInvalidate()
+                    End If
+                Catch
+
+                End Try
             End If
         End If
     End Sub
@@ -580,37 +592,45 @@ Partial Public Class frmMain
     Private Sub txtPropLeft_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles txtPropLeft.PreviewKeyDown
         If e.KeyCode = Keys.Return Then
             If bDisabledObjectPropertyEvent = False Then
-                Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
-                ' When a point is being edited, the point moves instead of the whole item.
-                If oDt.IsInPointEdit AndAlso oDt.CurrentItemPoint IsNot Nothing Then
-                    oDt.CurrentItemPoint.MoveTo(txtPropLeft.Text, oDt.CurrentItemPoint.Y)
-                    pPropertyItemPointBounds()
-                Else
-                    oDt.CurrentItem.MoveTo(txtPropLeft.Text, oDt.CurrentItem.Location.Y)
-                    pPropertyItemBounds()
-                End If
-                oDt.TakeUndoSnapshot()
-                oDt = Nothing
-                pMapInvalidate()
+                Try
+                    Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                    ' When a point is being edited, the point moves instead of the whole item.
+                    If oDt.IsInPointEdit AndAlso oDt.CurrentItemPoint IsNot Nothing Then
+                        oDt.CurrentItemPoint.MoveTo(txtPropLeft.Text, oDt.CurrentItemPoint.Y)
+                        pPropertyItemPointBounds()
+                    Else
+                        oDt.CurrentItem.MoveTo(txtPropLeft.Text, oDt.CurrentItem.Location.Y)
+                        pPropertyItemBounds()
+                    End If
+                    oDt.TakeUndoSnapshot()
+                    oDt = Nothing
+                    pMapInvalidate()
+                Catch
+
+                End Try
             End If
         End If
     End Sub
     Private Sub txtPropTop_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles txtPropTop.PreviewKeyDown
         If e.KeyCode = Keys.Return Then
             If bDisabledObjectPropertyEvent = False Then
-                Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
-                If oDt.IsInPointEdit AndAlso oDt.CurrentItemPoint IsNot Nothing Then
-                    ' The entered value is negated before being used as Y. For example, typing 3
-                    ' moves to Y = -3.
-                    oDt.CurrentItemPoint.MoveTo(oDt.CurrentItemPoint.X, -1 * txtPropTop.Text)
-                    pPropertyItemPointBounds()
-                Else
-                    oDt.CurrentItem.MoveTo(oDt.CurrentItem.Location.X, -1 * txtPropTop.Text)
-                    pPropertyItemBounds()
-                End If
-                oDt.TakeUndoSnapshot()
-                oDt = Nothing
-                pMapInvalidate()
+                Try
+                    Dim oDt As cEditDesignTools = pGetCurrentDesignTools()
+                    If oDt.IsInPointEdit AndAlso oDt.CurrentItemPoint IsNot Nothing Then
+                        ' The entered value is negated before being used as Y. For example, typing 3
+                        ' moves to Y = -3.
+                        oDt.CurrentItemPoint.MoveTo(oDt.CurrentItemPoint.X, -1 * txtPropTop.Text)
+                        pPropertyItemPointBounds()
+                    Else
+                        oDt.CurrentItem.MoveTo(oDt.CurrentItem.Location.X, -1 * txtPropTop.Text)
+                        pPropertyItemBounds()
+                    End If
+                    oDt.TakeUndoSnapshot()
+                    oDt = Nothing
+                    pMapInvalidate()
+                Catch
+
+                End Try
             End If
         End If
     End Sub

@@ -166,22 +166,26 @@ Partial Public Class frmMain
     Private Sub txtPropRotate_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles txtPropRotate.PreviewKeyDown
         ' Only Enter applies the rotation. Typing in the box changes nothing until then.
         If e.KeyCode = Windows.Forms.Keys.Enter Then
-            Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
+            Try
+                Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
 
-            ' With the box checked, the item turns around the design origin (0, 0). Otherwise
-            ' Rotate is used without a centre.
-            If chkPropRotateCenterOnOrigin.Checked Then
-                oDesignTools.CurrentItem.RotateAt(New PointF(0, 0), txtPropRotate.Text)
-            Else
-                oDesignTools.CurrentItem.Rotate(txtPropRotate.Text)
-            End If
+                ' With the box checked, the item turns around the design origin (0, 0). Otherwise
+                ' Rotate is used without a centre.
+                If chkPropRotateCenterOnOrigin.Checked Then
+                    oDesignTools.CurrentItem.RotateAt(New PointF(0, 0), txtPropRotate.Text)
+                Else
+                    oDesignTools.CurrentItem.Rotate(txtPropRotate.Text)
+                End If
 
-            Dim bSeeSoftware As Boolean = False
-            pPropertyItemBounds(bSeeSoftware)
+                Dim bSeeSoftware As Boolean = False
+                pPropertyItemBounds(bSeeSoftware)
 
-            oDesignTools.TakeUndoSnapshot()
-            oDesignTools = Nothing
-            pMapInvalidate()
+                oDesignTools.TakeUndoSnapshot()
+                oDesignTools = Nothing
+                pMapInvalidate()
+            Catch
+
+            End Try
         End If
     End Sub
     Private Sub cmdPropRotateRight_Click(sender As Object, e As EventArgs) Handles cmdPropRotateRight.Click

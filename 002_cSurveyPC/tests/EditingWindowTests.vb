@@ -181,6 +181,22 @@ Namespace cSurveyPC.Tests
                     HoldKey(Keys.ShiftKey, False)
                 End Try
                 Assert.Equal(sLeft + 1.01, oItem.Location.X, 3)
+
+                ' Return in Top after Up or Down keeps the item where the button left it.
+                For Each oButton As Button In {oForm.cmdPropMoveTop, oForm.cmdPropMoveBottom}
+                    oButton.PerformClick()
+                    Dim sY As Single = oItem.Location.Y
+                    GetType(Control).GetMethod("OnPreviewKeyDown", iFlags).Invoke(oForm.txtPropTop, {New PreviewKeyDownEventArgs(Keys.Return)})
+                    Assert.Equal(sY, oItem.Location.Y, 2)
+                Next
+
+                ' Text that is no number changes nothing.
+                Dim oBounds As RectangleF = New RectangleF(oItem.Location, oItem.Size)
+                For Each oBox As TextBox In {oForm.txtPropWidth, oForm.txtPropHeight, oForm.txtPropLeft, oForm.txtPropTop, oForm.txtPropRotate, oForm.txtDesignLeft}
+                    oBox.Text = "x"
+                    GetType(Control).GetMethod("OnPreviewKeyDown", iFlags).Invoke(oBox, {New PreviewKeyDownEventArgs(Keys.Return)})
+                Next
+                Assert.Equal(oBounds, New RectangleF(oItem.Location, oItem.Size))
                 oForm.Close()
             End Using
         End Sub
