@@ -107,7 +107,7 @@ Partial Public Class frmMain
         End With
         ' Runs on every Escape, whether or not an item was being edited.
         WMSDownloadFileReset()
-      Case Keys.ControlKey, Keys.Menu, Keys.Shift, Keys.Alt
+      Case Keys.ControlKey, Keys.Menu, Keys.ShiftKey, Keys.Alt
         If picMap.Focused Then
           ' The effective modifier state combines the physical keys with the sticky toolbar
           ' toggles. Multi-selection mode 2 counts as both Shift and Alt.
@@ -202,7 +202,7 @@ Partial Public Class frmMain
     ' letter has already started the edit) the release is kept from it.
     If grdSegments.Focused AndAlso e.KeyCode >= Keys.A AndAlso e.KeyCode <= Keys.Z Then e.Handled = True
     Select Case e.KeyCode
-      Case Keys.ControlKey, Keys.Menu, Keys.Shift, Keys.Alt
+      Case Keys.ControlKey, Keys.Menu, Keys.ShiftKey, Keys.Alt
         If picMap.Focused Then
           ' Recomputed on release as well, so the cursor follows whatever modifiers are still
           ' held.

@@ -341,8 +341,11 @@ Partial Public Class frmMain
                 ' The wait cursor is pushed for the division and popped before EndItem closes the
                 ' current item.
                 oMousePointer.Push(Cursors.WaitCursor)
-                pGetCurrentDesignTools().CurrentLayer.Items.Divide(item)
-                oMousePointer.Pop()
+                Try
+                    pGetCurrentDesignTools().CurrentLayer.Items.Divide(item)
+                Finally
+                    oMousePointer.Pop()
+                End Try
                 pGetCurrentDesignTools().EndItem(True)
                 pSurveyRedraw()
             End If

@@ -61,12 +61,14 @@ Partial Public Class frmMain
                     ' the frame lines below.
                     Dim oImg As Image = oThumbPen.GetThumbnailImage(oDefaultOptions, cItem.PaintOptionsEnum.None, cItem.SelectionModeEnum.None, oRect.Height - 2, oRect.Height - 2)
                     oG.DrawImageUnscaled(oImg, 1, 1)
+                    oImg.Dispose()
                     ' The four frame lines stop one pixel short of each end, so the corner pixels
                     ' keep the window colour.
                     oG.DrawLine(Pens.LightGray, 1, 0, iWidth - 2, 0)
                     oG.DrawLine(Pens.LightGray, 0, 1, 0, iHeight - 2)
                     oG.DrawLine(Pens.LightGray, 1, iHeight - 1, iWidth - 2, iHeight - 1)
                     oG.DrawLine(Pens.LightGray, iWidth - 1, 1, iWidth - 1, iHeight - 2)
+                    oG.Dispose()
                     oButton = New ToolStripButton
                     ' The key is the numeric value of the pen type ("D" format). RemoveByKey drops
                     ' the button built by a previous fill, and with it that button's Click

@@ -325,7 +325,9 @@ Partial Public Class frmMain
             oFrozenDesktop = Nothing
         End If
         Dim oImage As Image = New Bitmap(picMap.Width, picMap.Height)
-        pSurveyDraw(Graphics.FromImage(oImage), True)
+        Using oGraphics As Graphics = Graphics.FromImage(oImage)
+            pSurveyDraw(oGraphics, True)
+        End Using
         oFrozenDesktop = oImage
     End Sub
 
@@ -393,6 +395,7 @@ Partial Public Class frmMain
         End If
 
         'Reset freezed desktop
+        If oFrozenDesktop IsNot Nothing Then oFrozenDesktop.Dispose()
         oFrozenDesktop = Nothing
 
         'Check if the command can continue

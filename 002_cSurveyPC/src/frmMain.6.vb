@@ -104,6 +104,7 @@ Partial Public Class frmMain
                 StringToWindowSettings(oRegKey.GetValue("user.findposition"), frmF)
             Catch
             End Try
+            oRegKey.Close()
 
         End If
 
@@ -565,7 +566,7 @@ Partial Public Class frmMain
 
                 ' Any exception in this method is swallowed, which leaves every menu and button in
                 ' its previous state.
-                Dim isLocked As Boolean = oSegment.GetLocked
+                Dim isLocked As Boolean = oSegment IsNot Nothing AndAlso oSegment.GetLocked
 
                 'segments
                 mnuEditCut.Enabled = bCanCopy AndAlso Not isLocked
