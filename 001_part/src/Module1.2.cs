@@ -7,7 +7,7 @@ using std;
 
 internal partial class Module1
 {
-	internal unsafe static wo* msh(wo* a, wo* _Al)
+	internal unsafe static wo* ConstructAllocator(wo* a, wo* _Al)
 	{
 		return a;
 	}
@@ -17,27 +17,27 @@ internal partial class Module1
 		return (wq*)a;
 	}
 
-	internal unsafe static qt* msn(qt* a, long _Off)
+	internal unsafe static qt* SubtractAssign(qt* a, long _Off)
 	{
 		*(long*)a += _Off * -8;
 		return a;
 	}
 
-	internal unsafe static qt* mso(qt* a, long _Off)
+	internal unsafe static qt* AddAssign(qt* a, long _Off)
 	{
 		*(long*)a += _Off * 8;
 		return a;
 	}
 
 	[return: MarshalAs(UnmanagedType.U1)]
-	internal unsafe static bool msp(uo* a, uo* _Right)
+	internal unsafe static bool AreEqual(uo* a, uo* _Right)
 	{
 		// Only the first 8 bytes, the stored address, take part in the comparison. Nothing else in
 		// the iterator is compared.
 		return *(long*)a == *(long*)_Right;
 	}
 
-	internal unsafe static uo* msq(uo* a, Piket** _Parg, _Container_base0* _Pvector)
+	internal unsafe static uo* ConstructIterator(uo* a, Piket** _Parg, _Container_base0* _Pvector)
 	{
 		*(long*)a = (long)_Parg;
 		return a;
@@ -53,34 +53,34 @@ internal partial class Module1
 		return (up*)a;
 	}
 
-	internal unsafe static void mss(so* a, Piket** A_0, Piket** A_1)
+	internal unsafe static void Destroy(so* a, Piket** A_0, Piket** A_1)
 	{
 	}
 
-	internal unsafe static up* msu(up* a, up* _Al)
+	internal unsafe static up* ConstructAllocator(up* a, up* _Al)
 	{
 		return a;
 	}
 
 	[return: MarshalAs(UnmanagedType.U1)]
-	internal unsafe static bool msv(qq* a, qq* _Right)
+	internal unsafe static bool AreEqual(qq* a, qq* _Right)
 	{
 		return *(long*)a == *(long*)_Right;
 	}
 
-	internal unsafe static qq* mla(qq* a)
+	internal unsafe static qq* Increment(qq* a)
 	{
 		*(long*)a += 12;
 		return a;
 	}
 
-	internal unsafe static qq* msw(qq* a, Wall* _Parg, _Container_base0* _Pvector)
+	internal unsafe static qq* ConstructIterator(qq* a, Wall* _Parg, _Container_base0* _Pvector)
 	{
 		*(long*)a = (long)_Parg;
 		return a;
 	}
 
-	internal unsafe static ws* msx(ws* a, vn* _Pnode, vo* _Plist)
+	internal unsafe static ws* ConstructIterator(ws* a, vn* _Pnode, vo* _Plist)
 	{
 		*(long*)a = (long)_Pnode;
 		return a;
@@ -91,7 +91,7 @@ internal partial class Module1
 		return (wt*)a;
 	}
 
-	internal unsafe static void mtb(sl* a)
+	internal unsafe static void Tidy(sl* a)
 	{
 		// njl receives the head address while that block is still allocated. Deleting first would
 		// pass it a freed address.
@@ -111,23 +111,23 @@ internal partial class Module1
 	}
 
 	[return: MarshalAs(UnmanagedType.U1)]
-	internal unsafe static bool mtf(us* a, us* _Right)
+	internal unsafe static bool AreEqual(us* a, us* _Right)
 	{
 		return *(long*)a == *(long*)_Right;
 	}
 
-	internal unsafe static rk* mtg(rk* a, vp* _Pnode, vq* _Plist)
+	internal unsafe static rk* ConstructIterator(rk* a, vp* _Pnode, vq* _Plist)
 	{
 		*(long*)a = (long)_Pnode;
 		return a;
 	}
 
-	internal unsafe static ulong mtj(fu* a)
+	internal unsafe static ulong MaxSize(fu* a)
 	{
 		return 329406144173384850uL;
 	}
 
-	internal unsafe static ut* mtk(si* a)
+	internal unsafe static ut* Dereference(si* a)
 	{
 		// Returns the address 16 bytes past the node that the iterator points at. For a node at
 		// 0x1000, the result is 0x1010.
@@ -135,25 +135,25 @@ internal partial class Module1
 	}
 
 	[return: MarshalAs(UnmanagedType.U1)]
-	internal unsafe static bool mtl(sj* a, sj* _Right)
+	internal unsafe static bool AreEqual(sj* a, sj* _Right)
 	{
 		return *(long*)a == *(long*)_Right;
 	}
 
-	internal unsafe static ut* mtm(sj* a)
+	internal unsafe static ut* Dereference(sj* a)
 	{
-		// This is the same offset of 16 bytes into the referenced node as in mtk.
+		// This is the same offset of 16 bytes into the referenced node as in the ut* Dereference.
 		return (ut*)(*(long*)a + 16);
 	}
 
-	internal unsafe static void mtt(ux* a)
+	internal unsafe static void Tidy(ux* a)
 	{
 		// njs must run before the delete below, because both use the same stored head address.
 		njs((yn*)a, *(long*)a);
 		delete((void*)*(long*)a, 24uL);
 	}
 
-	internal unsafe static uy* mtv(uy* a, uy* _Al)
+	internal unsafe static uy* ConstructAllocator(uy* a, uy* _Al)
 	{
 		return a;
 	}
@@ -172,7 +172,7 @@ internal partial class Module1
 		return (wz*)a;
 	}
 
-	internal unsafe static void muc(jx* a)
+	internal unsafe static void Tidy(jx* a)
 	{
 		// lvd runs while the 24-byte head block is still live. The delete that follows releases
 		// it.
@@ -315,7 +315,7 @@ internal partial class Module1
 		return a;
 	}
 
-	internal unsafe static th* mvv(ti* a)
+	internal unsafe static th* Dereference(ti* a)
 	{
 		// Returns the address 28 bytes past the stored node pointer.
 		return (th*)(*(long*)a + 28);
@@ -417,7 +417,7 @@ internal partial class Module1
 	{
 	}
 
-	internal unsafe static tx* mxa(ss* a)
+	internal unsafe static tx* Dereference(ss* a)
 	{
 		// Returns the address 32 bytes past the stored node pointer.
 		return (tx*)(*(long*)a + 32);
@@ -471,13 +471,13 @@ internal partial class Module1
 	{
 	}
 
-	internal unsafe static uo* mxr(uo* a, long _Off)
+	internal unsafe static uo* SubtractAssign(uo* a, long _Off)
 	{
 		*(long*)a += _Off * -8;
 		return a;
 	}
 
-	internal unsafe static uo* mxs(uo* a, long _Off)
+	internal unsafe static uo* AddAssign(uo* a, long _Off)
 	{
 		*(long*)a += _Off * 8;
 		return a;
@@ -502,12 +502,12 @@ internal partial class Module1
 		return (wt*)a;
 	}
 
-	internal unsafe static yi* mxy(sl* a)
+	internal unsafe static yi* GetAllocator(sl* a)
 	{
 		return (yi*)a;
 	}
 
-	internal unsafe static vn* mxz(yi* _0, ulong _Count)
+	internal unsafe static vn* Allocate(yi* _0, ulong _Count)
 	{
 		// 768614336404564650 is the largest count whose product with 24 still fits in 64 bits
 		// (768614336404564650 × 24 = 18446744073709551600), so the multiplication below cannot
@@ -550,7 +550,7 @@ internal partial class Module1
 		return (hz*)a;
 	}
 
-	internal unsafe static ulong myc(hz* _0)
+	internal unsafe static ulong MaxSize(hz* _0)
 	{
 		return 329406144173384850uL;
 	}
@@ -586,9 +586,9 @@ internal partial class Module1
 		return b;
 	}
 
-	internal unsafe static vp* mym(yn* _0, ulong _Count)
+	internal unsafe static vp* Allocate(yn* _0, ulong _Count)
 	{
-		// The same bound as mxz: counts above 768614336404564650 would overflow 64 bits once
+		// The same bound as the std.vn Allocate: counts above 768614336404564650 would overflow 64 bits once
 		// multiplied by 24.
 		if (_Count > 768614336404564650uL)
 		{
@@ -736,13 +736,13 @@ internal partial class Module1
 		return a;
 	}
 
-	internal unsafe static zb* nab(zb* a, yz* _Pnode, za* _Plist)
+	internal unsafe static zb* ConstructIterator(zb* a, yz* _Pnode, za* _Plist)
 	{
 		*(long*)a = (long)_Pnode;
 		return a;
 	}
 
-	internal unsafe static zc* nac(zc* a, yx* _Pnode, yy* _Plist)
+	internal unsafe static zc* ConstructIterator(zc* a, yx* _Pnode, yy* _Plist)
 	{
 		*(long*)a = (long)_Pnode;
 		return a;
@@ -753,7 +753,7 @@ internal partial class Module1
 		return (xp*)a;
 	}
 
-	internal unsafe static ri* naf(xu* _0, ulong _Count)
+	internal unsafe static ri* Allocate(xu* _0, ulong _Count)
 	{
 		// 2305843009213693951 is 2^61 − 1, the largest count that can be multiplied by 8 without
 		// exceeding 64 bits.
@@ -788,7 +788,7 @@ internal partial class Module1
 		return (float*)a;
 	}
 
-	internal unsafe static rj* nak(xy* _0, ulong _Count)
+	internal unsafe static rj* Allocate(xy* _0, ulong _Count)
 	{
 		// 2305843009213693951 is the largest count that can be multiplied by the 8-byte element
 		// size without overflowing.
@@ -857,7 +857,7 @@ internal partial class Module1
 		return (hz*)a;
 	}
 
-	internal unsafe static rk* naw(ym* _0, ulong _Count)
+	internal unsafe static rk* Allocate(ym* _0, ulong _Count)
 	{
 		// 2305843009213693951 is the largest count that can be multiplied by the 8-byte element
 		// size without overflowing.
@@ -892,7 +892,7 @@ internal partial class Module1
 		return (float*)a;
 	}
 
-	internal unsafe static rl* nbc(yu* _0, ulong _Count)
+	internal unsafe static rl* Allocate(yu* _0, ulong _Count)
 	{
 		// 2305843009213693951 is the largest count that can be multiplied by the 8-byte element
 		// size without overflowing.
@@ -942,7 +942,7 @@ internal partial class Module1
 		return (ih*)a;
 	}
 
-	internal unsafe static yx* nbk(xv* _0, ulong _Count)
+	internal unsafe static yx* Allocate(xv* _0, ulong _Count)
 	{
 		// 461168601842738790 × 40 = 18446744073709551600, which is the last multiple of 40 that
 		// fits in 64 bits.
@@ -967,7 +967,7 @@ internal partial class Module1
 		return (yx*)result;
 	}
 
-	internal unsafe static yz* nbl(xz* _0, ulong _Count)
+	internal unsafe static yz* Allocate(xz* _0, ulong _Count)
 	{
 		// 384307168202282325 × 48 = 18446744073709551600, which is the last multiple of 48 that
 		// fits in 64 bits.
@@ -992,7 +992,7 @@ internal partial class Module1
 		return (yz*)result;
 	}
 
-	internal unsafe static xl* nbm(yv* _0, ulong _Count)
+	internal unsafe static xl* Allocate(yv* _0, ulong _Count)
 	{
 		// 65881228834676970 × 280 = 18446744073709551600, so any larger count would wrap once
 		// multiplied by the 280-byte element size.
@@ -1017,7 +1017,7 @@ internal partial class Module1
 		return (xl*)result;
 	}
 
-	internal unsafe static float* nbp(float* _Left, float* _Right)
+	internal unsafe static float* Min(float* _Left, float* _Right)
 	{
 		// On a tie _Left is returned, because _Right is chosen only when it is strictly smaller.
 		if (*_Right < *_Left)
@@ -1027,7 +1027,7 @@ internal partial class Module1
 		return _Left;
 	}
 
-	internal unsafe static float* nbq(float* _Left, float* _Right)
+	internal unsafe static float* Max(float* _Left, float* _Right)
 	{
 		// On a tie _Left is returned, because _Right is chosen only when _Left is strictly
 		// smaller.
@@ -1046,11 +1046,11 @@ internal partial class Module1
 	internal unsafe static zn* nbv(sb* a, zn* b, sn* _Val)
 	{
 		// nza writes into b, and b is returned so the call can be chained.
-		nza((sg*)a, (zn*)b, (sn*)_Val);
+		nza((sg*)a, b, _Val);
 		return b;
 	}
 
-	internal unsafe static int* nbw(int* _Left, int* _Right)
+	internal unsafe static int* Min(int* _Left, int* _Right)
 	{
 		// Returns the smaller value, and returns _Left when the two are equal.
 		if (*_Right >= *_Left)
@@ -1060,7 +1060,7 @@ internal partial class Module1
 		return _Right;
 	}
 
-	internal unsafe static int* nbx(int* _Left, int* _Right)
+	internal unsafe static int* Max(int* _Left, int* _Right)
 	{
 		// Returns the larger value, and returns _Left when the two are equal.
 		if (*_Left >= *_Right)
@@ -1090,7 +1090,7 @@ internal partial class Module1
 		return (PiketWall*)(*(long*)_It);
 	}
 
-	internal unsafe static Piket** ncp(Piket** _Left, Piket** _Right)
+	internal unsafe static Piket** Min(Piket** _Left, Piket** _Right)
 	{
 		// Compares the two stored addresses as unsigned values. On a tie _Left is returned.
 		if ((ulong)*(long*)_Right >= (ulong)*(long*)_Left)
@@ -1100,7 +1100,7 @@ internal partial class Module1
 		return _Right;
 	}
 
-	internal unsafe static Piket** ncq(Piket** _Left, Piket** _Right)
+	internal unsafe static Piket** Max(Piket** _Left, Piket** _Right)
 	{
 		// Unsigned address comparison that returns the larger address. On a tie _Left is returned.
 		if ((ulong)*(long*)_Left >= (ulong)*(long*)_Right)
@@ -1156,7 +1156,7 @@ internal partial class Module1
 		return _Arg;
 	}
 
-	internal unsafe static int* ndy(int** _Val, void** _New_val)
+	internal unsafe static int* Exchange(int** _Val, void** _New_val)
 	{
 		// The old pointer is read before the store. For example, if *_Val held A and *_New_val
 		// held B, afterwards *_Val holds B and A is returned.
@@ -1175,7 +1175,7 @@ internal partial class Module1
 		return _Arg;
 	}
 
-	internal unsafe static ts* neg(ts** _Val, void** _New_val)
+	internal unsafe static ts* Exchange(ts** _Val, void** _New_val)
 	{
 		// The old value is captured first, so the caller gets back what was replaced.
 		long result = *(long*)_Val;
@@ -1202,7 +1202,7 @@ internal partial class Module1
 		return _Val;
 	}
 
-	internal unsafe static WallTriangle* nfd(WallTriangle* _Arg)
+	internal unsafe static WallTriangle* Forward(WallTriangle* _Arg)
 	{
 		return _Arg;
 	}
@@ -1212,7 +1212,7 @@ internal partial class Module1
 		return _Arg;
 	}
 
-	internal unsafe static WallTriangle* nfg(WallTriangle** _Val, void** _New_val)
+	internal unsafe static WallTriangle* Exchange(WallTriangle** _Val, void** _New_val)
 	{
 		// Returns the previous WallTriangle pointer after *_Val has taken the new one.
 		long result = *(long*)_Val;
@@ -1251,7 +1251,7 @@ internal partial class Module1
 	{
 	}
 
-	internal unsafe static EdgeInfo* nfu(EdgeInfo* _Arg)
+	internal unsafe static EdgeInfo* Forward(EdgeInfo* _Arg)
 	{
 		return _Arg;
 	}
@@ -1266,7 +1266,7 @@ internal partial class Module1
 		return _Arg;
 	}
 
-	internal unsafe static CrossPiketLineBesier3* ngg(CrossPiketLineBesier3** _Val, void** _New_val)
+	internal unsafe static CrossPiketLineBesier3* Exchange(CrossPiketLineBesier3** _Val, void** _New_val)
 	{
 		// Exchange: *_Val takes *_New_val, and the old pointer is returned.
 		long result = *(long*)_Val;
@@ -1289,12 +1289,12 @@ internal partial class Module1
 		return _Val;
 	}
 
-	internal unsafe static OutputType* ngu(OutputType* _Arg)
+	internal unsafe static OutputType* Forward(OutputType* _Arg)
 	{
 		return _Arg;
 	}
 
-	internal unsafe static Vertice* ngw(Vertice* _Arg)
+	internal unsafe static Vertice* Forward(Vertice* _Arg)
 	{
 		return _Arg;
 	}
@@ -1303,7 +1303,7 @@ internal partial class Module1
 	{
 	}
 
-	internal unsafe static VerticeTriangle* nhb(VerticeTriangle* _Arg)
+	internal unsafe static VerticeTriangle* Forward(VerticeTriangle* _Arg)
 	{
 		return _Arg;
 	}
@@ -1318,7 +1318,7 @@ internal partial class Module1
 		return _Val;
 	}
 
-	internal unsafe static PiketWall* nhj(PiketWall* _Arg)
+	internal unsafe static PiketWall* Forward(PiketWall* _Arg)
 	{
 		return _Arg;
 	}
@@ -1432,10 +1432,8 @@ internal partial class Module1
 
 	internal unsafe static void niu(xv* _Al, yx* _Ptr)
 	{
-		// Releases 40 bytes, which is the size of one element from nbk.
-		void* result = (void*)_Ptr;
-		ulong num = 40uL;
-		delete(result, num);
+		// Releases 40 bytes, which is the size of one element from the yx* Allocate.
+		delete(_Ptr, 40uL);
 	}
 
 	internal unsafe static aae* niv(aae* a, _Zero_then_variadic_args_t __unnamed000, _Zero_then_variadic_args_t* _1, float* _2)
@@ -1450,12 +1448,10 @@ internal partial class Module1
 	{
 	}
 
-	internal unsafe static void niz(xz* _Al, yz* _Ptr)
+	internal unsafe static void Deallocate(xz* _Al, yz* _Ptr)
 	{
-		// Releases 48 bytes, which is the size of one element from nbl.
-		void* result = (void*)_Ptr;
-		ulong num = 48uL;
-		delete(result, num);
+		// Releases 48 bytes, which is the size of one element from the yz* Allocate.
+		delete(_Ptr, 48uL);
 	}
 
 	internal unsafe static aaf* nja(aaf* a, _Zero_then_variadic_args_t __unnamed000, _Zero_then_variadic_args_t* _1, float* _2)
@@ -1500,17 +1496,15 @@ internal partial class Module1
 	{
 	}
 
-	internal unsafe static void njk(vn** _Obj, vn** _Val)
+	internal unsafe static void Construct(vn** _Obj, vn** _Val)
 	{
 		*(long*)_Obj = *(long*)_Val;
 	}
 
 	internal unsafe static void njm(yi* _Al, vn* _Ptr)
 	{
-		// Releases 24 bytes, which is the size of one element from mxz.
-		void* result = (void*)_Ptr;
-		ulong num = 24uL;
-		delete(result, num);
+		// Releases 24 bytes, which is the size of one element from the vn* Allocate.
+		delete(_Ptr, 24uL);
 	}
 
 	internal unsafe static wu* njn(wu* _Val)
@@ -1522,16 +1516,14 @@ internal partial class Module1
 	{
 	}
 
-	internal unsafe static void njr(vp** _Obj, vp** _Val)
+	internal unsafe static void Construct(vp** _Obj, vp** _Val)
 	{
 		*(long*)_Obj = *(long*)_Val;
 	}
 
-	internal unsafe static void njt(yn* _Al, vp* _Ptr)
+	internal unsafe static void Deallocate(yn* _Al, vp* _Ptr)
 	{
-		// Releases 24 bytes, which is the size of one element from mym.
-		void* result = (void*)_Ptr;
-		ulong num = 24uL;
-		delete(result, num);
+		// Releases 24 bytes, which is the size of one element from the vp* Allocate.
+		delete(_Ptr, 24uL);
 	}
 }

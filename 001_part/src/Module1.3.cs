@@ -13,7 +13,7 @@ internal partial class Module1
     /// The pointer is written as a 64-bit integer, which relies on pointers being 8 bytes wide. The
     /// same assumption underlies every *(long*) store in this file.
     /// </summary>
-    internal unsafe static void oae(std.qz* _It, CM.Piket*** _UIt)
+    internal unsafe static void SeekTo(std.qz* _It, CM.Piket*** _UIt)
     {
         *(long*)_It = (long)(*_UIt);
     }
@@ -27,7 +27,7 @@ internal partial class Module1
     /// as a raw 64-bit value. Stations are matched by identity, not content, and as with std::find,
     /// _Last means no match was found.
     /// </summary>
-    internal unsafe static CM.Piket** oag(CM.Piket** _First, CM.Piket** _Last, CM.Piket** _Val)
+    internal unsafe static CM.Piket** Find(CM.Piket** _First, CM.Piket** _Last, CM.Piket** _Val)
     {
         CM.Piket* ptr = *_Val;
         return (CM.Piket**)__std_find_trivial_8(_First, _Last, (ulong)ptr);
@@ -38,7 +38,7 @@ internal partial class Module1
         return *_Val;
     }
 
-    internal unsafe static void oai(std.ra* _It, CM.Piket*** _UIt)
+    internal unsafe static void SeekTo(std.ra* _It, CM.Piket*** _UIt)
     {
         *(long*)_It = (long)(*_UIt);
     }
@@ -75,7 +75,7 @@ internal partial class Module1
     /// Stores *_New_val into *_Val and returns the previous pointer. The old pointer is not
     /// released here, so the returned value is the only remaining handle to it.
     /// </summary>
-    internal unsafe static std.vz* obd(std.vz** _Val, std.vz** _New_val)
+    internal unsafe static std.vz* Exchange(std.vz** _Val, std.vz** _New_val)
     {
         std.vz* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -86,16 +86,14 @@ internal partial class Module1
     /// Frees the node with a sized delete of 32 bytes, which must match the size the node was
     /// allocated with. _Al is not used. obf is identical.
     /// </summary>
-    internal unsafe static void obe(std.wb* _Al, std.vz* _Ptr)
+    internal unsafe static void Deallocate(std.wb* _Al, std.vz* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 32uL);
+        delete(_Ptr, 32uL);
     }
 
     internal unsafe static void obf(std.wb* _Al, std.vz* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 32uL);
+        delete(_Ptr, 32uL);
     }
 
     internal unsafe static int* obg(std.th* _Val)
@@ -113,10 +111,9 @@ internal partial class Module1
     /// Sized delete of 40 bytes. The size is tied to the node type and must change if that type's
     /// size changes.
     /// </summary>
-    internal unsafe static void obm(std.wd* _Al, std.vg* _Ptr)
+    internal unsafe static void Deallocate(std.wd* _Al, std.vg* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 40uL);
+        delete(_Ptr, 40uL);
     }
 
     internal unsafe static CM.OutputLine* obn(CM.OutputLine* _Arg)
@@ -194,7 +191,7 @@ internal partial class Module1
         return _Arg;
     }
 
-    internal unsafe static ulong ocm(std.wi* _This, CM.PiketWall** _Keyval)
+    internal unsafe static ulong Hash(std.wi* _This, CM.PiketWall** _Keyval)
     {
         return pid(_Keyval);
     }
@@ -215,7 +212,7 @@ internal partial class Module1
         return (CM.PiketWall**)_Val;
     }
 
-    internal unsafe static ulong ocu(std.wk* _This, CM.Piket** _Keyval)
+    internal unsafe static ulong Hash(std.wk* _This, CM.Piket** _Keyval)
     {
         return pie(_Keyval);
     }
@@ -239,10 +236,9 @@ internal partial class Module1
     /// <summary>
     /// Sized delete of 56 bytes. _Al is ignored.
     /// </summary>
-    internal unsafe static void odi(std.wm* _Al, std.vk* _Ptr)
+    internal unsafe static void Deallocate(std.wm* _Al, std.vk* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 56uL);
+        delete(_Ptr, 56uL);
     }
 
     internal unsafe static std.uf* odj(std.uf* _Arg)
@@ -322,13 +318,12 @@ internal partial class Module1
 
     internal unsafe static void oen(std.wv* _Al, std.zz* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 40uL);
+        delete(_Ptr, 40uL);
     }
 
-    internal unsafe static CM.CrossPiketLineBesier3* oeo(std.hz* _Al, ulong* _Count)
+    internal unsafe static CM.CrossPiketLineBesier3* Allocate(std.hz* _Al, ulong* _Count)
     {
-        return oru(_Al, (ulong)(long)(*_Count));
+        return Allocate(_Al, (ulong)(long)(*_Count));
     }
 
     internal unsafe static CM.CrossPiketLineBesier3* oeq(CM.CrossPiketLineBesier3** _It)
@@ -356,25 +351,23 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Same exchange as obd: the previous pointer is returned and not freed.
+    /// Same exchange as the std.vz Exchange: the previous pointer is returned and not freed.
     /// </summary>
-    internal unsafe static std.ja* oez(std.ja** _Val, std.ja** _New_val)
+    internal unsafe static std.ja* Exchange(std.ja** _Val, std.ja** _New_val)
     {
         std.ja* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
         return result;
     }
 
-    internal unsafe static void ofa(std.wz* _Al, std.ja* _Ptr)
+    internal unsafe static void Deallocate(std.wz* _Al, std.ja* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 32uL);
+        delete(_Ptr, 32uL);
     }
 
     internal unsafe static void ofb(std.wz* _Al, std.ja* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 32uL);
+        delete(_Ptr, 32uL);
     }
 
     internal unsafe static CM.OutputType* ofc(CM.OutputType* _Arg)
@@ -400,25 +393,23 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Same exchange as obd for std.xe nodes.
+    /// Same exchange as the std.vz Exchange, for std.xe nodes.
     /// </summary>
-    internal unsafe static std.xe* ofm(std.xe** _Val, std.xe** _New_val)
+    internal unsafe static std.xe* Exchange(std.xe** _Val, std.xe** _New_val)
     {
         std.xe* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
         return result;
     }
 
-    internal unsafe static void ofn(std.xf* _Al, std.xe* _Ptr)
+    internal unsafe static void Deallocate(std.xf* _Al, std.xe* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 56uL);
+        delete(_Ptr, 56uL);
     }
 
     internal unsafe static void ofo(std.xf* _Al, std.xe* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 56uL);
+        delete(_Ptr, 56uL);
     }
 
     internal unsafe static CM.VerticeTriangle* ofp(CM.VerticeTriangle* _Arg)
@@ -442,8 +433,7 @@ internal partial class Module1
     /// </summary>
     internal unsafe static void oga(std.xi* _Al, std.vr* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 64uL);
+        delete(_Ptr, 64uL);
     }
 
     internal unsafe static CM.PiketWall* ogb(CM.PiketWall* _Arg)
@@ -483,8 +473,7 @@ internal partial class Module1
 
     internal unsafe static void ogp(std.xv* _Al, std.yx* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 40uL);
+        delete(_Ptr, 40uL);
     }
 
     internal unsafe static void ogq(std.yx** _Obj)
@@ -529,8 +518,7 @@ internal partial class Module1
     /// </summary>
     internal unsafe static void oha(std.yi* _Al, std.vn* _Ptr)
     {
-        void* ptr = _Ptr;
-        delete(ptr, 24uL);
+        delete(_Ptr, 24uL);
     }
 
     internal unsafe static void ohb(std.vn** _Obj)
@@ -605,7 +593,7 @@ internal partial class Module1
         return _Ptr;
     }
 
-    internal unsafe static void ohw(std.ib* _Al, CM.PiketInfo* _Ptr)
+    internal unsafe static void Destroy(std.ib* _Al, CM.PiketInfo* _Ptr)
     {
         olt(_Ptr, 0u);
     }
@@ -717,7 +705,7 @@ internal partial class Module1
     /// <summary>
     /// Same exchange, but the new value is read through a void** and stored as a raw 64-bit word.
     /// </summary>
-    internal unsafe static std.vr* oiz(std.vr** _Val, void** _New_val)
+    internal unsafe static std.vr* Exchange(std.vr** _Val, void** _New_val)
     {
         std.vr* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -737,7 +725,7 @@ internal partial class Module1
     {
     }
 
-    internal unsafe static std.xe* ojd(std.xe** _Val, void** _New_val)
+    internal unsafe static std.xe* Exchange(std.xe** _Val, void** _New_val)
     {
         std.xe* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -749,7 +737,7 @@ internal partial class Module1
         *(long*)_Obj = (long)(*_Src);
     }
 
-    internal unsafe static std.vp* ojf(std.vp** _Val, void** _New_val)
+    internal unsafe static std.vp* Exchange(std.vp** _Val, void** _New_val)
     {
         std.vp* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -774,7 +762,7 @@ internal partial class Module1
     {
     }
 
-    internal unsafe static std.vk* ojl(std.vk** _Val, void** _New_val)
+    internal unsafe static std.vk* Exchange(std.vk** _Val, void** _New_val)
     {
         std.vk* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -786,7 +774,7 @@ internal partial class Module1
         return _Val;
     }
 
-    internal unsafe static std.yz* ojo(std.yz** _Val, void** _New_val)
+    internal unsafe static std.yz* Exchange(std.yz** _Val, void** _New_val)
     {
         std.yz* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -802,7 +790,7 @@ internal partial class Module1
     {
     }
 
-    internal unsafe static std.yx* ojr(std.yx** _Val, void** _New_val)
+    internal unsafe static std.yx* Exchange(std.yx** _Val, void** _New_val)
     {
         std.yx* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -817,7 +805,7 @@ internal partial class Module1
     {
     }
 
-    internal unsafe static std.vg* oju(std.vg** _Val, void** _New_val)
+    internal unsafe static std.vg* Exchange(std.vg** _Val, void** _New_val)
     {
         std.vg* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -828,7 +816,7 @@ internal partial class Module1
     /// Turns a count of 32-byte units into a byte size. The bound is checked before multiplying so
     /// the result cannot wrap.
     /// </summary>
-    internal static ulong ojv(ulong _Count)
+    internal static ulong GetSizeOfN32(ulong _Count)
     {
         // 576460752303423487 is (2^64 - 1) / 32 rounded down. At that count the product is 2^64 -
         // 32, and one more element would overflow.
@@ -885,11 +873,11 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Turns a count of 56-byte units into a byte size, with the same overflow check as ojv.
+    /// Turns a count of 56-byte units into a byte size, with the same overflow check as GetSizeOfN32.
     /// </summary>
-    internal static ulong okg(ulong _Count)
+    internal static ulong GetSizeOfN56(ulong _Count)
     {
-        // 329406144173384850 * 56 = 18446744073709551600, which is 15 below 2^64. The next count
+        // 329406144173384850 * 56 = 18446744073709551600, which is 16 below 2^64. The next count
         // would wrap.
         if (_Count > 329406144173384850L)
         {
@@ -930,9 +918,9 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Turns a count of 64-byte units into a byte size, with the same overflow check as ojv.
+    /// Turns a count of 64-byte units into a byte size, with the same overflow check as GetSizeOfN32.
     /// </summary>
-    internal static ulong okn(ulong _Count)
+    internal static ulong GetSizeOfN64(ulong _Count)
     {
         // 288230376151711743 * 64 = 2^64 - 64, so any count above this would overflow.
         if (_Count > 288230376151711743L)
@@ -948,7 +936,7 @@ internal partial class Module1
         return _Arg;
     }
 
-    internal unsafe static CM.PiketWall* okp(CM.PiketWall** _Val, void** _New_val)
+    internal unsafe static CM.PiketWall* Exchange(CM.PiketWall** _Val, void** _New_val)
     {
         CM.PiketWall* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -960,7 +948,7 @@ internal partial class Module1
         return _Arg;
     }
 
-    internal unsafe static CM.PiketInfo* oks(CM.PiketInfo** _Val, void** _New_val)
+    internal unsafe static CM.PiketInfo* Exchange(CM.PiketInfo** _Val, void** _New_val)
     {
         CM.PiketInfo* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -972,7 +960,7 @@ internal partial class Module1
         return _Arg;
     }
 
-    internal unsafe static CM.Wall* okv(CM.Wall** _Val, void** _New_val)
+    internal unsafe static CM.Wall* Exchange(CM.Wall** _Val, void** _New_val)
     {
         CM.Wall* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -984,7 +972,7 @@ internal partial class Module1
         return _Arg;
     }
 
-    internal unsafe static CM.PiketCache.Walls2dCache* oky(CM.PiketCache.Walls2dCache** _Val, void** _New_val)
+    internal unsafe static CM.PiketCache.Walls2dCache* Exchange(CM.PiketCache.Walls2dCache** _Val, void** _New_val)
     {
         CM.PiketCache.Walls2dCache* result = *_Val;
         *(long*)_Val = (long)(*_New_val);
@@ -1004,61 +992,61 @@ internal partial class Module1
     /// The count is read through the pointer. The ulong-to-long-to-ulong cast keeps the value
     /// unchanged.
     /// </summary>
-    internal unsafe static int* olc(std.uy* _Al, ulong* _Count)
+    internal unsafe static int* Allocate(std.uy* _Al, ulong* _Count)
     {
-        return orw(_Al, (ulong)(long)(*_Count));
+        return Allocate(_Al, (ulong)(long)(*_Count));
     }
 
-    internal unsafe static std.ts* old(std.we* _Al, ulong* _Count)
+    internal unsafe static std.ts* Allocate(std.we* _Al, ulong* _Count)
     {
-        return opo(_Al, (ulong)(long)(*_Count));
+        return Allocate(_Al, (ulong)(long)(*_Count));
     }
 
     /// <summary>
-    /// Returns true when the two keys are different pointers, which is the opposite sense to opt.
+    /// Returns true when the two keys are different pointers, which is the opposite sense to the CM.PiketWall AreEqual.
     /// Only addresses are compared.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal unsafe static bool ole(std.wi* _This, CM.PiketWall** _Keyval1, CM.PiketWall** _Keyval2)
+    internal unsafe static bool NotEquals(std.wi* _This, CM.PiketWall** _Keyval1, CM.PiketWall** _Keyval2)
     {
         return *_Keyval1 != *_Keyval2;
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal unsafe static bool olf(std.wk* _This, CM.Piket** _Keyval1, CM.Piket** _Keyval2)
+    internal unsafe static bool NotEquals(std.wk* _This, CM.Piket** _Keyval1, CM.Piket** _Keyval2)
     {
         return *_Keyval1 != *_Keyval2;
     }
 
-    internal unsafe static float* olg(std.uf* _Al, ulong* _Count)
+    internal unsafe static float* Allocate(std.uf* _Al, ulong* _Count)
     {
-        return oqk(_Al, (ulong)(long)(*_Count));
+        return Allocate(_Al, (ulong)(long)(*_Count));
     }
 
-    internal unsafe static wykobi.uh* olh(std.wo* _Al, ulong* _Count)
+    internal unsafe static wykobi.uh* Allocate(std.wo* _Al, ulong* _Count)
     {
-        return oqw(_Al, (ulong)(long)(*_Count));
+        return Allocate(_Al, (ulong)(long)(*_Count));
     }
 
-    internal unsafe static CM.Piket** oli(std.up* _Al, ulong* _Count)
+    internal unsafe static CM.Piket** Allocate(std.up* _Al, ulong* _Count)
     {
-        return orh(_Al, (ulong)(long)(*_Count));
+        return Allocate(_Al, (ulong)(long)(*_Count));
     }
 
     /// <summary>
-    /// The byte test inverts the equality, so this returns true exactly when the two ints differ.
+    /// Returns true exactly when the two ints differ.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal unsafe static bool olj(std.wx* _This, int* _Keyval1, int* _Keyval2)
+    internal unsafe static bool NotEquals(std.wx* _This, int* _Keyval1, int* _Keyval2)
     {
-        return (byte)(*_Keyval1 == *_Keyval2 ? 1 : 0) == 0;
+        return *_Keyval1 != *_Keyval2;
     }
 
     /// <summary>
     /// Swaps the two slots through a temporary. It also works when both arguments are the same
     /// slot, because the value is read before either write.
     /// </summary>
-    internal unsafe static void olk(std.vz** _Left, std.vz** _Right)
+    internal unsafe static void Swap(std.vz** _Left, std.vz** _Right)
     {
         std.vz* ptr = *_Left;
         *(long*)_Left = (long)(*_Right);
@@ -1069,7 +1057,7 @@ internal partial class Module1
     /// Swaps two 64-bit values through a temporary. It also works when both arguments are the same
     /// slot.
     /// </summary>
-    internal unsafe static void oll(ulong* _Left, ulong* _Right)
+    internal unsafe static void Swap(ulong* _Left, ulong* _Right)
     {
         ulong value = (ulong)(*_Left);
         *(long*)_Left = (long)(*_Right);
@@ -1080,7 +1068,7 @@ internal partial class Module1
     /// Only bit 0 of _Flags matters. When it is set, the 8-byte object is freed, and any other bits
     /// are ignored.
     /// </summary>
-    internal unsafe static void* ols(wykobi.uh* _This, uint _Flags)
+    internal unsafe static void* ScalarDeletingDestructor(wykobi.uh* _This, uint _Flags)
     {
         if ((_Flags & 1u) != 0)
         {
@@ -1193,7 +1181,7 @@ internal partial class Module1
     /// Iterators are unequal when their first 64-bit word differs, which is the position they hold.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal unsafe static bool ook(std.rm* _This, std.rm* _Right)
+    internal unsafe static bool NotEquals(std.rm* _This, std.rm* _Right)
     {
         return *(long*)_This != *(long*)_Right;
     }
@@ -1202,7 +1190,7 @@ internal partial class Module1
     /// Reinterprets the stored position as a wykobi.uh pointer. There is no range check, so the
     /// iterator must point at a valid element before this is used.
     /// </summary>
-    internal unsafe static wykobi.uh* oom(std.rm* _This)
+    internal unsafe static wykobi.uh* Dereference(std.rm* _This)
     {
         return (wykobi.uh*)(*(long*)_This);
     }
@@ -1222,10 +1210,10 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Returns the same bound that okg checks for 56-byte units. The value is constant and does not
+    /// Returns the same bound that GetSizeOfN56 checks for 56-byte units. The value is constant and does not
     /// depend on _This.
     /// </summary>
-    internal unsafe static ulong opa(std.fs* _This)
+    internal unsafe static ulong MaxSize(std.fs* _This)
     {
         return 329406144173384850L;
     }
@@ -1234,7 +1222,7 @@ internal partial class Module1
     {
     }
 
-    internal unsafe static ulong opf(std.fr* _This)
+    internal unsafe static ulong MaxSize(std.fr* _This)
     {
         return 153722867280912930L;
     }
@@ -1243,7 +1231,7 @@ internal partial class Module1
     {
     }
 
-    internal unsafe static ulong opk(std.tc* _This)
+    internal unsafe static ulong MaxSize(std.tc* _This)
     {
         return 922337203685477580L;
     }
@@ -1256,7 +1244,7 @@ internal partial class Module1
     /// Reserves room for _Count elements of 8 bytes each. A count of zero returns null without
     /// allocating, so callers must accept a null buffer for an empty request.
     /// </summary>
-    internal unsafe static std.ts* opo(std.we* _This, ulong _Count)
+    internal unsafe static std.ts* Allocate(std.we* _This, ulong _Count)
     {
         // 2305843009213693951 is the largest count whose product with 8 still fits in 64 bits
         // (2305843009213693951 * 8 = 2^64 - 8). Larger counts reach lfd() before the multiply can
@@ -1296,7 +1284,7 @@ internal partial class Module1
         return (std.aeo*)_This;
     }
 
-    internal unsafe static ulong ops(std.aep* _This, CM.PiketWall** _Keyval)
+    internal unsafe static ulong Hash(std.aep* _This, CM.PiketWall** _Keyval)
     {
         return pid(_Keyval);
     }
@@ -1306,7 +1294,7 @@ internal partial class Module1
     /// compare unequal.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal unsafe static bool opt(std.aeo* _This, CM.PiketWall** _Left, CM.PiketWall** _Right)
+    internal unsafe static bool AreEqual(std.aeo* _This, CM.PiketWall** _Left, CM.PiketWall** _Right)
     {
         return *_Left == *_Right;
     }
@@ -1321,16 +1309,16 @@ internal partial class Module1
         return (std.aes*)_This;
     }
 
-    internal unsafe static ulong opx(std.aet* _This, CM.Piket** _Keyval)
+    internal unsafe static ulong Hash(std.aet* _This, CM.Piket** _Keyval)
     {
         return pie(_Keyval);
     }
 
     /// <summary>
-    /// Stations are compared by address, the same way as in opt.
+    /// Stations are compared by address, the same way as in the CM.PiketWall AreEqual.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal unsafe static bool opy(std.aes* _This, CM.Piket** _Left, CM.Piket** _Right)
+    internal unsafe static bool AreEqual(std.aes* _This, CM.Piket** _Left, CM.Piket** _Right)
     {
         return *_Left == *_Right;
     }
@@ -1338,7 +1326,7 @@ internal partial class Module1
     /// <summary>
     /// The iterator's single 64-bit field is the raw element pointer.
     /// </summary>
-    internal unsafe static void opz(std.ra* _This, CM.Piket** _It)
+    internal unsafe static void SeekTo(std.ra* _This, CM.Piket** _It)
     {
         *(long*)_This = (long)_It;
     }
@@ -1357,9 +1345,9 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Same single-field layout as opz, here for walls.
+    /// Same single-field layout as SeekTo, here for walls.
     /// </summary>
-    internal unsafe static void oqe(std.ub* _This, CM.PiketWall* _It)
+    internal unsafe static void SeekTo(std.ub* _This, CM.PiketWall* _It)
     {
         *(long*)_This = (long)_It;
     }
@@ -1369,7 +1357,7 @@ internal partial class Module1
     /// objects sit in memory, not anything stored in them, and it can differ from run to run.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal unsafe static bool oqg(std.wn* _This, CM.PiketWall** _Left, CM.PiketWall** _Right)
+    internal unsafe static bool Less(std.wn* _This, CM.PiketWall** _Left, CM.PiketWall** _Right)
     {
         return *(ulong*)_Left < *(ulong*)_Right;
     }
@@ -1390,10 +1378,10 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// This is the same allocation pattern as opo, but for 4-byte floats. Zero floats return null
+    /// This is the same allocation pattern as the std.ts Allocate, but for 4-byte floats. Zero floats return null
     /// without allocating.
     /// </summary>
-    internal unsafe static float* oqk(std.uf* _This, ulong _Count)
+    internal unsafe static float* Allocate(std.uf* _This, ulong _Count)
     {
         // 4611686018427387903 * 4 = 2^64 - 4, which is the largest product that does not wrap. Any
         // larger count goes to lfd() first.
@@ -1436,7 +1424,7 @@ internal partial class Module1
     {
     }
 
-    internal unsafe static ulong oqs(std.uj* _This)
+    internal unsafe static ulong MaxSize(std.uj* _This)
     {
         return 1537228672809129301L;
     }
@@ -1446,10 +1434,10 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// This is the same allocation pattern as opo, for 8-byte wykobi.uh elements. The same count
+    /// This is the same allocation pattern as the std.ts Allocate, for 8-byte wykobi.uh elements. The same count
     /// limit applies, and the switch to lxy happens at 512 elements.
     /// </summary>
-    internal unsafe static wykobi.uh* oqw(std.wo* _This, ulong _Count)
+    internal unsafe static wykobi.uh* Allocate(std.wo* _This, ulong _Count)
     {
         if (_Count > 2305843009213693951L)
         {
@@ -1478,12 +1466,12 @@ internal partial class Module1
     {
     }
 
-    internal unsafe static ulong ord(std.sy* _This)
+    internal unsafe static ulong MaxSize(std.sy* _This)
     {
         return 230584300921369395L;
     }
 
-    internal unsafe static void ore(std.uo* _This, CM.Piket** _It)
+    internal unsafe static void SeekTo(std.uo* _This, CM.Piket** _It)
     {
         *(long*)_This = (long)_It;
     }

@@ -6,7 +6,7 @@ using System.Security;
 internal partial class Module1
 {
     /// <summary>
-    /// Single-precision square root from the C runtime, called with the Cdecl convention. nzp
+    /// Single-precision square root from the C runtime, called with the Cdecl convention. PointDistance
     /// passes it a sum of squares, which is never negative.
     /// </summary>
     [SuppressUnmanagedCodeSecurity]
@@ -15,8 +15,8 @@ internal partial class Module1
     internal static extern float sqrtf(float value);
 
     /// <summary>
-    /// Frees memory together with its byte count. Each caller passes a fixed size for its type: 40
-    /// for std.vg and std.zz, and 64 for std.vr.
+    /// Frees memory together with its byte count. Each caller passes the fixed size of its element
+    /// type.
     /// </summary>
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
@@ -34,7 +34,7 @@ internal partial class Module1
     /// Allocates storage for _Count station pointers of 8 bytes each. It returns null when _Count
     /// is zero, so a null result does not mean failure.
     /// </summary>
-    internal static unsafe CM.Piket** orh(std.up* self, ulong _Count) {
+    internal static unsafe CM.Piket** Allocate(std.up* self, ulong _Count) {
         // 2305843009213693951 times 8 is the largest multiple of 8 that fits in an unsigned 64-bit
         // value. Checking before multiplying keeps byteCount from wrapping to a small size.
         if (_Count > 2305843009213693951UL)
@@ -55,7 +55,7 @@ internal partial class Module1
     {
     }
 
-    internal static unsafe ulong orm(std.sm* self) => 658812288346769700;
+    internal static unsafe ulong MaxSize(std.sm* self) => 658812288346769700;
 
     internal static unsafe std.wv* orr(std.wv* self) => self;
 
@@ -66,7 +66,7 @@ internal partial class Module1
     {
     }
 
-    internal static unsafe CM.CrossPiketLineBesier3* oru(std.hz* self, ulong _Count)
+    internal static unsafe CM.CrossPiketLineBesier3* Allocate(std.hz* self, ulong _Count)
     {
         // Largest count whose product with 56 still fits in 64 bits.
         if (_Count > 329406144173384850UL)
@@ -83,10 +83,10 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Same pattern as orh, for 4-byte ints. 1024 ints make exactly 4096 bytes and already go
+    /// Same pattern as the CM.Piket* Allocate, for 4-byte ints. 1024 ints make exactly 4096 bytes and already go
     /// through lxy.
     /// </summary>
-    internal static unsafe int* orw(std.uy* self, ulong _Count)
+    internal static unsafe int* Allocate(std.uy* self, ulong _Count)
     {
         // 2^62 - 1, the largest count whose product with 4 fits in 64 bits.
         if (_Count > 4611686018427387903UL)
@@ -117,7 +117,7 @@ internal partial class Module1
     {
     }
 
-    internal static unsafe ulong oso(std.va* self) => 184467440737095516;
+    internal static unsafe ulong MaxSize(std.va* self) => 184467440737095516;
 
     internal static unsafe std.xj* osr(std.vb* self) => (std.xj*) self;
 
@@ -129,31 +129,31 @@ internal partial class Module1
     /// Compares the two ints by value. self is not read.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool ota(std.afc* self, int* _Left, int* _Right) => *_Left == *_Right;
+    internal static unsafe bool EqualTo(std.afc* self, int* _Left, int* _Right) => *_Left == *_Right;
 
     internal static unsafe void otb(std.gb* self, CM.PiketWall* first, CM.PiketWall* last)
     {
     }
 
-    internal static unsafe ulong otf(std.gb* self) => 1152921504606846975;
+    internal static unsafe ulong MaxSize(std.gb* self) => 1152921504606846975;
 
     internal static unsafe void otg(std.gc* self, CM.PiketInfo* first, CM.PiketInfo* last)
     {
     }
 
-    internal static unsafe ulong otk(std.gc* self) => 192153584101141162;
+    internal static unsafe ulong MaxSize(std.gc* self) => 192153584101141162;
 
     internal static unsafe void otl(std.gd* self, CM.Wall* first, CM.Wall* last)
     {
     }
 
-    internal static unsafe ulong otp(std.gd* self) => 1537228672809129301;
+    internal static unsafe ulong MaxSize(std.gd* self) => 1537228672809129301;
 
     internal static unsafe void otq(std.ge* self, CM.Piket** first, CM.Piket** last)
     {
     }
 
-    internal static unsafe ulong otu(std.ge* self) => 2305843009213693951;
+    internal static unsafe ulong MaxSize(std.ge* self) => 2305843009213693951;
 
     internal static unsafe void otv(std.mp* self) => Module1.own(self);
 
@@ -169,31 +169,31 @@ internal partial class Module1
     /// Two std.rm are equal when their first 8 bytes, the stored pointer, are equal.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool ouo(std.rm* self, std.rm* _Right) => *(long*) self == *(long*) _Right;
+    internal static unsafe bool AreEqual(std.rm* self, std.rm* _Right) => *(long*) self == *(long*) _Right;
 
     /// <summary>
     /// Moves the stored pointer forward by one 8-byte element and returns the same object, so calls
     /// can be chained.
     /// </summary>
-    internal static unsafe std.rm* ool(std.rm* self)
+    internal static unsafe std.rm* Increment(std.rm* self)
     {
         *(long*) self += 8L;
         return self;
     }
 
-    internal static unsafe ulong our(std.tk* self) => 576460752303423487;
+    internal static unsafe ulong MaxSize(std.tk* self) => 576460752303423487;
 
-    internal static unsafe std.mq* uly(std.fs* self) => (std.mq*) self;
+    internal static unsafe std.mq* GetAllocator(std.fs* self) => (std.mq*) self;
 
-    internal static unsafe ulong ouu(std.mq* allocator) => 329406144173384850;
+    internal static unsafe ulong MaxSize(std.mq* allocator) => 329406144173384850;
 
-    internal static unsafe std.mr* ulz(std.fr* self) => (std.mr*) self;
+    internal static unsafe std.mr* GetAllocator(std.fr* self) => (std.mr*) self;
 
-    internal static unsafe ulong ouw(std.mr* allocator) => 153722867280912930;
+    internal static unsafe ulong MaxSize(std.mr* allocator) => 153722867280912930;
 
     internal static unsafe std.xp* unp(std.tc* self) => (std.xp*) self;
 
-    internal static unsafe ulong ouy(std.xp* allocator) => 922337203685477580;
+    internal static unsafe ulong MaxSize(std.xp* allocator) => 922337203685477580;
 
     internal static unsafe ulong ova(CM.PiketWall** _Keyval) => Module1.pid(_Keyval);
 
@@ -201,55 +201,55 @@ internal partial class Module1
 
     internal static unsafe std.aeu* ovc(std.afk* self) => (std.aeu*) self;
 
-    internal static unsafe ulong ovf(std.ua* self) => 461168601842738790;
+    internal static unsafe ulong MaxSize(std.ua* self) => 461168601842738790;
 
     internal static unsafe std.wn* ovg(std.aag* self) => (std.wn*) self;
 
     internal static unsafe std.yc* uob(std.uj* self) => (std.yc*) self;
 
-    internal static unsafe ulong ovi(std.yc* allocator) => 1537228672809129301;
+    internal static unsafe ulong MaxSize(std.yc* allocator) => 1537228672809129301;
 
     internal static unsafe void umh(std.uk* self, wykobi.uh* _Val) => Module1.pig(self, _Val);
 
     internal static unsafe std.wq* umz(std.sy* self) => (std.wq*) self;
 
-    internal static unsafe ulong ovm(std.wq* allocator) => 230584300921369395;
+    internal static unsafe ulong MaxSize(std.wq* allocator) => 230584300921369395;
 
     internal static unsafe std.wt* unb(std.sm* self) => (std.wt*) self;
 
-    internal static unsafe ulong ovp(std.wt* allocator) => 658812288346769700;
+    internal static unsafe ulong MaxSize(std.wt* allocator) => 658812288346769700;
 
-    internal static unsafe ulong ovs(std.ur* self) => 461168601842738790;
+    internal static unsafe ulong MaxSize(std.ur* self) => 461168601842738790;
 
-    internal static unsafe ulong ovv(std.fx* self) => 576460752303423487;
+    internal static unsafe ulong MaxSize(std.fx* self) => 576460752303423487;
 
     internal static unsafe std.xg* ovw(std.aai* self) => (std.xg*) self;
 
     internal static unsafe std.xh* uni(std.va* self) => (std.xh*) self;
 
-    internal static unsafe ulong ovy(std.xh* allocator) => 184467440737095516;
+    internal static unsafe ulong MaxSize(std.xh* allocator) => 184467440737095516;
 
     internal static unsafe std.xj* ovz(std.aaj* self) => (std.xj*) self;
 
     internal static unsafe float owc(std.sg* self) => *(float*) self;
 
-    internal static unsafe ulong owe(std.ve* self) => 65881228834676970;
+    internal static unsafe ulong MaxSize(std.ve* self) => 65881228834676970;
 
     internal static unsafe std.ia* uot(std.gb* self) => (std.ia*) self;
 
-    internal static unsafe ulong owg(std.ia* allocator) => 1152921504606846975;
+    internal static unsafe ulong MaxSize(std.ia* allocator) => 1152921504606846975;
 
     internal static unsafe std.ib* uou(std.gc* self) => (std.ib*) self;
 
-    internal static unsafe ulong owi(std.ib* allocator) => 192153584101141162;
+    internal static unsafe ulong MaxSize(std.ib* allocator) => 192153584101141162;
 
     internal static unsafe std.ic* unl(std.gd* self) => (std.ic*) self;
 
-    internal static unsafe ulong owk(std.ic* allocator) => 1537228672809129301;
+    internal static unsafe ulong MaxSize(std.ic* allocator) => 1537228672809129301;
 
     internal static unsafe std.ie* unm(std.ge* self) => (std.ie*) self;
 
-    internal static unsafe ulong owm(std.ie* allocator) => 2305843009213693951;
+    internal static unsafe ulong MaxSize(std.ie* allocator) => 2305843009213693951;
 
     /// <summary>
     /// Runs oxs on the stored target when the guard ends.
@@ -280,21 +280,21 @@ internal partial class Module1
     /// The value lives 16 bytes into the object that self points at. self must hold a non-null
     /// address.
     /// </summary>
-    internal static unsafe std.ut* owt(std.rl* self) => (std.ut*) (*(long*) self + 16L);
+    internal static unsafe std.ut* Dereference(std.rl* self) => (std.ut*) (*(long*) self + 16L);
 
     internal static unsafe std.wb* ump(std.tk* self) => (std.wb*) self;
 
-    internal static unsafe ulong owu(std.wb* allocator) => 576460752303423487;
+    internal static unsafe ulong MaxSize(std.wb* allocator) => 576460752303423487;
 
-    internal static unsafe std.mq* uma(std.mt* self) => (std.mq*) self;
+    internal static unsafe std.mq* GetAllocator(std.mt* self) => (std.mq*) self;
 
-    internal static unsafe std.mr* umb(std.mu* self) => (std.mr*) self;
+    internal static unsafe std.mr* GetAllocator(std.mu* self) => (std.mr*) self;
 
     internal static unsafe std.xp* uoy(std.zd* self) => (std.xp*) self;
 
     internal static unsafe std.aeu* upu(std.ua* self) => (std.aeu*) self;
 
-    internal static unsafe ulong oww(std.aeu* allocator) => 461168601842738790;
+    internal static unsafe ulong MaxSize(std.aeu* allocator) => 461168601842738790;
 
     internal static unsafe std.yc* upe(std.zh* self) => (std.yc*) self;
 
@@ -304,33 +304,33 @@ internal partial class Module1
 
     internal static unsafe std.wv* und(std.ur* self) => (std.wv*) self;
 
-    internal static unsafe ulong owy(std.wv* allocator) => 461168601842738790;
+    internal static unsafe ulong MaxSize(std.wv* allocator) => 461168601842738790;
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool oxa(std.uu* self, std.uu* _Right) => *(long*) self != *(long*) _Right;
+    internal static unsafe bool NotEquals(std.uu* self, std.uu* _Right) => *(long*) self != *(long*) _Right;
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool oxb(std.uu* self, std.uu* _Right) => *(long*) self == *(long*) _Right;
+    internal static unsafe bool AreEqual(std.uu* self, std.uu* _Right) => *(long*) self == *(long*) _Right;
 
     /// <summary>
-    /// Same 16-byte offset as owt. oxa and oxb above compare only the stored pointers, never the
+    /// Same 16-byte offset as the std.rl Dereference. NotEquals and AreEqual above compare only the stored pointers, never the
     /// values.
     /// </summary>
-    internal static unsafe std.ut* oxe(std.uu* self) => (std.ut*) (*(long*) self + 16L);
+    internal static unsafe std.ut* Dereference(std.uu* self) => (std.ut*) (*(long*) self + 16L);
 
     internal static unsafe std.wz* unf(std.fx* self) => (std.wz*) self;
 
-    internal static unsafe ulong oxf(std.wz* allocator) => 576460752303423487;
+    internal static unsafe ulong MaxSize(std.wz* allocator) => 576460752303423487;
 
     internal static unsafe std.xh* uoo(std.yr* self) => (std.xh*) self;
 
-    internal static unsafe ulong oxh(std.vd* self) => 2305843009213693951;
+    internal static unsafe ulong MaxSize(std.vd* self) => 2305843009213693951;
 
     internal static unsafe float* uor(std.sg* self) => (float*) self;
 
     internal static unsafe std.yv* uos(std.ve* self) => (std.yv*) self;
 
-    internal static unsafe ulong oxn(std.yv* allocator) => 65881228834676970;
+    internal static unsafe ulong MaxSize(std.yv* allocator) => 65881228834676970;
 
     internal static unsafe std.ia* upk(std.io* self) => (std.ia*) self;
 
@@ -352,7 +352,7 @@ internal partial class Module1
 
     internal static unsafe std.yu* uoq(std.yt* self) => (std.yu*) self;
 
-    internal static unsafe ulong oxr(std.yu* allocator) => 2305843009213693951;
+    internal static unsafe ulong MaxSize(std.yu* allocator) => 2305843009213693951;
 
     internal static unsafe std.yv* upi(std.zl* self) => (std.yv*) self;
 
@@ -382,7 +382,7 @@ internal partial class Module1
 
     internal static unsafe bool* oyn(bool* _Arg) => _Arg;
 
-    internal static unsafe CM.Wall* oyo(std.ic* _Al, ulong* _Count) => Module1.pkq(_Al, (ulong) *(long*) _Count);
+    internal static unsafe CM.Wall* oyo(std.ic* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
     internal static unsafe CM.Wall** oyp(CM.Wall** _Arg) => _Arg;
 
@@ -414,7 +414,7 @@ internal partial class Module1
     /// result true for every pair.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool nzo(float* val1, float* val2, float* epsilon)
+    internal static unsafe bool DiffersByMoreThan(float* val1, float* val2, float* epsilon)
     {
         float difference = *val1 - *val2;
         float tolerance = *epsilon;
@@ -438,7 +438,7 @@ internal partial class Module1
     /// with a segment from (0,0) to (4,0), the point (1,3) gives (1,0), (-2,5) gives (0,0), and
     /// (6,1) gives (4,0).
     /// </summary>
-    internal static unsafe void nzv(
+    internal static unsafe void NearestPointOnSegment(
       float* x1,
       float* y1,
       float* x2,
@@ -483,7 +483,7 @@ internal partial class Module1
     /// <summary>
     /// Straight-line distance between (x1, y1) and (x2, y2). For example, (0,0) and (3,4) give 5.
     /// </summary>
-    internal static unsafe float nzp(float* x1, float* y1, float* x2, float* y2)
+    internal static unsafe float PointDistance(float* x1, float* y1, float* x2, float* y2)
     {
         float dx = *x1 - *x2;
         float dy = *y1 - *y2;
@@ -509,7 +509,7 @@ internal partial class Module1
 
     internal static unsafe CM.Piket*** ozt(CM.Piket*** _Arg) => _Arg;
 
-    internal static unsafe CM.WallTriangle* ozu(std.wq* _Al, ulong* _Count) => Module1.pkl(_Al, (ulong) *(long*) _Count);
+    internal static unsafe CM.WallTriangle* ozu(std.wq* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
     internal static unsafe CM.WallTriangle** ozv(CM.WallTriangle** _Arg) => _Arg;
 
@@ -534,7 +534,7 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Returns true when the values differ by at most 1e-10 either way. Unlike nzo, true here means
+    /// Returns true when the values differ by at most 1e-10 either way. Unlike DiffersByMoreThan, true here means
     /// close. The tolerance is fixed and absolute. Around 1.0, neighbouring floats are about 1.2e-7
     /// apart, so there only exactly equal values pass. The test is looser only very near zero.
     /// </summary>
@@ -591,10 +591,10 @@ internal partial class Module1
     internal static unsafe std.vg** pay(std.vg** _Arg) => _Arg;
 
     /// <summary>
-    /// Reads the old pointer before overwriting it and returns it to the caller. pcr, pdz and pfm
-    /// follow the same order.
+    /// Reads the old pointer before overwriting it and returns it to the caller. The std.vk, std.zz and std.vr
+    /// Exchange follow the same order.
     /// </summary>
-    internal static unsafe std.vg* paz(std.vg** _Val, std.vg** _New_val)
+    internal static unsafe std.vg* Exchange(std.vg** _Val, std.vg** _New_val)
     {
         long previous = *(long*) _Val;
         *(long*) _Val = *(long*) _New_val;
@@ -609,27 +609,27 @@ internal partial class Module1
         Module1.delete((void*) _Ptr, 40UL);
     }
 
-    internal static unsafe CM.OutputLine* pbc(std.mq* _Al, ulong* _Count) => Module1.pkf(_Al, (ulong) *(long*) _Count);
+    internal static unsafe CM.OutputLine* pbc(std.mq* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
-    internal static unsafe CM.OutputLine* pbd(CM.OutputLine* _Ptr) => _Ptr;
+    internal static unsafe CM.OutputLine* Unfancy(CM.OutputLine* _Ptr) => _Ptr;
 
     internal static unsafe CM.OutputLine* pbg(CM.OutputLine** _It) => *_It;
 
-    internal static unsafe CM.OutputPoly* pbi(std.mr* _Al, ulong* _Count) => Module1.pkg(_Al, (ulong) *(long*) _Count);
+    internal static unsafe CM.OutputPoly* pbi(std.mr* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
-    internal static unsafe CM.OutputPoly* pbj(CM.OutputPoly* _Ptr) => _Ptr;
+    internal static unsafe CM.OutputPoly* Unfancy(CM.OutputPoly* _Ptr) => _Ptr;
 
     internal static unsafe CM.OutputPoly* pbm(CM.OutputPoly** _It) => *_It;
 
-    internal static unsafe std.tn* pbo(std.xp* _Al, ulong* _Count) => Module1.pkh(_Al, (ulong) *(long*) _Count);
+    internal static unsafe std.tn* pbo(std.xp* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
-    internal static unsafe std.tn* pbp(std.tn* _Ptr) => _Ptr;
+    internal static unsafe std.tn* Unfancy(std.tn* _Ptr) => _Ptr;
 
     internal static unsafe std.tn* pbs(std.tn** _It) => *_It;
 
     internal static unsafe int** pbt(int** _Arg) => _Arg;
 
-    internal static unsafe std.ts* pbx(std.ts* _Ptr) => _Ptr;
+    internal static unsafe std.ts* Unfancy(std.ts* _Ptr) => _Ptr;
 
     internal static unsafe std.ts* pca(std.ts** _It) => *_It;
 
@@ -663,20 +663,20 @@ internal partial class Module1
 
     internal static unsafe std.vk** pcq(std.vk** _Arg) => _Arg;
 
-    internal static unsafe std.vk* pcr(std.vk** _Val, std.vk** _New_val)
+    internal static unsafe std.vk* Exchange(std.vk** _Val, std.vk** _New_val)
     {
         long previous = *(long*) _Val;
         *(long*) _Val = *(long*) _New_val;
         return (std.vk*) previous;
     }
 
-    internal static unsafe float* pct(float* _Ptr) => _Ptr;
+    internal static unsafe float* Unfancy(float* _Ptr) => _Ptr;
 
     internal static unsafe float* pcv(float** _Val) => *_Val;
 
-    internal static unsafe Ogre.Vector3* pcy(std.yc* _Al, ulong* _Count) => Module1.pkk(_Al, (ulong) *(long*) _Count);
+    internal static unsafe Ogre.Vector3* pcy(std.yc* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
-    internal static unsafe Ogre.Vector3* pcz(Ogre.Vector3* _Ptr) => _Ptr;
+    internal static unsafe Ogre.Vector3* Unfancy(Ogre.Vector3* _Ptr) => _Ptr;
 
     internal static unsafe Ogre.Vector3* pdc(Ogre.Vector3** _It) => *_It;
 
@@ -692,15 +692,15 @@ internal partial class Module1
 
     internal static unsafe CM.Piket** pdp(CM.Piket*** _It) => *_It;
 
-    internal static unsafe CM.EdgeInfo* pdt(std.wt* _Al, ulong* _Count) => Module1.pkm(_Al, (ulong) *(long*) _Count);
+    internal static unsafe CM.EdgeInfo* pdt(std.wt* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
-    internal static unsafe CM.EdgeInfo* pdu(CM.EdgeInfo* _Ptr) => _Ptr;
+    internal static unsafe CM.EdgeInfo* Unfancy(CM.EdgeInfo* _Ptr) => _Ptr;
 
     internal static unsafe CM.EdgeInfo* pdx(CM.EdgeInfo** _It) => *_It;
 
     internal static unsafe void pdy(std.yi* allocator, CM.Piket** _Ptr, CM.Piket** source) => *(long*) _Ptr = *(long*) source;
 
-    internal static unsafe std.zz* pdz(std.zz** _Val, std.zz** _New_val)
+    internal static unsafe std.zz* Exchange(std.zz** _Val, std.zz** _New_val)
     {
         long previous = *(long*) _Val;
         *(long*) _Val = *(long*) _New_val;
@@ -719,7 +719,7 @@ internal partial class Module1
 
     internal static unsafe CM.CrossPiketLineBesier3* pec(CM.CrossPiketLineBesier3* _Arg) => _Arg;
 
-    internal static unsafe CM.CrossPiketLineBesier3* ped(CM.CrossPiketLineBesier3* _Ptr) => _Ptr;
+    internal static unsafe CM.CrossPiketLineBesier3* Unfancy(CM.CrossPiketLineBesier3* _Ptr) => _Ptr;
 
     internal static unsafe CM.CrossPiketLineBesier3* pef(CM.CrossPiketLineBesier3** _Val) => *_Val;
 
@@ -761,9 +761,9 @@ internal partial class Module1
 
     internal static unsafe std.xe** pex(std.xe** _Arg) => _Arg;
 
-    internal static unsafe CM.VerticeTriangle* pez(std.xh* _Al, ulong* _Count) => Module1.pkn(_Al, (ulong) *(long*) _Count);
+    internal static unsafe CM.VerticeTriangle* pez(std.xh* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
-    internal static unsafe CM.VerticeTriangle* pfa(CM.VerticeTriangle* _Ptr) => _Ptr;
+    internal static unsafe CM.VerticeTriangle* Unfancy(CM.VerticeTriangle* _Ptr) => _Ptr;
 
     internal static unsafe CM.VerticeTriangle* pfd(CM.VerticeTriangle** _It) => *_It;
 
@@ -783,7 +783,7 @@ internal partial class Module1
 
     internal static unsafe std.vr** pfl(std.vr** _Arg) => _Arg;
 
-    internal static unsafe std.vr* pfm(std.vr** _Val, std.vr** _New_val)
+    internal static unsafe std.vr* Exchange(std.vr** _Val, std.vr** _New_val)
     {
         long previous = *(long*) _Val;
         *(long*) _Val = *(long*) _New_val;
@@ -798,7 +798,7 @@ internal partial class Module1
         Module1.delete((void*) _Ptr, 64UL);
     }
 
-    internal static unsafe CM.PiketWall* pfp(std.ia* _Al, ulong* _Count) => Module1.pko(_Al, (ulong) *(long*) _Count);
+    internal static unsafe CM.PiketWall* pfp(std.ia* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
     internal static unsafe CM.PiketWall* pfq(CM.PiketWall* _Ptr) => _Ptr;
 
@@ -806,13 +806,13 @@ internal partial class Module1
 
     internal static unsafe void pfu(std.ib* allocator, CM.PiketInfo* _Ptr, CM.PiketInfo* source) => Module1.lgw(_Ptr, source);
 
-    internal static unsafe CM.PiketInfo* pfv(std.ib* _Al, ulong* _Count) => Module1.pkp(_Al, (ulong) *(long*) _Count);
+    internal static unsafe CM.PiketInfo* pfv(std.ib* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
-    internal static unsafe CM.PiketInfo* pfx(CM.PiketInfo** _It) => *_It;
+    internal static unsafe CM.PiketInfo* Dereference(CM.PiketInfo** _It) => *_It;
 
     internal static unsafe void pfy(CM.Piket** _Obj, CM.Piket** source) => *(long*) _Obj = *(long*) source;
 
-    internal static unsafe CM.Piket** pfz(std.ie* _Al, ulong* _Count) => Module1.pkr(_Al, (ulong) *(long*) _Count);
+    internal static unsafe CM.Piket** pfz(std.ie* _Al, ulong* _Count) => Module1.Allocate(_Al, (ulong) *(long*) _Count);
 
     internal static unsafe CM.Piket** pga(CM.Piket** _Ptr) => _Ptr;
 

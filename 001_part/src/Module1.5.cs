@@ -63,7 +63,7 @@ internal partial class Module1
 	{
 		return _Arg;
 	}
-	internal static unsafe std.vz* phm(std.vz** _Val, void** _New_val)
+	internal static unsafe std.vz* Exchange(std.vz** _Val, void** _New_val)
 	{
 		// Writes the new pointer, read through void** and cast, into *_Val and returns the value
 		// it replaced.
@@ -71,7 +71,7 @@ internal partial class Module1
 		*_Val = (std.vz*)*_New_val;
 		return _Old_val;
 	}
-	internal static unsafe std.ja* phn(std.ja** _Val, void** _New_val)
+	internal static unsafe std.ja* Exchange(std.ja** _Val, void** _New_val)
 	{
 		var _Old_val = *_Val;
 		*_Val = (std.ja*)*_New_val;
@@ -84,25 +84,25 @@ internal partial class Module1
 	{
 		return _Val;
 	}
-	internal static unsafe void phq(std.aeu* __unnamed000, CM.PiketWall** _Ptr)
+	internal static unsafe void Destroy(std.aeu* __unnamed000, CM.PiketWall** _Ptr)
 	{
 	}
-	internal static unsafe std.vi* phr(std.vi** _Val, void** _New_val)
+	internal static unsafe std.vi* Exchange(std.vi** _Val, void** _New_val)
 	{
 		var _Old_val = *_Val;
 		*_Val = (std.vi*)*_New_val;
 		return _Old_val;
 	}
-	internal static unsafe std.xl* phs(std.xl** _Val, void** _New_val)
+	internal static unsafe std.xl* Exchange(std.xl** _Val, void** _New_val)
 	{
 		var _Old_val = *_Val;
 		*_Val = (std.xl*)*_New_val;
 		return _Old_val;
 	}
-	internal static unsafe void pht(std.wv* __unnamed000, CM.Piket** _Ptr)
+	internal static unsafe void Destroy(std.wv* __unnamed000, CM.Piket** _Ptr)
 	{
 	}
-	internal static unsafe std.zz* phu(std.zz** _Val, void** _New_val)
+	internal static unsafe std.zz* Exchange(std.zz** _Val, void** _New_val)
 	{
 		var _Old_val = *_Val;
 		*_Val = (std.zz*)*_New_val;
@@ -120,7 +120,7 @@ internal partial class Module1
 	{
 		return _Val;
 	}
-	internal static ulong phz(ulong _Count)
+	internal static ulong GetSizeOfN4(ulong _Count)
 	{
 		// This is the largest count whose 4-byte size still fits in a ulong: 4611686018427387903 *
 		// 4 = 18446744073709551612. Anything above it goes to lfd before the multiply.
@@ -137,11 +137,11 @@ internal partial class Module1
 	{
 		return _Val;
 	}
-	internal static unsafe void pic(std.xl** _Obj, std.xl** _Src)
+	internal static unsafe void Construct(std.xl** _Obj, std.xl** _Src)
 	{
 		*_Obj = *_Src;
     }
-	internal static unsafe void pij(CM.WallProj* _First, CM.WallProj* _Last, std.ms* _Al)
+	internal static unsafe void DestroyRange(CM.WallProj* _First, CM.WallProj* _Last, std.ms* _Al)
     {
 	}
 	internal static unsafe void piq(std.aga* _This)
@@ -204,7 +204,7 @@ internal partial class Module1
 	/// rounded down, so the multiply below cannot wrap. Larger counts go to lfd first. For example,
 	/// 10 elements ask for 560 bytes.
 	/// </summary>
-	internal static unsafe CM.OutputLine* pkf(std.mq* _This, ulong _Count)
+	internal static unsafe CM.OutputLine* Allocate(std.mq* _This, ulong _Count)
 	{
 		if (_Count > 329406144173384850UL)
 			lfd();
@@ -215,10 +215,10 @@ internal partial class Module1
 		return ((CM.OutputLine*)(((_Block_size == 0U) ? null : (_Block_size >= 4096U ? lxy(_Block_size) : @new(_Block_size)))));
 	}
 	/// <summary>
-	/// Same pattern as pkf for 120-byte elements. 153722867280912930 * 120 = 18446744073709551600,
+	/// Same pattern as the CM.OutputLine Allocate for 120-byte elements. 153722867280912930 * 120 = 18446744073709551600,
 	/// which is still within ulong.
 	/// </summary>
-	internal static unsafe CM.OutputPoly* pkg(std.mr* _This, ulong _Count)
+	internal static unsafe CM.OutputPoly* Allocate(std.mr* _This, ulong _Count)
 	{
 		if (_Count > 153722867280912930UL)
 			lfd();
@@ -227,9 +227,9 @@ internal partial class Module1
 		return ((CM.OutputPoly*)(((_Block_size == 0U) ? null : (_Block_size >= 4096U ? lxy(_Block_size) : @new(_Block_size)))));
 	}
 	/// <summary>
-	/// Same pattern as pkf for 20-byte elements. The limit times 20 is 18446744073709551600.
+	/// Same pattern as the CM.OutputLine Allocate for 20-byte elements. The limit times 20 is 18446744073709551600.
 	/// </summary>
-	internal static unsafe std.tn* pkh(std.xp* _This, ulong _Count)
+	internal static unsafe std.tn* Allocate(std.xp* _This, ulong _Count)
 	{
 		if (_Count > 922337203685477580UL)
 			lfd();
@@ -250,9 +250,9 @@ internal partial class Module1
 		return _Val;
 	}
 	/// <summary>
-	/// Same pattern as pkf for 12-byte elements. The limit times 12 is 18446744073709551612.
+	/// Same pattern as the CM.OutputLine Allocate for 12-byte elements. The limit times 12 is 18446744073709551612.
 	/// </summary>
-	internal static unsafe Ogre.Vector3* pkk(std.yc* _This, ulong _Count)
+	internal static unsafe Ogre.Vector3* Allocate(std.yc* _This, ulong _Count)
 	{
 		if (_Count > 1537228672809129301UL)
 			lfd();
@@ -261,10 +261,10 @@ internal partial class Module1
 		return ((Ogre.Vector3*)(((_Block_size == 0U) ? null : (_Block_size >= 4096U ? lxy(_Block_size) : @new(_Block_size)))));
 	}
 	/// <summary>
-	/// Same pattern as pkf for 80-byte elements. This 80-byte stride is the one umi uses to index
+	/// Same pattern as the CM.OutputLine Allocate for 80-byte elements. This 80-byte stride is the one umi uses to index
 	/// WallTriangle arrays.
 	/// </summary>
-	internal static unsafe CM.WallTriangle* pkl(std.wq* _This, ulong _Count)
+	internal static unsafe CM.WallTriangle* Allocate(std.wq* _This, ulong _Count)
 	{
 		if (_Count > 230584300921369395UL)
 			lfd();
@@ -273,9 +273,9 @@ internal partial class Module1
 		return ((CM.WallTriangle*)(((_Block_size == 0U) ? null : (_Block_size >= 4096U ? lxy(_Block_size) : @new(_Block_size)))));
 	}
 	/// <summary>
-	/// Same pattern as pkf for 28-byte elements. The limit times 28 is 18446744073709551600.
+	/// Same pattern as the CM.OutputLine Allocate for 28-byte elements. The limit times 28 is 18446744073709551600.
 	/// </summary>
-	internal static unsafe CM.EdgeInfo* pkm(std.wt* _This, ulong _Count)
+	internal static unsafe CM.EdgeInfo* Allocate(std.wt* _This, ulong _Count)
 	{
 		if (_Count > 658812288346769700UL)
 			lfd();
@@ -284,9 +284,9 @@ internal partial class Module1
 		return ((CM.EdgeInfo*)(((_Block_size == 0U) ? null : (_Block_size >= 4096U ? lxy(_Block_size) : @new(_Block_size)))));
 	}
 	/// <summary>
-	/// Same pattern as pkf for 100-byte elements. The limit times 100 is 18446744073709551600.
+	/// Same pattern as the CM.OutputLine Allocate for 100-byte elements. The limit times 100 is 18446744073709551600.
 	/// </summary>
-	internal static unsafe CM.VerticeTriangle* pkn(std.xh* _This, ulong _Count)
+	internal static unsafe CM.VerticeTriangle* Allocate(std.xh* _This, ulong _Count)
 	{
 		if (_Count > 184467440737095516UL)
 			lfd();
@@ -295,9 +295,9 @@ internal partial class Module1
 		return ((CM.VerticeTriangle*)(((_Block_size == 0U) ? null : (_Block_size >= 4096U ? lxy(_Block_size) : @new(_Block_size)))));
 	}
 	/// <summary>
-	/// Same pattern as pkf for 16-byte elements. The limit times 16 is 18446744073709551600.
+	/// Same pattern as the CM.OutputLine Allocate for 16-byte elements. The limit times 16 is 18446744073709551600.
 	/// </summary>
-	internal static unsafe CM.PiketWall* pko(std.ia* _This, ulong _Count)
+	internal static unsafe CM.PiketWall* Allocate(std.ia* _This, ulong _Count)
 	{
 		if (_Count > 1152921504606846975UL)
 			lfd();
@@ -306,9 +306,9 @@ internal partial class Module1
 		return ((CM.PiketWall*)(((_Block_size == 0U) ? null : (_Block_size >= 4096U ? lxy(_Block_size) : @new(_Block_size)))));
 	}
 	/// <summary>
-	/// Same pattern as pkf for 96-byte elements. The limit times 96 is 18446744073709551552.
+	/// Same pattern as the CM.OutputLine Allocate for 96-byte elements. The limit times 96 is 18446744073709551552.
 	/// </summary>
-	internal static unsafe CM.PiketInfo* pkp(std.ib* _This, ulong _Count)
+	internal static unsafe CM.PiketInfo* Allocate(std.ib* _This, ulong _Count)
 	{
 		if (_Count > 192153584101141162UL)
 			lfd();
@@ -317,9 +317,9 @@ internal partial class Module1
 		return ((CM.PiketInfo*)(((_Block_size == 0U) ? null : (_Block_size >= 4096U ? lxy(_Block_size) : @new(_Block_size)))));
 	}
 	/// <summary>
-	/// Same pattern as pkf for 12-byte elements, with the same limit as pkk.
+	/// Same pattern as the CM.OutputLine Allocate for 12-byte elements, with the same limit as the Ogre.Vector3 one.
 	/// </summary>
-	internal static unsafe CM.Wall* pkq(std.ic* _This, ulong _Count)
+	internal static unsafe CM.Wall* Allocate(std.ic* _This, ulong _Count)
 	{
 		if (_Count > 1537228672809129301UL)
 			lfd();
@@ -328,9 +328,9 @@ internal partial class Module1
 		return ((CM.Wall*)(((_Block_size == 0U) ? null : (_Block_size >= 4096U ? lxy(_Block_size) : @new(_Block_size)))));
 	}
 	/// <summary>
-	/// Same pattern as pkf for 8-byte pointer slots. The limit times 8 is 18446744073709551608.
+	/// Same pattern as the CM.OutputLine Allocate for 8-byte pointer slots. The limit times 8 is 18446744073709551608.
 	/// </summary>
-	internal static unsafe CM.Piket** pkr(std.ie* _This, ulong _Count)
+	internal static unsafe CM.Piket** Allocate(std.ie* _This, ulong _Count)
 	{
 		if (_Count > 2305843009213693951UL)
 			lfd();
@@ -347,9 +347,9 @@ internal partial class Module1
 		return ((std.wn*)_This);
 	}
 	/// <summary>
-	/// Same pattern as pkf for 40-byte elements. pps and psw free single elements of this size.
+	/// Same pattern as the CM.OutputLine Allocate for 40-byte elements. pps and psw free single elements of this size.
 	/// </summary>
-	internal static unsafe std.vi* plb(std.aeu* _This, ulong _Count)
+	internal static unsafe std.vi* Allocate(std.aeu* _This, ulong _Count)
 	{
 		if (_Count > 461168601842738790UL)
 			lfd();
@@ -361,7 +361,7 @@ internal partial class Module1
 	{
 		return _Arg;
 	}
-	internal static unsafe void pld(std.wv* __unnamed000, CM.Piket** _Ptr, CM.Piket** _Src)
+	internal static unsafe void Construct(std.wv* __unnamed000, CM.Piket** _Ptr, CM.Piket** _Src)
 	{
 		*((CM.Piket**)_Ptr) = *((CM.Piket**)_Src);
     }
@@ -393,22 +393,19 @@ internal partial class Module1
 	{
 		return _Arg;
 	}
-	internal static unsafe float plr(float* val)
+	internal static unsafe float Sqrt(float* val)
 	{
-		var _Root = default(float);
-
-		_Root = sqrtf((*val));
-		return (_Root);
+		return sqrtf(*val);
 	}
 	internal static unsafe std.vi** pls(std.vi** _Arg)
 	{
 		return _Arg;
 	}
-	internal static unsafe void plt(std.aeu* __unnamed000, CM.PiketWall** _Ptr, CM.PiketWall** _Src)
+	internal static unsafe void Construct(std.aeu* __unnamed000, CM.PiketWall** _Ptr, CM.PiketWall** _Src)
 	{
 		*((CM.PiketWall**)_Ptr) = *((CM.PiketWall**)_Src);
     }
-	internal static unsafe void plu(std.vi** _Obj, std.vi** _Src)
+	internal static unsafe void Construct(std.vi** _Obj, std.vi** _Src)
 	{
 		*_Obj = *_Src;
     }
@@ -432,7 +429,7 @@ internal partial class Module1
 	{
 		return _Arg;
 	}
-	internal static unsafe void pmd(std.wz* __unnamed000, CM.OutputType* _Ptr, CM.OutputType* _Src)
+	internal static unsafe void Construct(std.wz* __unnamed000, CM.OutputType* _Ptr, CM.OutputType* _Src)
 	{
 		*((CM.OutputType*)_Ptr) = *((CM.OutputType*)_Src);
     }
@@ -463,7 +460,7 @@ internal partial class Module1
 	internal static unsafe std.adf* pmk(std.adf* _This, std._Exact_args_t __unnamed000, int* _This_arg)
 	{
 		(*((int**)_This)) = _This_arg;
-		return ((std.adf*)_This);
+		return _This;
 	}
 	internal static unsafe std.vg** pmm(std.vg** _Arg)
 	{
@@ -501,7 +498,7 @@ internal partial class Module1
 	{
 		return *_Val;
 	}
-	internal static unsafe void pnc(std.uy* __unnamed000, int* _Ptr, int* _Src)
+	internal static unsafe void Construct(std.uy* __unnamed000, int* _Ptr, int* _Src)
 	{
 		*((int*)_Ptr) = *((int*)_Src);
     }
@@ -516,12 +513,12 @@ internal partial class Module1
 	internal static unsafe std.adh* pni(std.adh* _This, std._Exact_args_t __unnamed000, CM.PiketWall** _This_arg)
 	{
 		(*((CM.PiketWall***)_This)) = _This_arg;
-		return ((std.adh*)_This);
+		return _This;
 	}
 	internal static unsafe std.adj* pnk(std.adj* _This, std._Exact_args_t __unnamed000, CM.Piket** _This_arg)
 	{
 		(*((CM.Piket***)_This)) = _This_arg;
-		return ((std.adj*)_This);
+		return _This;
 	}
 	internal static unsafe std.vk** pnn(std.vk** _Arg)
 	{
@@ -590,12 +587,12 @@ internal partial class Module1
 	internal static unsafe std.adl* poo(std.adl* _This, std._Exact_args_t __unnamed000, CM.OutputType* _This_arg)
 	{
 		(*((CM.OutputType**)_This)) = _This_arg;
-		return ((std.adl*)_This);
+		return _This;
 	}
 	internal static unsafe std.adn* poq(std.adn* _This, std._Exact_args_t __unnamed000, CM.Vertice* _This_arg)
 	{
 		(*((CM.Vertice**)_This)) = _This_arg;
-		return ((std.adn*)_This);
+		return _This;
 	}
 	internal static unsafe std.xe** pot(std.xe** _Arg)
 	{
@@ -612,7 +609,7 @@ internal partial class Module1
 	internal static unsafe std.adp* poz(std.adp* _This, std._Exact_args_t __unnamed000, std.nj* _This_arg)
 	{
 		(*((std.nj**)_This)) = _This_arg;
-		return ((std.adp*)_This);
+		return _This;
 	}
 	internal static unsafe std.vr** ppb(std.vr** _Arg)
 	{
@@ -652,7 +649,7 @@ internal partial class Module1
 	}
 	internal static unsafe void pps(std.aeu* _Al, std.vi* _Ptr)
 	{
-		// Releases exactly one 40-byte element, the per-element size plb allocates. With sized
+		// Releases exactly one 40-byte element, the per-element size the std.vi Allocate allocates. With sized
 		// delete the size passed has to match the allocation.
 		delete(_Ptr, 40U);
 	}
@@ -673,10 +670,10 @@ internal partial class Module1
 		return _Val;
 	}
 	/// <summary>
-	/// Returns the byte size for _Count 120-byte elements. It uses the same limit as pkg, so for
-	/// any count it agrees with the block pkg would allocate.
+	/// Returns the byte size for _Count 120-byte elements. It uses the same limit as the CM.OutputPoly Allocate, so for
+	/// any count it agrees with the block that one would allocate.
 	/// </summary>
-	internal static ulong pqc(ulong _Count)
+	internal static ulong GetSizeOfN120(ulong _Count)
 	{
 		if (_Count > 153722867280912930UL)
 			lfd();
@@ -684,9 +681,9 @@ internal partial class Module1
 		return _Count * 120U;
 	}
 	/// <summary>
-	/// Returns the byte size for 20-byte elements, with the same limit as pkh.
+	/// Returns the byte size for 20-byte elements, with the same limit as the std.tn Allocate.
 	/// </summary>
-	internal static ulong pqd(ulong _Count)
+	internal static ulong GetSizeOfN20(ulong _Count)
 	{
 		if (_Count > 922337203685477580UL)
 			lfd();
@@ -698,9 +695,9 @@ internal partial class Module1
 		return _Val;
 	}
 	/// <summary>
-	/// Returns the byte size for 12-byte elements, with the same limit as pkk and pkq.
+	/// Returns the byte size for 12-byte elements, with the same limit as the Ogre.Vector3 and CM.Wall Allocate.
 	/// </summary>
-	internal static ulong pqf(ulong _Count)
+	internal static ulong GetSizeOfN12(ulong _Count)
 	{
 		if (_Count > 1537228672809129301UL)
 			lfd();
@@ -708,9 +705,9 @@ internal partial class Module1
 		return _Count * 12U;
 	}
 	/// <summary>
-	/// Returns the byte size for 80-byte elements, with the same limit as pkl.
+	/// Returns the byte size for 80-byte elements, with the same limit as the CM.WallTriangle Allocate.
 	/// </summary>
-	internal static ulong pqg(ulong _Count)
+	internal static ulong GetSizeOfN80(ulong _Count)
 	{
 		if (_Count > 230584300921369395UL)
 			lfd();
@@ -718,9 +715,9 @@ internal partial class Module1
 		return _Count * 80U;
 	}
 	/// <summary>
-	/// Returns the byte size for 28-byte elements, with the same limit as pkm.
+	/// Returns the byte size for 28-byte elements, with the same limit as the CM.EdgeInfo Allocate.
 	/// </summary>
-	internal static ulong pqh(ulong _Count)
+	internal static ulong GetSizeOfN28(ulong _Count)
 	{
 		if (_Count > 658812288346769700UL)
 			lfd();
@@ -728,9 +725,9 @@ internal partial class Module1
 		return _Count * 28U;
 	}
 	/// <summary>
-	/// Returns the byte size for 100-byte elements, with the same limit as pkn.
+	/// Returns the byte size for 100-byte elements, with the same limit as the CM.VerticeTriangle Allocate.
 	/// </summary>
-	internal static ulong pqi(ulong _Count)
+	internal static ulong GetSizeOfN100(ulong _Count)
 	{
 		if (_Count > 184467440737095516UL)
 			lfd();
@@ -738,9 +735,9 @@ internal partial class Module1
 		return _Count * 100U;
 	}
 	/// <summary>
-	/// Returns the byte size for 16-byte elements, with the same limit as pko.
+	/// Returns the byte size for 16-byte elements, with the same limit as the CM.PiketWall Allocate.
 	/// </summary>
-	internal static ulong pqj(ulong _Count)
+	internal static ulong GetSizeOfN16(ulong _Count)
 	{
 		if (_Count > 1152921504606846975UL)
 			lfd();
@@ -748,9 +745,9 @@ internal partial class Module1
 		return _Count * 16U;
 	}
 	/// <summary>
-	/// Returns the byte size for 96-byte elements, with the same limit as pkp.
+	/// Returns the byte size for 96-byte elements, with the same limit as the CM.PiketInfo Allocate.
 	/// </summary>
-	internal static ulong pqk(ulong _Count)
+	internal static ulong GetSizeOfN96(ulong _Count)
 	{
 		if (_Count > 192153584101141162UL)
 			lfd();
@@ -780,7 +777,7 @@ internal partial class Module1
 	internal static unsafe std.agn* pqy(std.agn* _This, int* _Arg)
 	{
 		(*((int**)_This)) = _Arg;
-		return ((std.agn*)_This);
+		return _This;
 	}
 	internal static unsafe int* pra(std.adf* _Tuple)
 	{
@@ -809,7 +806,7 @@ internal partial class Module1
 	internal static unsafe std.ago* prl(std.ago* _This, CM.PiketWall** _Arg)
 	{
 		(*((CM.PiketWall***)_This)) = _Arg;
-		return ((std.ago*)_This);
+		return _This;
 	}
 	internal static unsafe CM.PiketWall** prn(std.adh* _Tuple)
 	{
@@ -818,7 +815,7 @@ internal partial class Module1
 	internal static unsafe std.agp* pro(std.agp* _This, CM.Piket** _Arg)
 	{
 		(*((CM.Piket***)_This)) = _Arg;
-		return ((std.agp*)_This);
+		return _This;
 	}
 	internal static unsafe CM.Piket** prq(std.adj* _Tuple)
 	{
@@ -847,7 +844,7 @@ internal partial class Module1
 	internal static unsafe std.agq* psb(std.agq* _This, CM.OutputType* _Arg)
 	{
 		(*((CM.OutputType**)_This)) = _Arg;
-		return ((std.agq*)_This);
+		return _This;
 	}
 	internal static unsafe CM.OutputType* psd(std.adl* _Tuple)
 	{
@@ -856,7 +853,7 @@ internal partial class Module1
 	internal static unsafe std.agr* pse(std.agr* _This, CM.Vertice* _Arg)
 	{
 		(*((CM.Vertice**)_This)) = _Arg;
-		return ((std.agr*)_This);
+		return _This;
 	}
 	internal static unsafe CM.Vertice* psg(std.adn* _Tuple)
 	{
@@ -869,7 +866,7 @@ internal partial class Module1
 	internal static unsafe std.ags* psj(std.ags* _This, std.nj* _Arg)
 	{
 		(*((std.nj**)_This)) = _Arg;
-		return ((std.ags*)_This);
+		return _This;
 	}
 	internal static unsafe std.nj* psl(std.adp* _Tuple)
 	{
@@ -899,16 +896,16 @@ internal partial class Module1
 	{
 		*((CM.Piket**)_Ptr) = *((CM.Piket**)_Src);
     }
-	internal static unsafe std.vi* psv(std.vi** _Val, std.vi** _New_val)
+	internal static unsafe std.vi* Exchange(std.vi** _Val, std.vi** _New_val)
 	{
-		// Same exchange as phm, except the new value is read as a typed pointer with no cast.
+		// Same exchange as the std.vz Exchange above, except the new value is read as a typed pointer with no cast.
 		var _Old_val = *_Val;
 		*_Val = *_New_val;
 		return _Old_val;
 	}
 	internal static unsafe void psw(std.aeu* _Al, std.vi* _Ptr)
 	{
-		// Same as pps: releases one 40-byte element allocated through plb.
+		// Same as pps: releases one 40-byte element allocated through the std.vi Allocate.
 		delete(_Ptr, 40U);
 	}
 	internal static unsafe void ptc(std.ua* _This)
@@ -949,7 +946,7 @@ internal partial class Module1
     }
 	internal static unsafe std.aeu* ptq(std.aeu* _This)
 	{
-		return (((std.aeu*)_This));
+		return _This;
 	}
 	internal static unsafe std.vi** pts(std.vi** _Arg)
 	{
@@ -959,7 +956,7 @@ internal partial class Module1
 	{
 		return _Where;
 	}
-	internal static unsafe CM.Debug* ptt()
+	internal static unsafe CM.Debug* GetDebugInstance()
 	{
 		// On the first call gae is filled with a 1-byte block from @new, and every later call
 		// returns that same pointer. No constructor is run on the block here.
@@ -975,26 +972,26 @@ internal partial class Module1
 	{
 		return _Where;
 	}
-	internal static float fabsf(float _X){ return (float)Math.Abs(_X); }
-	internal static float abs(float _Xx){ return (float)Math.Abs(_Xx); }
-	internal static unsafe Ogre.Radian* ptu(Ogre.Radian* _This, Ogre.Radian* r)
+	internal static float fabsf(float _X){ return Math.Abs(_X); }
+	internal static float abs(float _Xx){ return Math.Abs(_Xx); }
+	internal static unsafe Ogre.Radian* Assign(Ogre.Radian* _This, Ogre.Radian* r)
 	{
 		(*((float*)_This)) = (*((float*)r));
 		return _This;
 	}
 	[return: MarshalAs(UnmanagedType.U1)]
-	internal static unsafe bool ptv(Ogre.Radian* _This, Ogre.Radian* r)
+	internal static unsafe bool LessThan(Ogre.Radian* _This, Ogre.Radian* r)
 	{
 		// Compares the raw float values, so the result is false whenever either angle is NaN.
 		return (*((float*)_This)) < (*((float*)r));
 	}
 	[return: MarshalAs(UnmanagedType.U1)]
-	internal static unsafe bool ptw(Ogre.Radian* _This, Ogre.Radian* r)
+	internal static unsafe bool LessOrEqual(Ogre.Radian* _This, Ogre.Radian* r)
 	{
 		// Compares the raw float values, so the result is false whenever either angle is NaN.
 		return (*((float*)_This)) <= (*((float*)r));
 	}
-	internal static float pui(float val)
+	internal static float CosineEase(float val)
 	{
 		// Clamps val to [0, 1] and maps it onto half a cosine wave, so the curve is flat at both
 		// ends. Worked values: 0 gives 0, 0.25 gives about 0.146, 0.5 gives 0.5, and 1 gives 1.
@@ -1014,7 +1011,7 @@ internal partial class Module1
 	}
 	internal static unsafe CM.WallTriangle* umi(std.sy* _This, ulong _Pos)
 	{
-		// Indexes with the 80-byte WallTriangle stride used by pkl. _Pos must be below the element
+		// Indexes with the 80-byte WallTriangle stride used by its Allocate. _Pos must be below the element
 		// count.
 		return ((CM.WallTriangle*)((long)(_Pos * 80) + (*((long*)_This))));
 	}
@@ -1022,7 +1019,7 @@ internal partial class Module1
 	{
 		pwo(_This, _Val);
 	}
-	internal static unsafe wykobi.uh* upo(wykobi.sp* _This, ulong* index)
+	internal static unsafe wykobi.uh* ElementAt(wykobi.sp* _This, ulong* index)
 	{
 		// Reads the index through a pointer and scales it by 8 bytes. For example, index 3 lands
 		// 24 bytes past the base.
@@ -1033,12 +1030,12 @@ internal partial class Module1
 		(*((long*)_Result)) = (*((long*)_This));
 		return _Result;
 	}
-	internal static unsafe std.agu* pvm(std.mp* _This, std.agu* _Result)
+	internal static unsafe std.agu* Begin(std.mp* _This, std.agu* _Result)
 	{
 		(*((long*)_Result)) = (*((long*)_This));
 		return _Result;
 	}
-	internal static unsafe std.agu* pvo(std.mp* _This, std.agu* _Result, std.agv _Where, CM.WallProj* _Val)
+	internal static unsafe std.agu* Insert(std.mp* _This, std.agu* _Result, std.agv _Where, CM.WallProj* _Val)
 	{
 		pwy(_This, _Result, _Where, _Val);
 		return _Result;
@@ -1051,42 +1048,42 @@ internal partial class Module1
 	{
 		pxb(_This, _Val);
 	}
-	internal static unsafe std.agu* pvr(std.agu* _This, CM.WallProj* _Parg, std._Container_base0* _Pvector)
+	internal static unsafe std.agu* ConstructIterator(std.agu* _This, CM.WallProj* _Parg, std._Container_base0* _Pvector)
 	{
 		(*((CM.WallProj**)_This)) = _Parg;
 		return _This;
 	}
-	internal static unsafe wykobi.uh* upq(std.uk* _This, ulong _Pos)
+	internal static unsafe wykobi.uh* ElementAt(std.uk* _This, ulong _Pos)
 	{
-		// Uses an 8-byte stride, the same as upo, but takes the position by value.
+		// Uses an 8-byte stride, the same as ElementAt, but takes the position by value.
 		return ((wykobi.uh*)((long)(_Pos * 8) + (*((long*)_This))));
 	}
-	internal static unsafe std.agu* pvs(std.agu* _This, long _Off)
+	internal static unsafe std.agu* AddAssign(std.agu* _This, long _Off)
 	{
 		(*((long*)_This)) = (*((long*)_This)) + (_Off * 16);
 		return _This;
 	}
-	internal static unsafe std.agv* pvt(std.agv* _This, CM.WallProj* _Parg, std._Container_base0* _Pvector)
+	internal static unsafe std.agv* ConstructIterator(std.agv* _This, CM.WallProj* _Parg, std._Container_base0* _Pvector)
 	{
 		(*((CM.WallProj**)_This)) = _Parg;
 		return _This;
 	}
-	internal static unsafe void pvv(std.mp* _This, CM.WallProj* _First, CM.WallProj* _Last)
+	internal static unsafe void Destroy(std.mp* _This, CM.WallProj* _First, CM.WallProj* _Last)
 	{
 	}
 	internal static unsafe std.wc* pvx(std.tk* _This, std.wc* _Result)
 	{
 		return _Result;
 	}
-	internal static unsafe std.agv* pvy(std.agv* _This, long _Off)
+	internal static unsafe std.agv* AddAssign(std.agv* _This, long _Off)
 	{
 		(*((long*)_This)) = (*((long*)_This)) + (_Off * 16);
 		return _This;
 	}
-	internal static unsafe void pvz(std.agv* _This, long _Off)
+	internal static unsafe void VerifyOffset(std.agv* _This, long _Off)
 	{
 	}
-	internal static unsafe void pwa(int* _Left, int* _Right)
+	internal static unsafe void Swap(int* _Left, int* _Right)
 	{
 		var _Tmp = (*((int*)_Left));
 		(*((int*)_Left)) = (*((int*)_Right));
@@ -1116,7 +1113,7 @@ internal partial class Module1
 	{
 		return _Arg;
 	}
-	internal static unsafe std.un* pwq(std.un** _Val, void** _New_val)
+	internal static unsafe std.un* Exchange(std.un** _Val, void** _New_val)
 	{
 		var _Old_val = *_Val;
 		*_Val = (std.un*)*_New_val;

@@ -27,7 +27,7 @@ internal unsafe partial class Module1
     /// Exchange: writes the new pointer and hands back the old one, so the caller now owns the old
     /// value.
     /// </summary>
-    internal static CM.WallProj* pxd(CM.WallProj** _Val, void** _New_val)
+    internal static CM.WallProj* Exchange(CM.WallProj** _Val, void** _New_val)
     {
         CM.WallProj* num = *_Val;
         *_Val = (CM.WallProj*)*_New_val;
@@ -87,7 +87,7 @@ internal unsafe partial class Module1
         return a;
     }
 
-    internal static float pxs(float* value)
+    internal static float Abs(float* value)
     {
         float num = *value;
         return (float)Math.Abs(num);
@@ -177,14 +177,14 @@ internal unsafe partial class Module1
     }
 
     /// <summary>
-    /// This must equal the limit checked in qai and qaj, or a size accepted here could fail there.
+    /// This must equal the limit checked in the std.un and CM.WallProj Allocate, or a size accepted here could fail there.
     /// </summary>
-    internal static ulong pzb(std.um* a)
+    internal static ulong MaxSize(std.um* a)
     {
         return 1152921504606846975UL;
     }
 
-    internal static ulong pzf(std.mp* a)
+    internal static ulong MaxSize(std.mp* a)
     {
         return 1152921504606846975UL;
     }
@@ -194,7 +194,7 @@ internal unsafe partial class Module1
         return (std.yf*)a;
     }
 
-    internal static ulong pzh(std.yf* _0)
+    internal static ulong MaxSize(std.yf* _0)
     {
         return 1152921504606846975UL;
     }
@@ -204,7 +204,7 @@ internal unsafe partial class Module1
         return (std.ms*)a;
     }
 
-    internal static ulong pzj(std.ms* _0)
+    internal static ulong MaxSize(std.ms* _0)
     {
         return 1152921504606846975UL;
     }
@@ -224,9 +224,9 @@ internal unsafe partial class Module1
         return _Arg;
     }
 
-    internal static std.un* pzs(std.yf* _Al, ulong* _Count)
+    internal static std.un* Allocate(std.yf* _Al, ulong* _Count)
     {
-        return qai(_Al, *_Count);
+        return Allocate(_Al, *_Count);
     }
 
     internal static std.un* pzt(std.un* _Ptr)
@@ -239,9 +239,9 @@ internal unsafe partial class Module1
         return (std.un*)(*(long*)_It);
     }
 
-    internal static CM.WallProj* pzy(std.ms* _Al, ulong* _Count)
+    internal static CM.WallProj* Allocate(std.ms* _Al, ulong* _Count)
     {
-        return qaj(_Al, *_Count);
+        return Allocate(_Al, *_Count);
     }
 
     internal static CM.WallProj* qaa(CM.WallProj** _It)
@@ -262,7 +262,7 @@ internal unsafe partial class Module1
     /// so that a count that passes cannot wrap the byte size: 1152921504606846975 is the largest
     /// count whose size times 16 fits in 64 bits.
     /// </summary>
-    internal static std.un* qai(std.yf* a, ulong _Count)
+    internal static std.un* Allocate(std.yf* a, ulong _Count)
     {
         if (_Count > 1152921504606846975UL)
         {
@@ -291,10 +291,10 @@ internal unsafe partial class Module1
     }
 
     /// <summary>
-    /// Same scheme as qai, for WallProj at 16 bytes each. Memory from here must be released by the
+    /// Same scheme as the std.un Allocate, for WallProj at 16 bytes each. Memory from here must be released by the
     /// routine that matches its size band.
     /// </summary>
-    internal static CM.WallProj* qaj(std.ms* a, ulong _Count)
+    internal static CM.WallProj* Allocate(std.ms* a, ulong _Count)
     {
         if (_Count > 1152921504606846975UL)
         {
@@ -380,7 +380,7 @@ internal unsafe partial class Module1
     /// <summary>
     /// Writes a / f into b and returns b. A zero f follows float rules and gives infinity or NaN.
     /// </summary>
-    internal static Ogre.Radian* qbi(Ogre.Radian* a, Ogre.Radian* b, float f)
+    internal static Ogre.Radian* Divide(Ogre.Radian* a, Ogre.Radian* b, float f)
     {
         *(float*)b = *(float*)a / f;
         return b;
@@ -390,7 +390,7 @@ internal unsafe partial class Module1
     /// useTables chooses rte over sinf. The table path may give a different value for the same
     /// angle.
     /// </summary>
-    internal static float qbj(Ogre.Radian* fValue, [MarshalAs(UnmanagedType.U1)] bool useTables)
+    internal static float Sin(Ogre.Radian* fValue, [MarshalAs(UnmanagedType.U1)] bool useTables)
     {
         float result;
         if (!useTables)
@@ -441,26 +441,26 @@ internal unsafe partial class Module1
     /// True unless qco reports the PIKET_DELETE mark on the station.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static bool qcm(CM.Piket* a)
+    internal static bool IsNotDeleted(CM.Piket* a)
     {
-        return (byte)(!qco(a, CM.PiketMark.PIKET_DELETE) ? 1 : 0) != 0;
+        return !qco(a, CM.PiketMark.PIKET_DELETE);
     }
 
-    internal static CM.PiketCache.Walls2dCache* qdl(std.ahi* a)
+    internal static CM.PiketCache.Walls2dCache* Dereference(std.ahi* a)
     {
         return (CM.PiketCache.Walls2dCache*)(*(long*)a);
     }
 
     /// <summary>
-    /// Iterators are equal exactly when their stored addresses are equal.
+    /// True when the stored addresses of the iterators differ.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static bool qdm(std.ahj* a, std.ahj* _Right)
+    internal static bool NotEquals(std.ahj* a, std.ahj* _Right)
     {
-        return (byte)((*(long*)a != *(long*)_Right) ? 1 : 0) != 0;
+        return *(long*)a != *(long*)_Right;
     }
 
-    internal static CM.PiketCache.Walls2dCache* qdo(std.ahj* a)
+    internal static CM.PiketCache.Walls2dCache* Dereference(std.ahj* a)
     {
         return (CM.PiketCache.Walls2dCache*)(*(long*)a);
     }
@@ -470,7 +470,7 @@ internal unsafe partial class Module1
         return (std.fb*)(*(long*)a);
     }
 
-    internal static std.ahd* qds(std.ahh* a, std.ahd* b)
+    internal static std.ahd* Begin(std.ahh* a, std.ahd* b)
     {
         *(long*)b = *(long*)a;
         return b;
@@ -509,7 +509,7 @@ internal unsafe partial class Module1
     /// PiketInfo entries are 96 bytes apart, so _Pos 2 is at byte offset 192. No bounds check is
     /// made.
     /// </summary>
-    internal static CM.PiketInfo* qdz(std.gc* a, ulong _Pos)
+    internal static CM.PiketInfo* ElementAt(std.gc* a, ulong _Pos)
     {
         return (CM.PiketInfo*)((long)(_Pos * 96) + *(long*)a);
     }
@@ -537,7 +537,7 @@ internal unsafe partial class Module1
     /// <summary>
     /// LineBesier3 entries are 48 bytes apart, so _Pos 4 is at byte offset 192.
     /// </summary>
-    internal static CM.LineBesier3* qeh(std.fq* a, ulong _Pos)
+    internal static CM.LineBesier3* ElementAt(std.fq* a, ulong _Pos)
     {
         return (CM.LineBesier3*)((long)(_Pos * 48) + *(long*)a);
     }
@@ -552,13 +552,13 @@ internal unsafe partial class Module1
         ljk(a);
     }
 
-    internal static std.ahj* qem(std.gf* a, std.ahj* b)
+    internal static std.ahj* Begin(std.gf* a, std.ahj* b)
     {
         *(long*)b = *(long*)a;
         return b;
     }
 
-    internal static std.ahi* qem(std.gf* a, std.ahi* b)
+    internal static std.ahi* Begin(std.gf* a, std.ahi* b)
     {
         *(long*)b = *(long*)a;
         return b;
@@ -570,48 +570,48 @@ internal unsafe partial class Module1
     }
 
     /// <summary>
-    /// WallProj entries are 16 bytes apart, matching the size used in qaj.
+    /// WallProj entries are 16 bytes apart, matching the size used in the CM.WallProj Allocate.
     /// </summary>
     internal static CM.WallProj* umn(std.mp* a, ulong _Pos)
     {
         return (CM.WallProj*)((long)(_Pos * 16) + *(long*)a);
     }
 
-    internal static std.ahd* qeq(std.ahd* a, std.fb* A_0, std._Container_base0* A_1)
+    internal static std.ahd* ConstructIterator(std.ahd* a, std.fb* A_0, std._Container_base0* A_1)
     {
         *(long*)a = (long)A_0;
         return a;
     }
 
-    internal static std.ahi* qer(std.ahi* a, CM.PiketCache.Walls2dCache* A_0, std._Container_base0* A_1)
+    internal static std.ahi* ConstructIterator(std.ahi* a, CM.PiketCache.Walls2dCache* A_0, std._Container_base0* A_1)
     {
         *(long*)a = (long)A_0;
         return a;
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static bool qes(std.ahj* a, std.ahj* _Right)
+    internal static bool AreEqual(std.ahj* a, std.ahj* _Right)
     {
-        return (byte)((*(long*)a == *(long*)_Right) ? 1 : 0) != 0;
+        return *(long*)a == *(long*)_Right;
     }
 
     /// <summary>
     /// Steps forward one Walls2dCache entry. The 40-byte stride must match the entry size used in
-    /// qks.
+    /// the Walls2dCache Allocate.
     /// </summary>
-    internal static std.ahj* qdn(std.ahj* a)
+    internal static std.ahj* Increment(std.ahj* a)
     {
         *(long*)a += 40L;
         return a;
     }
 
-    internal static std.ahj* qet(std.ahj* a, CM.PiketCache.Walls2dCache* _Parg, std._Container_base0* _Pvector)
+    internal static std.ahj* ConstructIterator(std.ahj* a, CM.PiketCache.Walls2dCache* _Parg, std._Container_base0* _Pvector)
     {
         *(long*)a = (long)_Parg;
         return a;
     }
 
-    internal static std.ahe* qeu(std.ahe* a, std.fb* _Parg, std._Container_base0* _Pvector)
+    internal static std.ahe* ConstructIterator(std.ahe* a, std.fb* _Parg, std._Container_base0* _Pvector)
     {
         *(long*)a = (long)_Parg;
         return a;
@@ -669,7 +669,7 @@ internal unsafe partial class Module1
     /// <summary>
     /// Exchange for ExtWallProj: the old pointer is returned and replaced by *_New_val.
     /// </summary>
-    internal static CM.ExtWallProj* qfk(CM.ExtWallProj** _Val, void** _New_val)
+    internal static CM.ExtWallProj* Exchange(CM.ExtWallProj** _Val, void** _New_val)
     {
         CM.ExtWallProj* num = *_Val;
         *_Val = (CM.ExtWallProj*)*_New_val;
@@ -689,7 +689,7 @@ internal unsafe partial class Module1
     /// <summary>
     /// Exchange for fb: the old pointer is returned and replaced by *_New_val.
     /// </summary>
-    internal static std.fb* qfr(std.fb** _Val, void** _New_val)
+    internal static std.fb* Exchange(std.fb** _Val, void** _New_val)
     {
         std.fb* num = *_Val;
         *_Val = (std.fb*)*_New_val;
@@ -751,23 +751,23 @@ internal unsafe partial class Module1
     }
 
     /// <summary>
-    /// Steps forward one 32-byte element, the same size that qiv allocates.
+    /// Steps forward one 32-byte element, the same size that the std.fb Allocate allocates.
     /// </summary>
-    internal static std.ahd* qgl(std.ahd* a)
+    internal static std.ahd* Increment(std.ahd* a)
     {
         *(long*)a += 32L;
         return a;
     }
 
-    internal static std.fb* qgm(std.ahd* a)
+    internal static std.fb* Dereference(std.ahd* a)
     {
         return (std.fb*)(*(long*)a);
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static bool qgn(std.ahe* a, std.ahe* _Right)
+    internal static bool NotEquals(std.ahe* a, std.ahe* _Right)
     {
-        return (byte)((*(long*)a != *(long*)_Right) ? 1 : 0) != 0;
+        return *(long*)a != *(long*)_Right;
     }
 
     /// <summary>
@@ -775,7 +775,7 @@ internal unsafe partial class Module1
     /// </summary>
     internal static void qgp(std.ahh* a, ulong _Newcapacity)
     {
-        if (_Newcapacity > qgx(a))
+        if (_Newcapacity > MaxSize(a))
         {
             qgv();
         }
@@ -794,11 +794,11 @@ internal unsafe partial class Module1
     }
 
     /// <summary>
-    /// Same check as qgp, against the 16-byte element limit from pzf.
+    /// Same check as qgp, against the 16-byte element limit from the std.mp MaxSize.
     /// </summary>
     internal static void qgq(std.mp* a, ulong _Newcapacity)
     {
-        if (_Newcapacity > pzf(a))
+        if (_Newcapacity > MaxSize(a))
         {
             pzc();
         }
@@ -807,29 +807,29 @@ internal unsafe partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static bool qgs(std.ahe* a, std.ahe* _Right)
+    internal static bool AreEqual(std.ahe* a, std.ahe* _Right)
     {
-        return (byte)((*(long*)a == *(long*)_Right) ? 1 : 0) != 0;
+        return *(long*)a == *(long*)_Right;
     }
 
     /// <summary>
-    /// Same 32-byte stride as qgl, for the other iterator kind.
+    /// Same 32-byte stride as Increment, for the other iterator kind.
     /// </summary>
-    internal static std.ahe* qgt(std.ahe* a)
+    internal static std.ahe* Increment(std.ahe* a)
     {
         *(long*)a += 32L;
         return a;
     }
 
-    internal static std.fb* qgu(std.ahe* a)
+    internal static std.fb* Dereference(std.ahe* a)
     {
         return (std.fb*)(*(long*)a);
     }
 
     /// <summary>
-    /// Matches the 32-byte element limit in qiv.
+    /// Matches the 32-byte element limit in the std.fb Allocate.
     /// </summary>
-    internal static ulong qgx(std.ahh* a)
+    internal static ulong MaxSize(std.ahh* a)
     {
         return 576460752303423487UL;
     }
@@ -838,7 +838,7 @@ internal unsafe partial class Module1
     {
     }
 
-    internal static ulong qha(std.ahk* _0)
+    internal static ulong MaxSize(std.ahk* _0)
     {
         return 576460752303423487UL;
     }
@@ -923,9 +923,9 @@ internal unsafe partial class Module1
         return _Arg;
     }
 
-    internal static std.fb* qik(std.ahk* _Al, ulong* _Count)
+    internal static std.fb* Allocate(std.ahk* _Al, ulong* _Count)
     {
-        return qiv(_Al, *_Count);
+        return Allocate(_Al, *_Count);
     }
 
     internal static std.fb* qis(std.ahd* a)
@@ -937,7 +937,7 @@ internal unsafe partial class Module1
     /// Allocates _Count elements of 32 bytes. The limit 576460752303423487 keeps _Count * 32 within
     /// 64 bits. Zero gives null, and 128 elements (4096 bytes) is the first count to use lxy.
     /// </summary>
-    internal static std.fb* qiv(std.ahk* a, ulong _Count)
+    internal static std.fb* Allocate(std.ahk* a, ulong _Count)
     {
         if (_Count > 576460752303423487UL)
         {
@@ -971,9 +971,9 @@ internal unsafe partial class Module1
     }
 
     /// <summary>
-    /// Matches the 40-byte entry limit in qks.
+    /// Matches the 40-byte entry limit in the Walls2dCache Allocate.
     /// </summary>
-    internal static ulong qjd(std.gf* a)
+    internal static ulong MaxSize(std.gf* a)
     {
         return 461168601842738790UL;
     }
@@ -983,7 +983,7 @@ internal unsafe partial class Module1
         return (std.ih*)a;
     }
 
-    internal static ulong qjh(std.ih* _0)
+    internal static ulong MaxSize(std.ih* _0)
     {
         return 461168601842738790UL;
     }
@@ -1036,9 +1036,9 @@ internal unsafe partial class Module1
         return (CM.LineBesier3*)(*(long*)_It);
     }
 
-    internal static CM.PiketCache.Walls2dCache* qkc(std.ih* _Al, ulong* _Count)
+    internal static CM.PiketCache.Walls2dCache* Allocate(std.ih* _Al, ulong* _Count)
     {
-        return qks(_Al, *_Count);
+        return Allocate(_Al, *_Count);
     }
 
     internal static CM.PiketCache.Walls2dCache* qke(CM.PiketCache.Walls2dCache** _It)
@@ -1056,19 +1056,19 @@ internal unsafe partial class Module1
     }
 
     /// <summary>
-    /// Matches the 24-byte entry limit in qlu.
+    /// Matches the 24-byte entry limit in the CM.ExtWallProj Allocate.
     /// </summary>
-    internal static ulong qkq(std.ta* a)
+    internal static ulong MaxSize(std.ta* a)
     {
         return 768614336404564650UL;
     }
 
-    internal static void qkr(std.ahe* a, std.fb* _It)
+    internal static void SeekTo(std.ahe* a, std.fb* _It)
     {
         *(long*)a = (long)_It;
     }
 
-    internal static CM.PiketCache.Walls2dCache* qks(std.ih* a, ulong _Count)
+    internal static CM.PiketCache.Walls2dCache* Allocate(std.ih* a, ulong _Count)
     {
         if (_Count > 461168601842738790UL)
         {
@@ -1098,7 +1098,7 @@ internal unsafe partial class Module1
         return (std.wh*)a;
     }
 
-    internal static ulong qku(std.wh* _0)
+    internal static ulong MaxSize(std.wh* _0)
     {
         return 768614336404564650UL;
     }
@@ -1118,9 +1118,9 @@ internal unsafe partial class Module1
         return _Ptr;
     }
 
-    internal static CM.ExtWallProj* qld(std.wh* _Al, ulong* _Count)
+    internal static CM.ExtWallProj* Allocate(std.wh* _Al, ulong* _Count)
     {
-        return qlu(_Al, *_Count);
+        return Allocate(_Al, *_Count);
     }
 
     internal static CM.ExtWallProj* qlf(CM.ExtWallProj** _It)
@@ -1167,7 +1167,7 @@ internal unsafe partial class Module1
     {
     }
 
-    internal static CM.ExtWallProj* qlu(std.wh* a, ulong _Count)
+    internal static CM.ExtWallProj* Allocate(std.wh* a, ulong _Count)
     {
         if (_Count > 768614336404564650UL)
         {
@@ -1204,7 +1204,7 @@ internal unsafe partial class Module1
     /// <summary>
     /// A swap with itself is skipped so qmq never receives the same element twice.
     /// </summary>
-    internal static void qmd(std.fb* _Left, std.fb* _Right)
+    internal static void Swap(std.fb* _Left, std.fb* _Right)
     {
         if (_Left != _Right)
         {
@@ -1250,7 +1250,7 @@ internal unsafe partial class Module1
     /// The second test of _Mid against _First is needed because swapping _Last into _Mid may put a
     /// smaller value there. Swaps between the same element are skipped.
     /// </summary>
-    internal static void qmv(std.fb* _First, std.fb* _Mid, std.fb* _Last, std.ahf _Pred)
+    internal static void Med3(std.fb* _First, std.fb* _Mid, std.fb* _Last, std.ahf _Pred)
     {
         if (qms(_Mid, (sbyte*)_First) && _Mid != _First)
         {
@@ -1288,7 +1288,7 @@ internal unsafe partial class Module1
     /// <summary>
     /// Swaps the two char pointers, not the text they point to.
     /// </summary>
-    internal static void qnb(sbyte** _Left, sbyte** _Right)
+    internal static void Swap(sbyte** _Left, sbyte** _Right)
     {
         sbyte* num = *_Left;
         *_Left = *_Right;
@@ -1329,7 +1329,7 @@ internal unsafe partial class Module1
     /// <summary>
     /// Stores the parsed value. WasSuccessful is forwarded so qnl can report the outcome.
     /// </summary>
-    internal static void qnk(bool* Value, std.fb* String, bool* WasSuccessful)
+    internal static void ParseValue(bool* Value, std.fb* String, bool* WasSuccessful)
     {
         *Value = qnl(String, WasSuccessful);
     }
@@ -1337,17 +1337,17 @@ internal unsafe partial class Module1
     /// <summary>
     /// IgnoreEmpty and Radix go to qnm unchanged.
     /// </summary>
-    internal static void qnk(int* Value, std.fb* String, bool* WasSuccessful, [MarshalAs(UnmanagedType.U1)] bool IgnoreEmpty, int Radix)
+    internal static void ParseValue(int* Value, std.fb* String, bool* WasSuccessful, [MarshalAs(UnmanagedType.U1)] bool IgnoreEmpty, int Radix)
     {
         *Value = qnm(String, WasSuccessful, IgnoreEmpty, Radix);
     }
 
-    internal static void qnk(long* Value, std.fb* String, bool* WasSuccessful, [MarshalAs(UnmanagedType.U1)] bool IgnoreEmpty, int Radix)
+    internal static void ParseValue(long* Value, std.fb* String, bool* WasSuccessful, [MarshalAs(UnmanagedType.U1)] bool IgnoreEmpty, int Radix)
     {
         *Value = qnn(String, WasSuccessful, IgnoreEmpty, Radix);
     }
 
-    internal static void qnk(double* Value, std.fb* String, bool* WasSuccessful, [MarshalAs(UnmanagedType.U1)] bool IgnoreEmpty)
+    internal static void ParseValue(double* Value, std.fb* String, bool* WasSuccessful, [MarshalAs(UnmanagedType.U1)] bool IgnoreEmpty)
     {
         *Value = qno(String, WasSuccessful, IgnoreEmpty);
     }
@@ -1356,7 +1356,7 @@ internal unsafe partial class Module1
     {
     }
 
-    internal static sbyte* qob(std.fb* a)
+    internal static sbyte* CStr(std.fb* a)
     {
         return ljv((std.hn*)a);
     }
@@ -1367,12 +1367,12 @@ internal unsafe partial class Module1
         return qlv(_Left, _Right);
     }
 
-    internal static ulong qos(sbyte* _Haystack, ulong _Haystack_length, sbyte* _Needle, ulong _Needle_length)
+    internal static ulong FindLastOfPosVectorized(sbyte* _Haystack, ulong _Haystack_length, sbyte* _Needle, ulong _Needle_length)
     {
         return __std_find_last_of_trivial_pos_1(_Haystack, _Haystack_length, _Needle, _Needle_length);
     }
 
-    internal static sbyte* qot(sbyte* _First1, sbyte* _Last1, sbyte* _First2, ulong _Count2)
+    internal static sbyte* SearchVectorized(sbyte* _First1, sbyte* _Last1, sbyte* _First2, ulong _Count2)
     {
         return (sbyte*)__std_search_1(_First1, _Last1, _First2, _Count2);
     }
@@ -1437,16 +1437,16 @@ internal unsafe partial class Module1
     /// For example, index 2 shifts by 8 and masks 0xF00. C# masks a long shift count to 6 bits, so
     /// index 16 would read the same field as index 0.
     /// </summary>
-    internal static fmt.@internal.Value.Type qpl(fmt.ArgList* a, uint index)
+    internal static fmt.@internal.Value.Type GetArgType(fmt.ArgList* a, uint index)
     {
         uint num = index * 4;
         return (fmt.@internal.Value.Type)(int)(long)((ulong)(15L << (int)num & *(long*)a) >> (int)num);
     }
 
     /// <summary>
-    /// Clearing the word makes every argument type read as 0 in qpl.
+    /// Clearing the word makes every argument type read as 0 in GetArgType.
     /// </summary>
-    internal static fmt.ArgList* qpm(fmt.ArgList* a)
+    internal static fmt.ArgList* ConstructArgList(fmt.ArgList* a)
     {
         *(long*)a = 0L;
         return a;
@@ -1455,18 +1455,18 @@ internal unsafe partial class Module1
     /// <summary>
     /// The stored int is read as unsigned, so -1 becomes 4294967295.
     /// </summary>
-    internal static uint qpp(fmt.WidthSpec* a)
+    internal static uint GetWidth(fmt.WidthSpec* a)
     {
         return (uint)(*(int*)a);
     }
 
-    internal static int qpt(fmt.AlignSpec* a)
+    internal static int GetPrecision(fmt.AlignSpec* a)
     {
         // Always -1, whatever the spec holds.
         return -1;
     }
 
-    internal static fmt.ArgList* qpy(fmt.@internal.FormatterBase* a)
+    internal static fmt.ArgList* GetArgs(fmt.@internal.FormatterBase* a)
     {
         return (fmt.ArgList*)a;
     }
@@ -1480,7 +1480,7 @@ internal unsafe partial class Module1
     /// <summary>
     /// The handler keeps only the spec pointer, so the spec must outlive it.
     /// </summary>
-    internal static fmt.l.WidthHandler* qqu(fmt.l.WidthHandler* a, fmt.FormatSpec* spec)
+    internal static fmt.l.WidthHandler* ConstructWidthHandler(fmt.l.WidthHandler* a, fmt.FormatSpec* spec)
     {
         *(long*)a = (long)spec;
         return a;

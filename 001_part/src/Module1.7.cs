@@ -137,7 +137,7 @@ internal partial class Module1 {
     /// </summary>
     [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
     internal static unsafe bool NotEquals(std.amw* a, std.amw* _Right) {
-        return (byte)((byte)(*(long*)a == *(long*)_Right ? 1 : 0) == 0 ? 1 : 0) != 0;
+        return *(long*)a != *(long*)_Right;
     }
     /// <summary>
     /// Steps the stored element pointer by one 40-byte element, matching the size used by Allocate.
@@ -167,7 +167,7 @@ internal partial class Module1 {
     }
     [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
     internal static unsafe bool AreEqual(std.amw* a, std.amw* _Right) {
-        return (byte)(*(long*)a == *(long*)_Right ? 1 : 0) != 0;
+        return *(long*)a == *(long*)_Right;
     }
     /// <summary>
     /// Only _Parg is stored; _Pvector is not kept.
@@ -245,7 +245,7 @@ internal partial class Module1 {
     }
     [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
     internal static bool IsNegative(long value) {
-        return (byte)(value < 0L ? 1 : 0) != 0;
+        return value < 0L;
     }
     internal static unsafe void FormatFloat(fmt.aiz* a, sbyte** A_0, double A_1) {
     }
@@ -355,7 +355,7 @@ internal partial class Module1 {
     }
     [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
     internal static bool IsNegativeValue(long value) {
-        return (byte)(value < 0L ? 1 : 0) != 0;
+        return value < 0L;
     }
     internal static unsafe char* Move(char* _Arg) {
         return _Arg;
@@ -865,7 +865,7 @@ internal partial class Module1 {
         } else {
             a = 0;
         }
-        return (byte)(a * b == -1 ? 1 : 0) != 0;
+        return a * b == -1;
     }
     internal static unsafe float OrientationValue(float* x1, float* y1, float* x2, float* y2, float* px, float* py) {
         float a;

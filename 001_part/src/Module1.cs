@@ -7,12 +7,12 @@ internal partial class Module1
     /// Releases exactly one 24-byte block at _Ptr, and _Al is not used. Sized delete needs the same
     /// size the block was allocated with.
     /// </summary>
-    internal static unsafe void lyh(std.jy* _Al, std.jr* _Ptr)
+    internal static unsafe void Deallocate(std.jy* _Al, std.jr* _Ptr)
     {
-        delete((void*)_Ptr, (ulong)(1 * 24));
+        delete((void*)_Ptr, 24UL);
     }
 
-    internal static ulong lyi(ulong _Count)
+    internal static ulong GetSizeOfN48(ulong _Count)
     {
         // This check must come before the multiply. Any count above MaxValue / 48 would make count
         // * 48 wrap around to a small byte size, so such counts go to lfd() first. A count of 10
@@ -21,15 +21,15 @@ internal partial class Module1
         return _Count * 48;
     }
 
-    internal static unsafe void lyj(CM.OutputLine* _First, CM.OutputLine* _Last, std.mq* _Al)
+    internal static unsafe void DestroyRange(CM.OutputLine* _First, CM.OutputLine* _Last, std.mq* _Al)
     {
     }
 
-    internal static unsafe void lyk(CM.OutputPoly* _First, CM.OutputPoly* _Last, std.mr* _Al)
+    internal static unsafe void DestroyRange(CM.OutputPoly* _First, CM.OutputPoly* _Last, std.mr* _Al)
     {
     }
 
-    internal static ulong lyl(ulong _Count)
+    internal static ulong GetSizeOfN24(ulong _Count)
     {
         // Same overflow guard for 24-byte elements; a count of 10 gives 240 bytes.
         if (_Count > ulong.MaxValue / 24) { lfd(); }
@@ -37,31 +37,31 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// The pointer goes into the first 8 bytes of a. lzi writes the same place and lzk reads it
+    /// The pointer goes into the first 8 bytes of a. ConstructTupleVal writes the same place and Get reads it
     /// back from there, so all three must agree on that offset.
     /// </summary>
-    internal static unsafe std.lv* lyq(std.lv* a, std._Exact_args_t _Tag, CM.OutputType* _This_arg)
+    internal static unsafe std.lv* ConstructTuple(std.lv* a, std._Exact_args_t _Tag, CM.OutputType* _This_arg)
     {
         *(long*)a = (long)_This_arg;
         return a;
     }
 
-    internal static unsafe CM.LineBesier3* lyv(CM.LineBesier3* _Arg)
+    internal static unsafe CM.LineBesier3* Forward(CM.LineBesier3* _Arg)
     {
         return _Arg;
     }
 
-    internal static unsafe std.ee* lyx(std.ee* _Arg)
+    internal static unsafe std.ee* Forward(std.ee* _Arg)
     {
         return _Arg;
     }
 
-    internal static unsafe std.ef* lyz(std.ef* _Arg)
+    internal static unsafe std.ef* Forward(std.ef* _Arg)
     {
         return _Arg;
     }
 
-    internal static unsafe std.eg* lzb(std.eg* _Arg)
+    internal static unsafe std.eg* Forward(std.eg* _Arg)
     {
         return _Arg;
     }
@@ -78,38 +78,38 @@ internal partial class Module1
     {
     }
 
-    internal static unsafe std.fp* lzh(std.fp* a, std._Exact_args_t _Tag)
+    internal static unsafe std.fp* ConstructTuple(std.fp* a, std._Exact_args_t _Tag)
     {
         return a;
     }
 
-    internal static unsafe std.mx* lzi(std.mx* a, CM.OutputType* _Arg)
+    internal static unsafe std.mx* ConstructTupleVal(std.mx* a, CM.OutputType* _Arg)
     {
         *(long*)a = (long)_Arg;
         return a;
     }
 
-    internal static unsafe CM.OutputType* lzk(std.lv* _Tuple)
+    internal static unsafe CM.OutputType* Get(std.lv* _Tuple)
     {
         return (CM.OutputType*)(*(long*)_Tuple);
     }
 
-    internal static unsafe std.ee* lzn(std.ee* _Val)
+    internal static unsafe std.ee* AddressOf(std.ee* _Val)
     {
         return _Val;
     }
 
-    internal static unsafe std.ef* lzo(std.ef* _Val)
+    internal static unsafe std.ef* AddressOf(std.ef* _Val)
     {
         return _Val;
     }
 
-    internal static unsafe std.eg* lzp(std.eg* _Val)
+    internal static unsafe std.eg* AddressOf(std.eg* _Val)
     {
         return _Val;
     }
 
-    internal static unsafe std.lv* lzs(std.lv* _Arg)
+    internal static unsafe std.lv* Forward(std.lv* _Arg)
     {
         return _Arg;
     }
@@ -135,22 +135,22 @@ internal partial class Module1
 
     /// <summary>
     /// Returns the largest finite float, about 3.4e38, which is not infinity. A value that
-    /// overflowed to +infinity still compares greater than this, but never greater than mab().
+    /// overflowed to +infinity still compares greater than this, but never greater than FloatInfinity().
     /// </summary>
-    internal static float maa()
+    internal static float FloatMax()
     {
-        return +float.MaxValue;
+        return float.MaxValue;
     }
 
-    internal static float mab()
+    internal static float FloatInfinity()
     {
-        return +float.PositiveInfinity;
+        return float.PositiveInfinity;
     }
 
     /// <summary>
     /// Always returns null, whatever a holds.
     /// </summary>
-    internal static unsafe std._Container_base0* mac(std._Iterator_base0* a)
+    internal static unsafe std._Container_base0* GetContainer(std._Iterator_base0* a)
     {
         return null;
     }
@@ -164,13 +164,13 @@ internal partial class Module1
         return sinf(_Xx);
     }
 
-    internal static unsafe Ogre.Radian* mae(Ogre.Radian* a, float r)
+    internal static unsafe Ogre.Radian* ConstructRadian(Ogre.Radian* a, float r)
     {
         *(float*)a = r;
         return a;
     }
 
-    internal static unsafe float maf(Ogre.Radian* a)
+    internal static unsafe float ValueRadians(Ogre.Radian* a)
     {
         return *(float*)a;
     }
@@ -179,7 +179,7 @@ internal partial class Module1
     /// Stores a - r into b and returns b, leaving a and r unchanged. Both operands are read before
     /// the write, so b may be the same object as a.
     /// </summary>
-    internal static unsafe Ogre.Radian* mag(Ogre.Radian* a, Ogre.Radian* b, Ogre.Radian* r)
+    internal static unsafe Ogre.Radian* Subtract(Ogre.Radian* a, Ogre.Radian* b, Ogre.Radian* r)
     {
         *(float*)b = (*(float*)a - *(float*)r);
         return b;
@@ -190,7 +190,7 @@ internal partial class Module1
     /// false.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mah(Ogre.Radian* a, Ogre.Radian* r)
+    internal static unsafe bool GreaterThan(Ogre.Radian* a, Ogre.Radian* r)
     {
         return *(float*)a > *(float*)r;
     }
@@ -204,12 +204,12 @@ internal partial class Module1
     /// Defined as the negation of mbe, so the two results can never disagree.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mbf(CM.CaveViewPrefs* a, CM.CaveViewPrefs* o2)
+    internal static unsafe bool NotEquals(CM.CaveViewPrefs* a, CM.CaveViewPrefs* o2)
     {
         return !mbe(a, o2);
     }
 
-    internal static unsafe CM.Color* mbn(CM.Color* a, float f, CM.Color* c)
+    internal static unsafe CM.Color* Multiply(CM.Color* a, float f, CM.Color* c)
     {
         mbl(c, a, f);
         return a;
@@ -226,17 +226,17 @@ internal partial class Module1
 
     internal static unsafe void mcn(std.sc* a)
     {
-        mnx((std.vb*)a);
+        Destroy((std.vb*)a);
     }
 
     internal static unsafe void mco(std.sd* a)
     {
-        mnk((std.uz*)a);
+        Destroy((std.uz*)a);
     }
 
     internal static unsafe void mcs(std.se* a)
     {
-        mmx((std.fx*)a);
+        Destroy((std.fx*)a);
     }
 
     /// <summary>
@@ -257,7 +257,7 @@ internal partial class Module1
 
     internal static unsafe void mdj(std.sk* a)
     {
-        mlu((std.ur*)a);
+        Destroy((std.ur*)a);
     }
 
     [SpecialName]
@@ -269,7 +269,7 @@ internal partial class Module1
 
     internal static unsafe void mdv(std.sq* a)
     {
-        mjd((std.ud*)a);
+        Destroy((std.ud*)a);
     }
 
     internal static unsafe std.sr* mdw(std.sr* a)
@@ -299,7 +299,7 @@ internal partial class Module1
     /// 1/6 ≈ 0.167, slow 0.25, normal ≈ 0.333 and fast 1/2.2 ≈ 0.455. Any enum value not listed
     /// keeps the initial 0.
     /// </summary>
-    internal static float mew(CM.WallsTrianglesBlowStrength wallsTrianglesBlowStrength)
+    internal static float BlowStrengthFactor(CM.WallsTrianglesBlowStrength wallsTrianglesBlowStrength)
     {
         float result = 0.0f;
         switch (wallsTrianglesBlowStrength)
@@ -333,10 +333,9 @@ internal partial class Module1
     /// Otherwise the span crosses the end of the list, and this includes start == finish. In that
     /// branch only polySize bounds the result: polySize 8 and idx 7 give 0.
     /// </summary>
-    internal static int mfd(int idx, int polySize, int start, int finish)
+    internal static int NextPolyIndex(int idx, int polySize, int start, int finish)
     {
-        idx = (idx + 1);
-        // A
+        idx = idx + 1;
         if (start < finish)
         {
             // not going around vertical polysize border
@@ -345,7 +344,6 @@ internal partial class Module1
                 idx = start;
             }
         }
-        // B
         else
         {
             // going around vertical polysize border
@@ -355,15 +353,14 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Backward counterpart of mfd, with the same rule for which span crosses the list end. In a
+    /// Backward counterpart of NextPolyIndex, with the same rule for which span crosses the list end. In a
     /// non-crossing span, stepping below start wraps to finish, so start 2, finish 5 and idx 2 give
     /// 5. In a crossing span (start &gt;= finish), a decremented index below 0 is replaced by
     /// polySize - 1; polySize 8 and idx 0 give 7.
     /// </summary>
-    internal static int mfe(int idx, int polySize, int start, int finish)
+    internal static int PrevPolyIndex(int idx, int polySize, int start, int finish)
     {
-        idx = (idx + -1);
-        // A
+        idx = idx - 1;
         if (start < finish)
         {
             // not going around vertical polysize border
@@ -372,11 +369,10 @@ internal partial class Module1
                 idx = finish;
             }
         }
-        // B
         else if (idx < 0)
         {
             //  going around vertical polysize border
-            idx = (polySize - 1);
+            idx = polySize - 1;
         }
         return idx;
     }
@@ -391,12 +387,12 @@ internal partial class Module1
 
     internal static unsafe void mgf(std.te* a)
     {
-        mgx((std.tl*)a);
+        Destroy((std.tl*)a);
     }
 
     internal static unsafe void mgg(std.tf* a)
     {
-        mgq((std.tk*)a);
+        Destroy((std.tk*)a);
     }
 
     /// <summary>
@@ -409,11 +405,11 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Two positions are equal only when they hold the same node pointer in their first 8 bytes.
+    /// True when the two positions hold different node pointers in their first 8 bytes.
     /// The stored values are never compared.
     /// </summary>
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mgi(std.ti* a, std.ti* _Right)
+    internal static unsafe bool NotEquals(std.ti* a, std.ti* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
@@ -423,12 +419,12 @@ internal partial class Module1
         return (int*)(*(long*)a + 28);
     }
 
-    internal static unsafe void mgq(std.tk* a)
+    internal static unsafe void Destroy(std.tk* a)
     {
         ndm((std.wa*)a, (std.wb*)a);
     }
 
-    internal static unsafe std.tg* mgv(std.tl* a, std.tg* b, int* _Keyval)
+    internal static unsafe std.tg* Find(std.tl* a, std.tg* b, int* _Keyval)
     {
         *(long*)b = (long)ndq(a, _Keyval);
         return b;
@@ -440,7 +436,7 @@ internal partial class Module1
         return b;
     }
 
-    internal static unsafe void mgx(std.tl* a)
+    internal static unsafe void Destroy(std.tl* a)
     {
         ndr((std.vh*)a, (std.wd*)a);
     }
@@ -456,7 +452,7 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Same indexing with a 20-byte stride; pos is not checked against the size.
+    /// Element address is base + pos * 20; pos is not checked against the size.
     /// </summary>
     internal static unsafe std.tn* mhc(std.tc* a, ulong _Pos)
     {
@@ -474,7 +470,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mhi(std.tp* a, std.tp* _Right)
+    internal static unsafe bool NotEquals(std.tp* a, std.tp* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
@@ -522,7 +518,7 @@ internal partial class Module1
 
     internal static unsafe void mif(std.tu* a)
     {
-        mrj(a);
+        Tidy(a);
     }
 
     internal static unsafe void mii(std.tv* a)
@@ -536,12 +532,12 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mik(std.ra* a, std.ra* _Right)
+    internal static unsafe bool NotEquals(std.ra* a, std.ra* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
 
-    internal static unsafe CM.Piket** mim(std.ra* a)
+    internal static unsafe CM.Piket** Dereference(std.ra* a)
     {
         return (CM.Piket**)(*(long*)a);
     }
@@ -555,7 +551,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mip(std.ss* a, std.ss* _Right)
+    internal static unsafe bool NotEquals(std.ss* a, std.ss* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
@@ -567,7 +563,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mir(std.st* a, std.st* _Right)
+    internal static unsafe bool NotEquals(std.st* a, std.st* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
@@ -596,7 +592,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool miy(std.ub* a, std.ub* _Right)
+    internal static unsafe bool NotEquals(std.ub* a, std.ub* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
@@ -607,7 +603,7 @@ internal partial class Module1
         return b;
     }
 
-    internal static unsafe void mjd(std.ud* a)
+    internal static unsafe void Destroy(std.ud* a)
     {
         ner((std.vl*)a, (std.wm*)a);
     }
@@ -698,7 +694,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mkn(std.uo* a, std.uo* _Right)
+    internal static unsafe bool NotEquals(std.uo* a, std.uo* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
@@ -731,24 +727,24 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mkz(std.qq* a, std.qq* _Right)
+    internal static unsafe bool NotEquals(std.qq* a, std.qq* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
 
-    internal static unsafe CM.Wall* mlb(std.qq* a)
+    internal static unsafe CM.Wall* Dereference(std.qq* a)
     {
         return (CM.Wall*)(*(long*)a);
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mlc(std.uq* a, std.uq* _Right)
+    internal static unsafe bool NotEquals(std.uq* a, std.uq* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mld(std.uq* a, std.uq* _Right)
+    internal static unsafe bool AreEqual(std.uq* a, std.uq* _Right)
     {
         return *(long*)a == *(long*)_Right;
     }
@@ -793,16 +789,16 @@ internal partial class Module1
 
     internal static unsafe void mlq(std.sl* a)
     {
-        mtb(a);
+        Tidy(a);
     }
 
-    internal static unsafe void mlu(std.ur* a)
+    internal static unsafe void Destroy(std.ur* a)
     {
         ngc((std.wu*)a, (std.wv*)a);
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mlv(std.us* a, std.us* _Right)
+    internal static unsafe bool NotEquals(std.us* a, std.us* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
@@ -829,7 +825,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mmf(std.sj* a, std.sj* _Right)
+    internal static unsafe bool NotEquals(std.sj* a, std.sj* _Right)
     {
         return *(long*)a != *(long*)_Right;
     }
@@ -864,7 +860,7 @@ internal partial class Module1
 
     internal static unsafe void mms(std.ux* a)
     {
-        mtt(a);
+        Tidy(a);
     }
 
     internal static unsafe std.uy* mmu(std.uy* a)
@@ -872,7 +868,7 @@ internal partial class Module1
         return a;
     }
 
-    internal static unsafe void mmx(std.fx* a)
+    internal static unsafe void Destroy(std.fx* a)
     {
         ngt((std.jv*)a, (std.wz*)a);
     }
@@ -884,7 +880,7 @@ internal partial class Module1
 
     internal static unsafe void mna(std.jx* a)
     {
-        muc(a);
+        Tidy(a);
     }
 
     internal static unsafe void mnc(std.lc* a)
@@ -907,7 +903,7 @@ internal partial class Module1
         muk(a);
     }
 
-    internal static unsafe void mnk(std.uz* a)
+    internal static unsafe void Destroy(std.uz* a)
     {
         ngz((std.xd*)a, (std.xf*)a);
     }
@@ -928,7 +924,7 @@ internal partial class Module1
         mus(a);
     }
 
-    internal static unsafe std.tp* mnt(std.vb* a, std.tp* b, std.nj* _Keyval)
+    internal static unsafe std.tp* Find(std.vb* a, std.tp* b, std.nj* _Keyval)
     {
         *(long*)b = (long)nhg(a, _Keyval);
         return b;
@@ -940,7 +936,7 @@ internal partial class Module1
         return b;
     }
 
-    internal static unsafe void mnx(std.vb* a)
+    internal static unsafe void Destroy(std.vb* a)
     {
         nhh((std.vs*)a, (std.xi*)a);
     }
@@ -1175,7 +1171,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mqg(std.ti* a, std.ti* _Right)
+    internal static unsafe bool AreEqual(std.ti* a, std.ti* _Right)
     {
         return *(long*)a == *(long*)_Right;
     }
@@ -1217,7 +1213,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mqs(std.tp* a, std.tp* _Right)
+    internal static unsafe bool AreEqual(std.tp* a, std.tp* _Right)
     {
         return *(long*)a == *(long*)_Right;
     }
@@ -1273,10 +1269,10 @@ internal partial class Module1
     /// nit receives the block while it is still allocated, and only then are its 40 bytes released.
     /// Swapping the two calls would hand nit freed memory.
     /// </summary>
-    internal static unsafe void mrj(std.tu* a)
+    internal static unsafe void Tidy(std.tu* a)
     {
         nit((std.xv*)a, *(long*)a);
-        delete((void*)(*(long*)a), (ulong)(1 * 40));
+        delete((void*)(*(long*)a), 40UL);
     }
 
     internal static unsafe std.wj* mrk(std.wj* a)
@@ -1302,7 +1298,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mrr(std.ra* a, std.ra* _Right)
+    internal static unsafe bool AreEqual(std.ra* a, std.ra* _Right)
     {
         return *(long*)a == *(long*)_Right;
     }
@@ -1311,7 +1307,7 @@ internal partial class Module1
     /// Moves the stored pointer forward by 8 bytes, which is one CM.Piket* element. No end check is
     /// made, so the caller must stop at the end position.
     /// </summary>
-    internal static unsafe std.ra* mil(std.ra* a)
+    internal static unsafe std.ra* Increment(std.ra* a)
     {
         *(long*)a = *(long*)a + 8;
         return a;
@@ -1329,7 +1325,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mru(std.ss* a, std.ss* _Right)
+    internal static unsafe bool AreEqual(std.ss* a, std.ss* _Right)
     {
         return *(long*)a == *(long*)_Right;
     }
@@ -1347,7 +1343,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mrw(std.st* a, std.st* _Right)
+    internal static unsafe bool AreEqual(std.st* a, std.st* _Right)
     {
         return *(long*)a == *(long*)_Right;
     }
@@ -1370,7 +1366,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool mry(std.ub* a, std.ub* _Right)
+    internal static unsafe bool AreEqual(std.ub* a, std.ub* _Right)
     {
         return *(long*)a == *(long*)_Right;
     }
