@@ -467,8 +467,7 @@ Partial Public Class frmMain
       Dim oJumplist As JumpList = JumpList.CreateJumpList
       oJumplist.KnownCategoryToDisplay = JumpListKnownCategoryType.Neither
 
-      Dim aList As List(Of String) = pSurveyRecentsLoad()
-      For Each s As String In aList
+      For Each s As String In pSurveyRecentsLoad()
         ' Each recent survey launches this executable again, labelled only with the file name.
         Dim oLink As New JumpListLink(System.Reflection.Assembly.GetEntryAssembly.Location, Path.GetFileName(s))
         oLink.WorkingDirectory = Path.GetDirectoryName(oLink.Path)
@@ -479,8 +478,7 @@ Partial Public Class frmMain
 
       oJumplist.AddUserTasks(New JumpListSeparator())
 
-      Dim oLinkx As JumpListLink = New JumpListLink("http://www.caveapp.example", "www.caveapp.example")
-      oJumplist.AddUserTasks(New JumpListTask() {oLinkx})
+      oJumplist.AddUserTasks(New JumpListTask() {New JumpListLink("http://www.caveapp.example", "www.caveapp.example")})
 
       oJumplist.Refresh()
     Catch ex As Exception

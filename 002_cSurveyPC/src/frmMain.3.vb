@@ -189,45 +189,45 @@ Partial Public Class frmMain
                 mnuDesignItemSketch.Visible = item.HaveSketch
                 ' The legend entry shows only when the item is not itself a legend and the Signs
                 ' layer of the current design already holds at least one legend item.
-                Dim a As Boolean = (Not item.Type = cSurveyPC.cSurvey.Design.Items.cIItem.cItemTypeEnum.Legend _
+                Dim bLegendVisible As Boolean = (Not item.Type = cSurveyPC.cSurvey.Design.Items.cIItem.cItemTypeEnum.Legend _
                                    AndAlso oCurrentDesign.Layers(cSurveyPC.cSurvey.Design.cLayers.LayerTypeEnum.Signs).Items.Where(Function(item1 As cSurveyPC.cSurvey.Design.cItem) item1.Type = cSurveyPC.cSurvey.Design.Items.cIItem.cItemTypeEnum.Legend).Count() > 0)
-                mnuDesignItemLegend.Visible = a
+                mnuDesignItemLegend.Visible = bLegendVisible
                 mnuDesignItemGenericDivide.Enabled = item.CanBeDivided
                 mnuDesignItemGenericCombine.Enabled = item.CanBeCombined
                 mnuDesignItemGenericCombineAllSequences.Enabled = item.HaveEditablePoints
                 mnuDesignItemGenericCloseAllSequences.Enabled = item.HaveEditablePoints
                 mnuDesignItemGenericReorderSequence.Enabled = item.HaveEditablePoints
-                Dim itemItems As Boolean
+                Dim bItemsMenuVisible As Boolean
                 If item.Type = cSurveyPC.cSurvey.Design.Items.cIItem.cItemTypeEnum.Items Then
                     Dim list As cSurveyPC.cSurvey.Design.Items.cItemItems = item
                     ' Starts at True and ANDs in every child, so an empty group counts as
                     ' combinable. The group menu shows only when every child item can be combined.
-                    Dim a1 As Boolean = True
+                    Dim bAllCombinable As Boolean = True
                     For Each item1 As cSurveyPC.cSurvey.Design.cItem In list
-                        a1 = a1 And item1.CanBeCombined
+                        bAllCombinable = bAllCombinable And item1.CanBeCombined
                     Next
-                    mnuDesignItemItemsCombine.Visible = a1
-                    itemItems = a1
-                    mnuDesignItemItems.Visible = itemItems
+                    mnuDesignItemItemsCombine.Visible = bAllCombinable
+                    bItemsMenuVisible = bAllCombinable
+                    mnuDesignItemItems.Visible = bItemsMenuVisible
                 Else
                     mnuDesignItemItems.Visible = False
-                    itemItems = False
+                    bItemsMenuVisible = False
                 End If
                 ' This separator shows only if at least one of the type-specific groups above it
                 ' is visible, including the legend flag computed earlier.
-                mnuDesignItemBar0.Visible = item.HaveImage OrElse item.HaveEditablePoints OrElse item.HaveSketch OrElse itemItems OrElse item.Type = cSurveyPC.cSurvey.Design.Items.cIItem.cItemTypeEnum.Clipart OrElse item.Type = cSurveyPC.cSurvey.Design.Items.cIItem.cItemTypeEnum.Sign OrElse a
+                mnuDesignItemBar0.Visible = item.HaveImage OrElse item.HaveEditablePoints OrElse item.HaveSketch OrElse bItemsMenuVisible OrElse item.Type = cSurveyPC.cSurvey.Design.Items.cIItem.cItemTypeEnum.Clipart OrElse item.Type = cSurveyPC.cSurvey.Design.Items.cIItem.cItemTypeEnum.Sign OrElse bLegendVisible
                 mnuDesignItemCut.Visible = True
                 mnuDesignItemCopy.Visible = True
                 mnuDesignItemDelete.Visible = True
                 mnuDesignItemBar2.Visible = True
                 ' Z-order commands apply only when the item sits directly in the current layer's
                 ' item list. An item reached another way gets no ordering entries or separator.
-                Dim v As Boolean = pGetCurrentDesignTools().CurrentLayer.Items.Contains(item)
-                mnuDesignItemBringAhead.Visible = v
-                mnuDesignItemBringOnTop.Visible = v
-                mnuDesignItemSendToBottom.Visible = v
-                mnuDesignItemSendBehind.Visible = v
-                mnuDesignItemBar3.Visible = v
+                Dim bInCurrentLayer As Boolean = pGetCurrentDesignTools().CurrentLayer.Items.Contains(item)
+                mnuDesignItemBringAhead.Visible = bInCurrentLayer
+                mnuDesignItemBringOnTop.Visible = bInCurrentLayer
+                mnuDesignItemSendToBottom.Visible = bInCurrentLayer
+                mnuDesignItemSendBehind.Visible = bInCurrentLayer
+                mnuDesignItemBar3.Visible = bInCurrentLayer
                 mnuDesignItemFlip.Visible = item.CanBeResized
                 mnuDesignItemRotate.Visible = item.CanBeRotated
                 mnuDesignItemChangeTo.Visible = pGetCurrentDesignTools().CurrentItem.HaveEditablePoints
@@ -526,7 +526,7 @@ Partial Public Class frmMain
             ' An index of -1 means there is no entry to draw, so nothing is painted.
             If e.Index >= 0 Then
                 Dim g As Graphics = e.Graphics
-                Dim layer As cSurveyPC.cSurvey.cSession = cboSessionList.Items(e.Index)
+                Dim oSession As cSurveyPC.cSurvey.cSession = cboSessionList.Items(e.Index)
                 Dim bSelected As Boolean = ((e.State And DrawItemState.Selected) = DrawItemState.Selected)
                 Dim rc As Rectangle = e.Bounds
                 If bSelected Then
@@ -540,9 +540,9 @@ Partial Public Class frmMain
                 If bSelected Then
                     ' A date whose OLE automation value is 0 is shown as blank. The date and
                     ' description are drawn as two lines inside the same rectangle.
-                    g.DrawString(CStr(IIf(layer.Date.ToOADate = 0, "", layer.Date) & vbCrLf & layer.Description), cboSessionList.Font, System.Drawing.SystemBrushes.HighlightText, rc, sf)
+                    g.DrawString(CStr(IIf(oSession.Date.ToOADate = 0, "", oSession.Date) & vbCrLf & oSession.Description), cboSessionList.Font, System.Drawing.SystemBrushes.HighlightText, rc, sf)
                 Else
-                    g.DrawString(CStr(IIf(layer.Date.ToOADate = 0, "", layer.Date) & vbCrLf & layer.Description), cboSessionList.Font, System.Drawing.SystemBrushes.WindowText, rc, sf)
+                    g.DrawString(CStr(IIf(oSession.Date.ToOADate = 0, "", oSession.Date) & vbCrLf & oSession.Description), cboSessionList.Font, System.Drawing.SystemBrushes.WindowText, rc, sf)
                 End If
                 sf.Dispose()
             End If

@@ -43,15 +43,15 @@ Partial Public Class frmMain
                     oG.DrawRectangle(SystemPens.Window, oRect.Left, oRect.Top, oRect.Width, oRect.Height)
                     ' The preview is drawn from the generic pen of the same type, not from the
                     ' combo entry itself.
-                    Dim oPenThumb As cPen = oSurvey.EditPaintObjects.GenericPens.FromType(oPen.Type)
+                    Dim oGenericPen As cPen = oSurvey.EditPaintObjects.GenericPens.FromType(oPen.Type)
                     ' Works on a copy so that the scale and width changes below do not alter the
                     ' shared generic pen.
                     oThumbPen = New cPen(oSurvey)
-                    oThumbPen.CopyFrom(oPenThumb)
+                    oThumbPen.CopyFrom(oGenericPen)
                     oThumbPen.DecorationScale = 20
                     ' Five times the default width so the pattern is still readable at 16 pixels.
-                    oThumbPen.Width = oCurrentOptions.GetPenDefaultWidth(oPenThumb.Type) * 5
-                    Select Case oPenThumb.DecorationStyle
+                    oThumbPen.Width = oCurrentOptions.GetPenDefaultWidth(oGenericPen.Type) * 5
+                    Select Case oGenericPen.DecorationStyle
                         Case cPen.DecorationStylesEnum.Dash
                             ' Dash gaps are scaled with the decoration. For example, a space
                             ' percentage of 1.5 at scale 20 becomes 30.
@@ -73,10 +73,10 @@ Partial Public Class frmMain
                     ' The key is the numeric value of the pen type ("D" format). RemoveByKey drops
                     ' the button built by a previous fill, and with it that button's Click
                     ' handler.
-                    oButton.Name = "btnPens_" & oPenThumb.Type.ToString("D")
+                    oButton.Name = "btnPens_" & oGenericPen.Type.ToString("D")
                     tbPens.Items.RemoveByKey(oButton.Name)
                     oButton.Image = oImage
-                    oButton.ToolTipText = oPenThumb.Name
+                    oButton.ToolTipText = oGenericPen.Name
                     oButton.DisplayStyle = ToolStripItemDisplayStyle.Image
                     ' oPensItem_Click reads this Tag back with CInt to get the pen type.
                     oButton.Tag = oPen.Type
@@ -154,15 +154,15 @@ Partial Public Class frmMain
                 oG.FillRectangle(SystemBrushes.Window, oRect)
                 oG.DrawRectangle(SystemPens.Window, oRect.Left, oRect.Top, oRect.Width, oRect.Height)
             End If
-            Dim osPen As cPen = cboPropPenPattern.Items(e.Index)
+            Dim oListedPen As cPen = cboPropPenPattern.Items(e.Index)
             ' Copy of the combo entry, so the scale and width set for the preview never reach the
             ' listed pen. The scale is 40 here, against 20 for the toolbar buttons.
             Dim oPen As cPen = New cPen(oSurvey)
-            oPen.CopyFrom(osPen)
+            oPen.CopyFrom(oListedPen)
             oPen.DecorationScale = 40
-            oPen.Width = oCurrentOptions.GetPenDefaultWidth(osPen.Type) * 5
+            oPen.Width = oCurrentOptions.GetPenDefaultWidth(oListedPen.Type) * 5
 
-            Select Case osPen.DecorationStyle
+            Select Case oListedPen.DecorationStyle
                 Case cPen.DecorationStylesEnum.Dash
                     oPen.DecorationSpacePercentage = oPen.DecorationSpacePercentage * oPen.DecorationScale
             End Select
@@ -176,16 +176,16 @@ Partial Public Class frmMain
             ' Text starts one row-height plus 2 from the left edge and fills the rest of the row.
             ' For a 20-pixel row at x=0, text starts at x=22.
             Dim oRectT As New RectangleF(e.Bounds.Left + e.Bounds.Height + 2, e.Bounds.Top, e.Bounds.Right - (e.Bounds.Left + e.Bounds.Height + 2), e.Bounds.Height)
-            Dim [oF] As New StringFormat
-            [oF].LineAlignment = StringAlignment.Center
-            [oF].Trimming = StringTrimming.EllipsisCharacter
+            Dim oFormat As New StringFormat
+            oFormat.LineAlignment = StringAlignment.Center
+            oFormat.Trimming = StringTrimming.EllipsisCharacter
             If bIsSelected Then
-                oG.DrawString(osPen.Name, cboPropPenPattern.Font, SystemBrushes.HighlightText, oRectT, [oF])
+                oG.DrawString(oListedPen.Name, cboPropPenPattern.Font, SystemBrushes.HighlightText, oRectT, oFormat)
             Else
-                oG.DrawString(osPen.Name, cboPropPenPattern.Font, SystemBrushes.WindowText, oRectT, [oF])
+                oG.DrawString(oListedPen.Name, cboPropPenPattern.Font, SystemBrushes.WindowText, oRectT, oFormat)
             End If
 
-            [oF].Dispose()
+            oFormat.Dispose()
         Catch
 
         End Try

@@ -57,8 +57,8 @@ Partial Public Class frmMain
 
         ' The snapshot, property reload and redraw happen only when the dialog returns OK. A
         ' cancelled dialog adds no undo step.
-        Using [oF] As New frmImageEdit(oSurvey, oItem)
-            If [oF].ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+        Using oForm As New frmImageEdit(oSurvey, oItem)
+            If oForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 oDesignTools.TakeUndoSnapshot()
                 pObjectPropertyLoad()
                 pMapInvalidate()
@@ -177,8 +177,7 @@ Partial Public Class frmMain
                     oDesignTools.CurrentItem.Rotate(txtPropRotate.Text)
                 End If
 
-                Dim bSeeSoftware As Boolean = False
-                pPropertyItemBounds(bSeeSoftware)
+                pPropertyItemBounds(False)
 
                 oDesignTools.TakeUndoSnapshot()
                 oDesignTools = Nothing
@@ -197,8 +196,7 @@ Partial Public Class frmMain
             oDesignTools.CurrentItem.Rotate(90)
         End If
 
-        Dim bSeeSoftware As Boolean = False
-        pPropertyItemBounds(bSeeSoftware)
+        pPropertyItemBounds(False)
 
         oDesignTools.TakeUndoSnapshot()
         oDesignTools = Nothing
@@ -212,8 +210,7 @@ Partial Public Class frmMain
             oDesignTools.CurrentItem.Rotate(-90)
         End If
 
-        Dim bSeeSoftware As Boolean = False
-        pPropertyItemBounds(bSeeSoftware)
+        pPropertyItemBounds(False)
 
         oDesignTools.TakeUndoSnapshot()
         oDesignTools = Nothing
@@ -225,8 +222,7 @@ Partial Public Class frmMain
         ' flip uses (1, -1).
         oDesignTools.CurrentItem.ResizeBy(-1, 1)
 
-        Dim bSeeSoftware As Boolean = False
-        pPropertyItemBounds(bSeeSoftware)
+        pPropertyItemBounds(False)
 
         oDesignTools.TakeUndoSnapshot()
 
@@ -264,8 +260,8 @@ Partial Public Class frmMain
         Return oItemX
     End Function
     Private Sub mnuHelpInfo_Click(sender As Object, e As EventArgs) Handles mnuHelpInfo.Click
-        Using [oF] As New frmAbout()
-            [oF].ShowDialog(Me)
+        Using oForm As New frmAbout()
+            oForm.ShowDialog(Me)
         End Using
     End Sub
 #End Region
@@ -377,16 +373,16 @@ Partial Public Class frmMain
         'Smooth a line
         If oFrozenDesktop IsNot Nothing Then
             If bItemOk AndAlso ToolEventArgs.IsNewItem Then
-                Dim iItem As Design.cItem = ToolEventArgs.CurrentItem
-                If iItem.CanBeReduced Then
+                Dim oNewItem As Design.cItem = ToolEventArgs.CurrentItem
+                If oNewItem.CanBeReduced Then
                     If btnPenSmooting.Checked Then
-                        DirectCast(iItem, cIItemLine).ReducePoints(sPointPrecision)
+                        DirectCast(oNewItem, cIItemLine).ReducePoints(sPointPrecision)
                     End If
 
                     ' The line type comes from the survey's design properties. It falls back to
                     ' the global setting, and then to Splines.
-                    Dim eSequence As cIItemLine.LineTypeEnum = CInt(oSurvey.Properties.DesignProperties.GetValue("LineType", oSurvey.GetGlobalSetting("design.linetype", cIItemLine.LineTypeEnum.Splines)))
-                    If eSequence = cIItemLine.LineTypeEnum.Beziers Then
+                    Dim eLineType As cIItemLine.LineTypeEnum = CInt(oSurvey.Properties.DesignProperties.GetValue("LineType", oSurvey.GetGlobalSetting("design.linetype", cIItemLine.LineTypeEnum.Splines)))
+                    If eLineType = cIItemLine.LineTypeEnum.Beziers Then
                         'Automatic sequence check for Beziers
                         pSequencesTo(cIItemLine.LineTypeEnum.Beziers, True, False)
                     End If
@@ -500,8 +496,7 @@ Partial Public Class frmMain
         Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
         oDesignTools.CurrentItem.ResizeBy(1, -1)
 
-        Dim bSeeSoftware As Boolean = False
-        pPropertyItemBounds(bSeeSoftware)
+        pPropertyItemBounds(False)
 
         oDesignTools.TakeUndoSnapshot()
 
@@ -728,16 +723,16 @@ Partial Public Class frmMain
     End Sub
     Private Sub pDesignItemDelete()
         oMousePointer.Push(Cursors.WaitCursor)
-        Dim oDesignTool1 As Editor.cEditDesignTools = pGetCurrentDesignTools()
+        Dim oDesignTools As Editor.cEditDesignTools = pGetCurrentDesignTools()
         ' With a point selected, only that point is deleted. Otherwise the whole item is. This
         ' method pushes its own wait cursor, nested inside the caller's, and pops it again.
-        If oDesignTool1.CurrentItemPoint Is Nothing Then
-            oDesignTool1.EndAndSelectItem()
-            oDesignTool1.DeleteItem()
+        If oDesignTools.CurrentItemPoint Is Nothing Then
+            oDesignTools.EndAndSelectItem()
+            oDesignTools.DeleteItem()
         Else
-            oDesignTool1.DeleteItemPoint()
+            oDesignTools.DeleteItemPoint()
         End If
-        oDesignTool1 = Nothing
+        oDesignTools = Nothing
         oMousePointer.Pop()
     End Sub
     Private Sub mnuEditCut_Click(sender As Object, e As EventArgs) Handles mnuEditCut.Click

@@ -122,11 +122,11 @@ Partial Public Class frmMain
         'respect select
         If Where = -1 Then
             If grdSegments.Focused Then
-                frmF.cboFindWhere.SelectedIndex = 0
+                frmF.cboFindWhere.SelectedIndex = frmFind.FindWhereEnum.Segments
             ElseIf lvTrigPoints.Focused Then
-                frmF.cboFindWhere.SelectedIndex = 1
+                frmF.cboFindWhere.SelectedIndex = frmFind.FindWhereEnum.TrigPoints
             Else
-                frmF.cboFindWhere.SelectedIndex = 0
+                frmF.cboFindWhere.SelectedIndex = frmFind.FindWhereEnum.Segments
             End If
         Else
             frmF.cboFindWhere.SelectedIndex = Where
@@ -392,14 +392,14 @@ Partial Public Class frmMain
     Private Sub frmThP_OnExport3D(Sender As frmTherionPad, Args As frmTherionPad.cOnTherionPadEventArgs) Handles frmThP.OnExport3D
         Dim sDestFileName As String = Path.GetFileNameWithoutExtension(Me.sFilename) & ".lox"
 
-        Using SaveMap As New SaveFileDialog
-            With SaveMap
+        Using oDlg As New SaveFileDialog
+            With oDlg
                 .Filter = GetLocalizedString("main.filetypeLOX") & " (*.LOX)|*.LOX|" &
                        GetLocalizedString("main.filetypeCompass") & " (*.PLT)|*.PLT|" &
                        GetLocalizedString("main.filetypeSurvex") & " (*.3D)|*.3D|" &
                        GetLocalizedString("main.filetypeDXF") & " (*.DXF)|*.DXF|" &
                        GetLocalizedString("main.filetypeShapeFile") & " (*.SHP)|*.SHP|" &
-                       GetLocalizedString("main.filetypeVRLM") & " (*.VRLM)|*.VRLM|" &
+                       GetLocalizedString("main.filetypeVRML") & " (*.VRML)|*.VRML|" &
                        GetLocalizedString("main.filetype3DMF") & " (*.3DMF)|*.3DMF|" &
                        GetLocalizedString("main.filetypeKML") & " (*.KML)|*.KML"
 
@@ -427,7 +427,7 @@ Partial Public Class frmMain
                         Case 5
                             sFmt = "esri"
                         Case 6
-                            sFmt = "vrlm"
+                            sFmt = "vrml"
                         Case 7
                             sFmt = "3dmf"
                         Case 8
@@ -451,8 +451,8 @@ Partial Public Class frmMain
     Private Sub frmThP_OnExportPlan(Sender As frmTherionPad, Args As frmTherionPad.cOnTherionPadEventArgs) Handles frmThP.OnExportPlan
         Dim sDestFileName As String = Path.GetFileNameWithoutExtension(Me.sFilename) & ".pdf"
 
-        Using SaveMap As New SaveFileDialog
-            With SaveMap
+        Using oDlg As New SaveFileDialog
+            With oDlg
                 .Filter = GetLocalizedString("main.filetypePDF") & " (*.PDF)|*.PDF|" &
                        GetLocalizedString("main.filetypeSVG") & " (*.SVG)|*.SVG|" &
                        GetLocalizedString("main.filetypeDXF") & " (*.DXF)|*.DXF"
@@ -494,8 +494,8 @@ Partial Public Class frmMain
     Private Sub frmThP_OnExportProfile(Sender As frmTherionPad, Args As frmTherionPad.cOnTherionPadEventArgs) Handles frmThP.OnExportProfile
         Dim sDestFileName As String = Path.GetFileNameWithoutExtension(Me.sFilename) & ".pdf"
 
-        Using SaveMap As New SaveFileDialog
-            With SaveMap
+        Using oDlg As New SaveFileDialog
+            With oDlg
                 .Filter = GetLocalizedString("main.filetypePDF") & " (*.PDF)|*.PDF|" &
                        GetLocalizedString("main.filetypeSVG") & " (*.SVG)|*.SVG|" &
                        GetLocalizedString("main.filetypeDXF") & " (*.DXF)|*.DXF"
@@ -639,29 +639,28 @@ Partial Public Class frmMain
                 End If
                 ' Cut removes the item, so it needs the same CanBeDeleted permission as delete.
                 ' Copy only needs an eligible item.
-                Dim bCanDoBasicD As Boolean = bCanDoBasic AndAlso oItem.CanBeDeleted
-                Dim bCanDoBasicR As Boolean = bCanDoBasicD
-                Dim bCanDoBasicC As Boolean = bCanDoBasic
+                Dim bCanDeleteItem As Boolean = bCanDoBasic AndAlso oItem.CanBeDeleted
+                Dim bCanCutItem As Boolean = bCanDeleteItem
+                Dim bCanCopyItem As Boolean = bCanDoBasic
 
                 'draw
-                mnuEditCut.Enabled = bCanDoBasicR
-                mnuEditCopy.Enabled = bCanDoBasicC
-                mnuEditDelete.Enabled = bCanDoBasicD
-                btnCut.Enabled = bCanDoBasicR
-                btnCopy.Enabled = bCanDoBasicC
-                btnDelete.Enabled = bCanDoBasicD
+                mnuEditCut.Enabled = bCanCutItem
+                mnuEditCopy.Enabled = bCanCopyItem
+                mnuEditDelete.Enabled = bCanDeleteItem
+                btnCut.Enabled = bCanCutItem
+                btnCopy.Enabled = bCanCopyItem
+                btnDelete.Enabled = bCanDeleteItem
 
-                mnuDesignItemCut.Enabled = bCanDoBasicR
-                mnuDesignItemCopy.Enabled = bCanDoBasicC
-                mnuDesignItemDelete.Enabled = bCanDoBasicD
-                frmMFT.btnPenCut.Enabled = bCanDoBasicR
-                frmMFT.btnPenCopy.Enabled = bCanDoBasicC
-                frmMFT.btnPenDelete.Enabled = bCanDoBasicD
+                mnuDesignItemCut.Enabled = bCanCutItem
+                mnuDesignItemCopy.Enabled = bCanCopyItem
+                mnuDesignItemDelete.Enabled = bCanDeleteItem
+                frmMFT.btnPenCut.Enabled = bCanCutItem
+                frmMFT.btnPenCopy.Enabled = bCanCopyItem
+                frmMFT.btnPenDelete.Enabled = bCanDeleteItem
 
                 'check format
                 Dim bCanPasteDesign As Boolean = pClipboardCheckDesignFormat()
-                Dim bCanPasteDesign2 As Boolean = False
-                Dim bCanPasteF As Boolean = bCanPasteDesign Or bCanPasteDesign2
+                Dim bCanPasteF As Boolean = bCanPasteDesign
                 btnPaste.Enabled = bCanPasteF
                 mnuEditPaste.Enabled = bCanPasteF
                 'design

@@ -18,7 +18,7 @@ Partial Public Class frmMain
     Private Sub pSurveyImportPocketTopo(ByVal Filename As String, ByVal Append As Boolean)
         Dim oFrm As New frmImportPocketTopo
         ' This time is taken once, so every item from one import carries the same import_date.
-        Dim d As Date = Date.Now
+        Dim dImportDate As Date = Date.Now
         Try
             oFrm.txtFilename.Text = Filename
             If oFrm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
@@ -63,11 +63,11 @@ Partial Public Class frmMain
 
                 Dim oSession As cSurvey.cSession = Nothing
 
-                Dim bPlanData As Boolean = False
-                Dim bPlanPolylines As Boolean = False
-                Dim bPlanStations As Boolean = False
+                Dim bInData As Boolean = False
+                Dim bInPolyline As Boolean = False
+                Dim bInStations As Boolean = False
                 Dim eDesignType As cIDesign.cDesignTypeEnum
-                Dim oPlanBorder As cSurvey.Design.Items.cItemFreeHandLine
+                Dim oBorder As cSurvey.Design.Items.cItemFreeHandLine
                 Dim oPlanStartPoint As SizeF
                 Dim oProfileStartPoint As SizeF
                 Dim fPlanOrientation As Single
@@ -112,11 +112,11 @@ Partial Public Class frmMain
                                         Case "DATE"
                                             ' The date is split on "-" as year, month, day.
                                             Dim aDateParts() As String = sParts(1).Split("-"c)
-                                            Dim d1 As Date = New Date(CInt(aDateParts(0)), CInt(aDateParts(1)), CInt(aDateParts(2)))
+                                            Dim dSessionDate As Date = New Date(CInt(aDateParts(0)), CInt(aDateParts(1)), CInt(aDateParts(2)))
                                             ' Each DATE opens a new session, and the shots that
                                             ' follow are attached to it. Shots read before any
                                             ' DATE carry no session.
-                                            oSession = oSurvey.Properties.Sessions.Add(d1, oSurvey.Properties.Sessions.GetUniqueID(d1, GetLocalizedString("main.textpart13")))
+                                            oSession = oSurvey.Properties.Sessions.Add(dSessionDate, oSurvey.Properties.Sessions.GetUniqueID(dSessionDate, GetLocalizedString("main.textpart13")))
                                         Case "FIX"
                                         Case "DECLINATION"
                                             ' The declination is kept only to rotate plan
@@ -128,22 +128,22 @@ Partial Public Class frmMain
                                         ' starts.
                                         Case "PLAN"
                                             eDesignType = cIDesign.cDesignTypeEnum.Plan
-                                            bPlanData = False
-                                            bPlanPolylines = False
-                                            bPlanStations = False
+                                            bInData = False
+                                            bInPolyline = False
+                                            bInStations = False
                                         Case "ELEVATION"
                                             eDesignType = cIDesign.cDesignTypeEnum.Profile
-                                            bPlanData = False
-                                            bPlanPolylines = False
-                                            bPlanStations = False
+                                            bInData = False
+                                            bInPolyline = False
+                                            bInStations = False
                                         Case "STATIONS"
-                                            bPlanStations = True
+                                            bInStations = True
                                         Case "DATA" 'start data
                                             ' A DATA section reads shots only when data import was
                                             ' chosen in the dialog.
-                                            bPlanData = bImportData
-                                            bPlanPolylines = False
-                                            bPlanStations = False
+                                            bInData = bImportData
+                                            bInPolyline = False
+                                            bInStations = False
                                         Case "POLYLINE"
                                             Dim sColor As String = sParts(1)
                                             Select Case eDesignType
@@ -152,46 +152,46 @@ Partial Public Class frmMain
                                                     ' design's borders layer, even when graphics import
                                                     ' is off. Its points go in only when graphics import
                                                     ' is on.
-                                                    oPlanBorder = CType(oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Borders), cSurvey.Design.Layers.cLayerBorders).CreateBorder(sCaveInfoName, "")
+                                                    oBorder = CType(oSurvey.Plan.Layers(cLayers.LayerTypeEnum.Borders), cSurvey.Design.Layers.cLayerBorders).CreateBorder(sCaveInfoName, "")
                                                 Case cIDesign.cDesignTypeEnum.Profile
-                                                    oPlanBorder = CType(oSurvey.Profile.Layers(cLayers.LayerTypeEnum.Borders), cSurvey.Design.Layers.cLayerBorders).CreateBorder(sCaveInfoName, "")
+                                                    oBorder = CType(oSurvey.Profile.Layers(cLayers.LayerTypeEnum.Borders), cSurvey.Design.Layers.cLayerBorders).CreateBorder(sCaveInfoName, "")
                                             End Select
-                                            Dim pColor As Color
+                                            Dim oColor As Color
                                             ' The fixed names are mapped directly. Any other name
                                             ' is passed to Color.FromName.
                                             Select Case sColor
                                                 Case "ORANGE"
-                                                    pColor = Color.Orange
+                                                    oColor = Color.Orange
                                                 Case "BLUE"
-                                                    pColor = Color.Blue
+                                                    oColor = Color.Blue
                                                 Case "BLACK"
-                                                    pColor = Color.Black
+                                                    oColor = Color.Black
                                                 Case "GREEN"
-                                                    pColor = Color.Green
+                                                    oColor = Color.Green
                                                 Case "BROWN"
-                                                    pColor = Color.Brown
+                                                    oColor = Color.Brown
                                                 Case "GRAY"
-                                                    pColor = Color.Gray
+                                                    oColor = Color.Gray
                                                 Case "RED"
-                                                    pColor = Color.Red
+                                                    oColor = Color.Red
                                                 Case Else
                                                     Try
-                                                        pColor = Color.FromName(sColor)
-                                                        If Not pColor.IsKnownColor Then pColor = Color.DimGray
+                                                        oColor = Color.FromName(sColor)
+                                                        If Not oColor.IsKnownColor Then oColor = Color.DimGray
                                                     Catch
-                                                        pColor = Color.DimGray
+                                                        oColor = Color.DimGray
                                                     End Try
                                             End Select
-                                            oPlanBorder.Pen.Color = pColor
-                                            oPlanBorder.DataProperties.SetValue("import_source", "pockettopo")
-                                            oPlanBorder.DataProperties.SetValue("import_date", d)
-                                            bPlanData = False
-                                            bPlanPolylines = bImportGraphics
-                                            bPlanStations = False
+                                            oBorder.Pen.Color = oColor
+                                            oBorder.DataProperties.SetValue("import_source", "pockettopo")
+                                            oBorder.DataProperties.SetValue("import_date", dImportDate)
+                                            bInData = False
+                                            bInPolyline = bImportGraphics
+                                            bInStations = False
                                         Case Else
-                                            bPlanData = False
-                                            bPlanPolylines = False
-                                            bPlanStations = False
+                                            bInData = False
+                                            bInPolyline = False
+                                            bInStations = False
                                     End Select
                                 Else
                                     ' Only the first tab-separated line after STATIONS is read (x,
@@ -199,7 +199,7 @@ Partial Public Class frmMain
                                     ' becomes the start point. Later STATIONS sections move the
                                     ' offset only if their first line names that same station.
                                     ' Plan and elevation keep separate offsets.
-                                    If bPlanStations = True Then
+                                    If bInStations = True Then
                                         sVal = sLine.Split(vbTab)
                                         If sStartPointName = "" Then
                                             sStartPointName = sVal(2)
@@ -211,7 +211,7 @@ Partial Public Class frmMain
                                             Else
                                                 oProfileStartPoint = New SizeF(-StringToDecimal(sVal(0)), StringToDecimal(sVal(1)))
                                             End If
-                                            bPlanStations = False
+                                            bInStations = False
                                         Else
                                             If sVal(2) = sStartPointName Then
                                                 If eDesignType = cIDesign.cDesignTypeEnum.Plan Then
@@ -220,11 +220,11 @@ Partial Public Class frmMain
                                                     oProfileStartPoint = New SizeF(-StringToDecimal(sVal(0)), StringToDecimal(sVal(1)))
                                                 End If
                                             End If
-                                            bPlanStations = False
+                                            bInStations = False
                                         End If
                                     End If
 
-                                    If bPlanPolylines = True Then
+                                    If bInPolyline = True Then
                                         ' Progress while reading is the fraction of file bytes
                                         ' already consumed.
                                         pSurveyProgress("import", cSurveyPC.cSurvey.cSurvey.OnProgressEventArgs.ProgressActionEnum.Progress, oStream.BaseStream.Position / oStream.BaseStream.Length, GetLocalizedString("main.progress6b"), cSurveyPC.cSurvey.cSurvey.OnProgressEventArgs.ProgressOptionsEnum.None)
@@ -245,10 +245,10 @@ Partial Public Class frmMain
                                                 oPoint.X += oProfileStartPoint.Width
                                                 oPoint.Y += oProfileStartPoint.Height
                                         End Select
-                                        oPlanBorder.Points.AddFromPaintPoint(oPoint)
+                                        oBorder.Points.AddFromPaintPoint(oPoint)
                                     End If
 
-                                    If bPlanData = True Then
+                                    If bInData = True Then
                                         pSurveyProgress("import", cSurveyPC.cSurvey.cSurvey.OnProgressEventArgs.ProgressActionEnum.Progress, oStream.BaseStream.Position / oStream.BaseStream.Length, GetLocalizedString("main.progress6a"), cSurveyPC.cSurvey.cSurvey.OnProgressEventArgs.ProgressOptionsEnum.None)
 
                                         sVal = sLine.Split(vbTab)
@@ -335,7 +335,7 @@ Partial Public Class frmMain
                             oNewSegment.Note = oImportSegment.Note
                             oNewSegment.Direction = oImportSegment.Direction
                             oNewSegment.DataProperties.SetValue("import_source", "pockettopo")
-                            oNewSegment.DataProperties.SetValue("import_date", d)
+                            oNewSegment.DataProperties.SetValue("import_date", dImportDate)
                             oNewSegment.Save(False, cSurvey.cSegment.SaveOptionsEnum.None)
                             iSegmentsAdded += 1
                             ' The loop runs only when at least one shot was buffered, so

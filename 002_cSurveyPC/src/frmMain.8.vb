@@ -431,10 +431,10 @@ Partial Public Class frmMain
         Dim Segments As cSegmentCollection = oSurvey.Segments.GetCaveSegments(oSegment.Cave, oSegment.Branch)
 
         ' Direction items 3 and 4 are disabled when any segment of this cave and branch is
-        ' profile-bound. The helper called here checks the profile binding.
-        Dim bHasPlanBinded = pSegmentsIsProfileBinded(Segments)
-        mnuDesignItemSegmentDirection3.Enabled = Not bHasPlanBinded
-        mnuDesignItemSegmentDirection4.Enabled = Not bHasPlanBinded
+        ' profile-bound.
+        Dim bHasProfileBinded = pSegmentsIsProfileBinded(Segments)
+        mnuDesignItemSegmentDirection3.Enabled = Not bHasProfileBinded
+        mnuDesignItemSegmentDirection4.Enabled = Not bHasProfileBinded
 
         oMousePointer.Pop()
     End Sub
@@ -819,7 +819,7 @@ Partial Public Class frmMain
         ' The selected node may be an item, in which case its layer is used, or a layer. For
         ' anything else oParentLayer stays Nothing and nothing is selected.
         If TypeOf (tvLayers2.SelectedObject) Is cItem Then
-            oParentLayer = CType(CType(tvLayers2.SelectedObject, cItem).Layer, cLayer)
+            oParentLayer = CType(tvLayers2.SelectedObject, cItem).Layer
         ElseIf TypeOf (tvLayers2.SelectedObject) Is cLayer Then
             oParentLayer = CType(tvLayers2.SelectedObject, cSurvey.Design.cLayer)
         End If

@@ -59,12 +59,10 @@ Partial Public Class frmMain
          oKey.SetValue("user.viewpensbar.position", modXML.GetAttributeValue(Document.DocumentElement, "viewpensbar_position", ""))
          oKey.SetValue("user.viewworkspacesbar.position", modXML.GetAttributeValue(Document.DocumentElement, "viewworkspacesbar_position", ""))
 
-         Using oMemoryStream As New MemoryStream
-            ' The dock layout travels as Base64 text inside an XML attribute. It is decoded back
-            ' to the raw bytes that were saved by oDockPanel.SaveAsXml and stored as a binary
-            ' value.
-            oKey.SetValue("user.dockstate", System.Convert.FromBase64String(Document.DocumentElement.GetAttribute("dockstate")), RegistryValueKind.Binary)
-         End Using
+         ' The dock layout travels as Base64 text inside an XML attribute. It is decoded back
+         ' to the raw bytes that were saved by oDockPanel.SaveAsXml and stored as a binary
+         ' value.
+         oKey.SetValue("user.dockstate", System.Convert.FromBase64String(Document.DocumentElement.GetAttribute("dockstate")), RegistryValueKind.Binary)
          oKey.Close()
       End Using
 
@@ -73,7 +71,7 @@ Partial Public Class frmMain
       pToolbarStateLoad(False)
 
    End Sub
-   Private Sub frmManagekWorkspaces_OnSetWorkspaceState(Sender As Object, e As frmManageWorkspaces.cManageWorkspacesStateEventArgs)
+   Private Sub frmManageWorkspaces_OnSetWorkspaceState(Sender As Object, e As frmManageWorkspaces.cManageWorkspacesStateEventArgs)
 
       'workspace apply!
       pWorkspaceApply(e.Document)
@@ -83,7 +81,7 @@ Partial Public Class frmMain
    ''' This is the inverse of pWorkspaceApply. The attribute names and the 1/0 visibility encoding
    ''' written here must match the names read there.
    ''' </summary>
-   Private Sub frmManagekWorkspaces_OnGetWorkspaceState(Sender As Object, e As frmManageWorkspaces.cManageWorkspacesStateEventArgs)
+   Private Sub frmManageWorkspaces_OnGetWorkspaceState(Sender As Object, e As frmManageWorkspaces.cManageWorkspacesStateEventArgs)
 
       'workspace load
       Dim root As System.Xml.XmlElement = e.Document.DocumentElement
@@ -125,8 +123,8 @@ Partial Public Class frmMain
    Private Sub pWorkspacesManage()
 
       Using oForm As New frmManageWorkspaces(sWorkspacesPath)
-         AddHandler oForm.OnGetWorkspaceState, AddressOf frmManagekWorkspaces_OnGetWorkspaceState
-         AddHandler oForm.OnSetWorkspaceState, AddressOf frmManagekWorkspaces_OnSetWorkspaceState
+         AddHandler oForm.OnGetWorkspaceState, AddressOf frmManageWorkspaces_OnGetWorkspaceState
+         AddHandler oForm.OnSetWorkspaceState, AddressOf frmManageWorkspaces_OnSetWorkspaceState
          oForm.ShowDialog(Me)
       End Using
       pWorkspacesMenuAndToolbarUpdate()
@@ -188,10 +186,10 @@ Partial Public Class frmMain
    End Sub
 
    Private Sub mnuFileExportTrack_Click(sender As Object, e As EventArgs) Handles mnuFileExportTrack.Click, btnExportTrack.Click
-      Using SaveMap As New SaveFileDialog
-         SaveMap.Filter = GetLocalizedString("main.filetypeKML") & " (*.KML)|*.KML"
-         SaveMap.FileName = Path.GetFileNameWithoutExtension(Me.sFilename) & ".kml"
-         If SaveMap.ShowDialog(Me) = DialogResult.OK Then pSurveyExportTrack(SaveMap.FileName)
+      Using oDlg As New SaveFileDialog
+         oDlg.Filter = GetLocalizedString("main.filetypeKML") & " (*.KML)|*.KML"
+         oDlg.FileName = Path.GetFileNameWithoutExtension(Me.sFilename) & ".kml"
+         If oDlg.ShowDialog(Me) = DialogResult.OK Then pSurveyExportTrack(oDlg.FileName)
       End Using
    End Sub
 

@@ -106,7 +106,7 @@ Partial Public Class frmMain
     Private Sub frmMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Dim oDocument As New Xml.XmlDocument
         oDocument.AppendChild(oDocument.CreateElement("workspace"))
-        frmManagekWorkspaces_OnGetWorkspaceState(Me, New frmManageWorkspaces.cManageWorkspacesStateEventArgs(oDocument))
+        frmManageWorkspaces_OnGetWorkspaceState(Me, New frmManageWorkspaces.cManageWorkspacesStateEventArgs(oDocument))
         pWorkspaceApply(oDocument)
     End Sub
 
@@ -369,7 +369,6 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    ' A picture box takes no focus by itself; the keys that act on the map need it.
     Private Sub pMapSetCursor(Ctrl As Boolean, Shift As Boolean, Alt As Boolean, Buttons As MouseButtons)
         If Ctrl Then
             picMap.Cursor = Cursors.Hand

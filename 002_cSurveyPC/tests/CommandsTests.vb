@@ -114,7 +114,7 @@ Namespace cSurveyPC.Tests
                 Dim sNames As String() = oForm.lvTrigPoints.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray
                 oForm.mnuTrigPointsFind.PerformClick()
                 Dim oFind As frmFind = pField(oForm, "frmF")
-                Assert.Equal(1, oFind.cboFindWhere.SelectedIndex)
+                Assert.Equal(CInt(frmFind.FindWhereEnum.TrigPoints), oFind.cboFindWhere.SelectedIndex)
                 For Each sFind As String In {sNames(1), "?", sNames.Last}
                     oForm.lvTrigPoints.SelectedObject = Nothing
                     oFind.cboFind.Text = sFind

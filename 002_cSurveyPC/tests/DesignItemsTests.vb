@@ -165,7 +165,7 @@ Namespace cSurveyPC.Tests
         <Fact>
         Public Sub ReducePointsDropsOnlyPointsNearTheLine()
             Dim oItem As cItemFreeHandLine = pLine(0, 0, 1, 0.01, 2, 0, 3, 1, 4, 0)
-            CType(oItem, cIItemLine).ReducePoints(0.1)
+            oItem.ReducePoints(0.1)
             Assert.Equal("0,0 2,0 3,1 4,0", pCoords(oItem))
         End Sub
 

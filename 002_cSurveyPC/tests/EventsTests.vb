@@ -4,7 +4,7 @@ Imports cSurveyPC.cSurvey.Design.Items
 Imports WeifenLuo.WinFormsUI.Docking
 
 Namespace cSurveyPC.Tests
-    ' The main window's commands of issue 9, driven as a user drives them.
+    ' The main window's commands whose events had no handler, driven as a user drives them.
     Public Class EventsTests
         Private Const iFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
 

@@ -1,6 +1,6 @@
 Namespace cSurveyPC.cSurvey
     ''' <summary>
-    ''' The survey's cave register, which frmCaveRegister shows (an empty holder until that form is written).
+    ''' The survey's cave register, handed to frmCaveRegister; it holds nothing.
     ''' </summary>
     Public Class cCaveRegister
     End Class

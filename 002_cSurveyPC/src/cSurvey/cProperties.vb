@@ -84,8 +84,8 @@ Namespace cSurveyPC.cSurvey
             For Each oCave As XmlElement In oElement.SelectNodes("caves/cave")
                 oCaveInfos.Add(oCave.GetAttribute("name"))
             Next
-            For Each oSession As XmlElement In oElement.SelectNodes("sessions/session")
-                oSessions.Add(XmlConvert.ToDateTime(oSession.GetAttribute("date"), XmlDateTimeSerializationMode.RoundtripKind), oSession.GetAttribute("id")).Description = oSession.GetAttribute("description")
+            For Each oSessionElement As XmlElement In oElement.SelectNodes("sessions/session")
+                oSessions.Add(XmlConvert.ToDateTime(oSessionElement.GetAttribute("date"), XmlDateTimeSerializationMode.RoundtripKind), oSessionElement.GetAttribute("id")).Description = oSessionElement.GetAttribute("description")
             Next
         End Sub
     End Class

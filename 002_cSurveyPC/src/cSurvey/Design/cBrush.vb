@@ -161,7 +161,7 @@ Namespace cSurveyPC.cSurvey.Design
                     Dim sX As Single = oBounds.Left + CSng(oRandom.NextDouble) * oBounds.Width
                     Dim sY As Single = oBounds.Top + CSng(oRandom.NextDouble) * oBounds.Height
                     Dim sAngle As Single = If(ClipartAngleMode = ClipartAngleModeEnum.Fixed, ClipartAngle, CSng(oRandom.NextDouble * 360))
-                    Dim oShape As Drawing2D.GraphicsState = Graphics.Save
+                    Dim oShapeState As Drawing2D.GraphicsState = Graphics.Save
                     Graphics.TranslateTransform(sX, sY)
                     Graphics.RotateTransform(sAngle)
                     Select Case PatternType
@@ -174,7 +174,7 @@ Namespace cSurveyPC.cSurvey.Design
                         Case PatternTypeEnum.Clipart
                             If ClipartImage IsNot Nothing Then Graphics.DrawImage(ClipartImage, -sSize / 2, -sSize / 2, sSize, sSize)
                     End Select
-                    Graphics.Restore(oShape)
+                    Graphics.Restore(oShapeState)
                 Next
             End Using
             Graphics.Restore(oState)
@@ -212,11 +212,11 @@ Namespace cSurveyPC.cSurvey.Design
             iType = CType(modDesignXml.GetInt(Element, "type", BrushTypeEnum.Custom), BrushTypeEnum)
             Name = Element.GetAttribute("name")
             Color = Color.FromArgb(modDesignXml.GetInt(Element, "color", Color.Black.ToArgb))
-            HatchType = CType(modDesignXml.GetInt(Element, "hatch", 0), HatchTypeEnum)
-            PatternType = CType(modDesignXml.GetInt(Element, "pattern", 0), PatternTypeEnum)
-            PatternPenStyle = CType(modDesignXml.GetInt(Element, "patternpen", 0), cPen.PenStylesEnum)
+            HatchType = CType(modDesignXml.GetInt(Element, "hatch", HatchTypeEnum.None), HatchTypeEnum)
+            PatternType = CType(modDesignXml.GetInt(Element, "pattern", PatternTypeEnum.None), PatternTypeEnum)
+            PatternPenStyle = CType(modDesignXml.GetInt(Element, "patternpen", cPen.PenStylesEnum.Solid), cPen.PenStylesEnum)
             ClipartAngle = modDesignXml.GetSingle(Element, "angle", 0)
-            ClipartAngleMode = CType(modDesignXml.GetInt(Element, "anglemode", 0), ClipartAngleModeEnum)
+            ClipartAngleMode = CType(modDesignXml.GetInt(Element, "anglemode", ClipartAngleModeEnum.Fixed), ClipartAngleModeEnum)
             ClipartDensity = modDesignXml.GetSingle(Element, "density", 4)
             ClipartZoomFactor = modDesignXml.GetSingle(Element, "zoom", 1)
             ClipartSeed = modDesignXml.GetInt(Element, "seed", 1)

@@ -112,7 +112,7 @@ Namespace cSurveyPC.cSurvey.Design
         ' Reads back what SaveTo wrote.
         Friend Sub LoadFrom(Element As Xml.XmlElement)
             For Each oLayerElement As Xml.XmlElement In Element.SelectNodes("layer")
-                oLayers(CType(modDesignXml.GetInt(oLayerElement, "type", 0), cLayers.LayerTypeEnum)).LoadFrom(oLayerElement)
+                oLayers(CType(modDesignXml.GetInt(oLayerElement, "type", cLayers.LayerTypeEnum.Base), cLayers.LayerTypeEnum)).LoadFrom(oLayerElement)
             Next
             oPlot.Redraw(Nothing)
         End Sub

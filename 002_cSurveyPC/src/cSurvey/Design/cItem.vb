@@ -380,7 +380,7 @@ Namespace cSurveyPC.cSurvey.Design
         End Sub
 
         Friend Overridable Sub LoadFrom(Element As Xml.XmlElement)
-            iCategory = CType(modDesignXml.GetInt(Element, "category", 0), Items.cIItem.cItemCategoryEnum)
+            iCategory = CType(modDesignXml.GetInt(Element, "category", Items.cIItem.cItemCategoryEnum.None), Items.cIItem.cItemCategoryEnum)
             Name = Element.GetAttribute("name")
             Locked = modDesignXml.GetBool(Element, "locked")
             HiddenInDesign = modDesignXml.GetBool(Element, "hidden")

@@ -61,7 +61,7 @@ Namespace cSurveyPC.cSurvey.Design
 
         ' A new item of the class that Element's "type" names (as cItem.SaveTo writes it).
         Friend Shared Function CreateItem(Survey As cSurvey, Design As cDesign, Layer As cLayer, Element As Xml.XmlElement) As cItem
-            Select Case CType(modDesignXml.GetInt(Element, "type", 0), cIItem.cItemTypeEnum)
+            Select Case CType(modDesignXml.GetInt(Element, "type", cIItem.cItemTypeEnum.None), cIItem.cItemTypeEnum)
                 Case cIItem.cItemTypeEnum.Sign : Return New cItemSign(Survey, Design, Layer)
                 Case cIItem.cItemTypeEnum.Text : Return New cItemText(Survey, Design, Layer)
                 Case cIItem.cItemTypeEnum.Image : Return New cItemImage(Survey, Design, Layer)

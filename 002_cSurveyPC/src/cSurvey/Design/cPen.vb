@@ -224,12 +224,12 @@ Namespace cSurveyPC.cSurvey.Design
         Friend Sub LoadFrom(Element As Xml.XmlElement)
             iType = CType(modDesignXml.GetInt(Element, "type", PenTypeEnum.Custom), PenTypeEnum)
             Name = Element.GetAttribute("name")
-            Style = CType(modDesignXml.GetInt(Element, "style", 0), PenStylesEnum)
+            Style = CType(modDesignXml.GetInt(Element, "style", PenStylesEnum.Solid), PenStylesEnum)
             Width = modDesignXml.GetSingle(Element, "width", 0.05)
             Color = Color.FromArgb(modDesignXml.GetInt(Element, "color", Color.Black.ToArgb))
             If Element.HasAttribute("dash") Then DashPattern = Element.GetAttribute("dash").Split(" "c).Select(Function(s) Xml.XmlConvert.ToSingle(s)).ToArray
-            DecorationStyle = CType(modDesignXml.GetInt(Element, "decoration", 0), DecorationStylesEnum)
-            DecorationAlignment = CType(modDesignXml.GetInt(Element, "decorationalignment", 0), DecorationAlignmentEnum)
+            DecorationStyle = CType(modDesignXml.GetInt(Element, "decoration", DecorationStylesEnum.None), DecorationStylesEnum)
+            DecorationAlignment = CType(modDesignXml.GetInt(Element, "decorationalignment", DecorationAlignmentEnum.Outer), DecorationAlignmentEnum)
             DecorationSpacePercentage = modDesignXml.GetSingle(Element, "decorationspace", 100)
             DecorationScale = modDesignXml.GetSingle(Element, "decorationscale", 10)
         End Sub

@@ -91,7 +91,7 @@ Namespace cSurveyPC.cSurvey.Design.Items
 
         Friend Overrides Sub LoadFrom(Element As Xml.XmlElement)
             MyBase.LoadFrom(Element)
-            iLineType = CType(modDesignXml.GetInt(Element, "linetype", 1), cIItemLine.LineTypeEnum)
+            iLineType = CType(modDesignXml.GetInt(Element, "linetype", cIItemLine.LineTypeEnum.Splines), cIItemLine.LineTypeEnum)
             If Element("data") IsNot Nothing Then oDataProperties.LoadFrom(Element("data"))
         End Sub
     End Class

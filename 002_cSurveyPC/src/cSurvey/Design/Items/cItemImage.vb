@@ -115,10 +115,10 @@ Namespace cSurveyPC.cSurvey.Design.Items
         Private Function pFit(Frame As PointF()) As PointF()
             Dim ux As Single = Frame(1).X - Frame(0).X, uy As Single = Frame(1).Y - Frame(0).Y
             Dim vx As Single = Frame(2).X - Frame(0).X, vy As Single = Frame(2).Y - Frame(0).Y
-            Dim sW As Double = Math.Sqrt(ux * ux + uy * uy), sH As Double = Math.Sqrt(vx * vx + vy * vy)
-            If sW = 0 OrElse sH = 0 Then Return Frame
-            Dim dScale As Double = Math.Min(sW / oImage.Width, sH / oImage.Height)
-            Dim fu As Single = CSng(oImage.Width * dScale / sW), fv As Single = CSng(oImage.Height * dScale / sH)
+            Dim dWidth As Double = Math.Sqrt(ux * ux + uy * uy), dHeight As Double = Math.Sqrt(vx * vx + vy * vy)
+            If dWidth = 0 OrElse dHeight = 0 Then Return Frame
+            Dim dScale As Double = Math.Min(dWidth / oImage.Width, dHeight / oImage.Height)
+            Dim fu As Single = CSng(oImage.Width * dScale / dWidth), fv As Single = CSng(oImage.Height * dScale / dHeight)
             Dim ox As Single = Frame(0).X + ux * (1 - fu) / 2 + vx * (1 - fv) / 2
             Dim oy As Single = Frame(0).Y + uy * (1 - fu) / 2 + vy * (1 - fv) / 2
             Return {New PointF(ox, oy), New PointF(ox + ux * fu, oy + uy * fu), New PointF(ox + vx * fv, oy + vy * fv)}
@@ -132,7 +132,7 @@ Namespace cSurveyPC.cSurvey.Design.Items
 
         Friend Overrides Sub LoadFrom(Element As Xml.XmlElement)
             MyBase.LoadFrom(Element)
-            ImageResizeMode = CType(modDesignXml.GetInt(Element, "resizemode", 0), cIItemImage.ImageResizeModeEnum)
+            ImageResizeMode = CType(modDesignXml.GetInt(Element, "resizemode", cIItemImage.ImageResizeModeEnum.Scaled), cIItemImage.ImageResizeModeEnum)
             If Element.HasAttribute("image") Then oImage = modDesignXml.StringToImage(Element.GetAttribute("image"))
         End Sub
     End Class

@@ -52,7 +52,7 @@ Namespace cSurveyPC.cSurvey.Design.Items
         Friend Overrides Sub LoadFrom(Element As Xml.XmlElement)
             MyBase.LoadFrom(Element)
             ArrowSizeEnabled = modDesignXml.GetBool(Element, "arrowsizeenabled")
-            ArrowSize = CType(modDesignXml.GetInt(Element, "arrowsize", 1), ArrowSizeEnum)
+            ArrowSize = CType(modDesignXml.GetInt(Element, "arrowsize", ArrowSizeEnum.Medium), ArrowSizeEnum)
         End Sub
     End Class
 End Namespace

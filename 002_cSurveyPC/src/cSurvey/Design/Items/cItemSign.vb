@@ -113,10 +113,10 @@ Namespace cSurveyPC.cSurvey.Design.Items
 
         Friend Overrides Sub LoadFrom(Element As Xml.XmlElement)
             MyBase.LoadFrom(Element)
-            Sign = CType(modDesignXml.GetInt(Element, "sign", 0), cIItemSign.SignEnum)
-            SignFlip = CType(modDesignXml.GetInt(Element, "flip", 0), cIItemSign.SignFlipEnum)
-            SignSize = CType(modDesignXml.GetInt(Element, "size", 1), cIItemSign.SignSizeEnum)
-            SignRotateMode = CType(modDesignXml.GetInt(Element, "rotatemode", 0), cIItemSign.SignRotateModeEnum)
+            Sign = CType(modDesignXml.GetInt(Element, "sign", cIItemSign.SignEnum.Undefined), cIItemSign.SignEnum)
+            SignFlip = CType(modDesignXml.GetInt(Element, "flip", cIItemSign.SignFlipEnum.None), cIItemSign.SignFlipEnum)
+            SignSize = CType(modDesignXml.GetInt(Element, "size", cIItemSign.SignSizeEnum.Medium), cIItemSign.SignSizeEnum)
+            SignRotateMode = CType(modDesignXml.GetInt(Element, "rotatemode", cIItemSign.SignRotateModeEnum.Rotable), cIItemSign.SignRotateModeEnum)
             Angle = modDesignXml.GetSingle(Element, "angle", 0)
         End Sub
     End Class

@@ -54,8 +54,8 @@ Namespace cSurveyPC.cSurvey.Design.Items
         Friend Overrides Sub LoadFrom(Element As Xml.XmlElement)
             MyBase.LoadFrom(Element)
             Text = Element.GetAttribute("text")
-            TextAlignment = CType(modDesignXml.GetInt(Element, "align", 0), cIItemLineableText.TextAlignmentEnum)
-            TextVerticalAlignment = CType(modDesignXml.GetInt(Element, "valign", 0), cIItemVerticalLineableText.TextVerticalAlignmentEnum)
+            TextAlignment = CType(modDesignXml.GetInt(Element, "align", cIItemLineableText.TextAlignmentEnum.Left), cIItemLineableText.TextAlignmentEnum)
+            TextVerticalAlignment = CType(modDesignXml.GetInt(Element, "valign", cIItemVerticalLineableText.TextVerticalAlignmentEnum.Top), cIItemVerticalLineableText.TextVerticalAlignmentEnum)
             oFont.LoadFrom(Element("font"))
         End Sub
     End Class
