@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # Builds the program and its tests, then runs the tests under Xvfb with a fresh registry (HOME).
 set -e
-cd "$(dirname "$0")/002_cSurveyPC"
+cd "$(dirname "$0")/cSurveyPC"
 dotnet build tests/Tests.vbproj
 export MONO_IOMAP=all
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
